@@ -812,10 +812,9 @@ namespace Nevron.Dom
 		/// <returns></returns>
 		public override string FormatValue(object value)
 		{
-			// The value is read as a double and taken as an OLE Automation date. For example, 0
-			// gives 30 December 1899 and 1.5 gives 31 December 1899 at noon.
-			double dValue = ((IConvertible)value).ToDouble(CultureInfo.CurrentCulture.NumberFormat);
-			DateTime dt = DateTime.FromOADate(dValue);
+			// A DateTime is formatted as is. Other values are read as a double and taken as an OLE
+			// Automation date. For example, 0 gives 30 December 1899 and 1.5 gives 31 December 1899 at noon.
+			DateTime dt = value is DateTime ? (DateTime)value : DateTime.FromOADate(((IConvertible)value).ToDouble(CultureInfo.CurrentCulture.NumberFormat));
 
 			// The format specifier and the culture apply only to the text output. Reading the
 			// number always uses the current culture.

@@ -1,3 +1,4 @@
+global using NServiceStatus = Nevron.Dom.ServiceStatus;
 using Nevron.Utility;
 
 

@@ -116,6 +116,10 @@ namespace Nevron.Dom
 				int curId = element.Id;
 				Guid curUid = element.UniqueId;
 
+				// An element not registered under its id here is left alone.
+				if(m_IdIndex[curId] != element)
+					continue;
+
 				// Remove the element from the internal index
 				m_IdIndex.Remove(curId);
 				m_UniqueIdIndex.Remove(curUid);

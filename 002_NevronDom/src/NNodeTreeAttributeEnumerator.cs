@@ -19,12 +19,12 @@ namespace Nevron.Dom
 		}
 		public NNodeTreeAttributeEnumerator(INNodeContainer container, INFilter nodeFilter, int nodeDepth, TreeTraversalOrder order) 
 		{
-			Initialize(container, nodeFilter, nodeDepth, TreeTraversalOrder.BreadthFirst, null, -1);
+			Initialize(container, nodeFilter, nodeDepth, order, null, -1);
 		}
 		public NNodeTreeAttributeEnumerator(INNodeContainer container, INFilter nodeFilter, int nodeDepth,  
 											TreeTraversalOrder order, INFilter attributeFilter, int attributeDepth) 
 		{
-			Initialize(container, nodeFilter, nodeDepth, TreeTraversalOrder.BreadthFirst, attributeFilter, attributeDepth);
+			Initialize(container, nodeFilter, nodeDepth, order, attributeFilter, attributeDepth);
 		}
 		#endregion
 

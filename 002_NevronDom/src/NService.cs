@@ -95,11 +95,10 @@ namespace Nevron.Dom
 
 		public virtual void Resume()
 		{
-			if(!m_bStarted)
+			// An extra Resume (counter already zero) is ignored.
+			if(!m_bStarted || m_nPauseCounter == 0)
 				return;
 
-			// There is no floor at zero, so an extra Resume drives the counter negative, and
-			// Status then reports Paused.
 			m_nPauseCounter--;
 
             OnResume();

@@ -1150,9 +1150,8 @@ namespace Nevron.Dom
 			: base( description )
 		{
 			m_CompositeUniqueId = composite.UniqueId;
-			// A clone is stored so that later edits to the live element do not change what Redo
-			// re-inserts.
-			m_ElementCopy = (INElement)element.Clone();
+			// The element itself is kept, so Redo puts back the object that callers hold.
+			m_ElementCopy = element;
 			m_nElementIndex = index;
 		}
 		#endregion
@@ -1191,7 +1190,7 @@ namespace Nevron.Dom
 				throw new InvalidOperationException( "Failed to resolve composite" );
 
 			// insert the element in the right place
-			composite.InsertChild(m_nElementIndex, (INElement)m_ElementCopy.Clone());
+			composite.InsertChild(m_nElementIndex, m_ElementCopy);
 		}
 		#endregion
 
@@ -1231,7 +1230,7 @@ namespace Nevron.Dom
 		/// </summary>
 		internal int m_nElementIndex;
 		/// <summary>
-		/// A copy of the element that has to be inserted
+		/// The element that has to be inserted
 		/// </summary>
 		internal INElement m_ElementCopy;
 		#endregion
@@ -1255,7 +1254,7 @@ namespace Nevron.Dom
 			: base(description)
 		{
 			m_CompositeUniqueId = composite.UniqueId;
-			m_ElementCopy = (INElement)element.Clone();
+			m_ElementCopy = element;
 			// The index is taken at construction, so this operation must be created before the
 			// element is actually removed.
 			m_nElementIndex = composite.IndexOfChild(element);
@@ -1278,7 +1277,7 @@ namespace Nevron.Dom
 				throw new InvalidOperationException("Failed to resolve composite");
 
 			// insert the element in the right place
-			composite.InsertChild(m_nElementIndex, (INElement)m_ElementCopy.Clone());
+			composite.InsertChild(m_nElementIndex, m_ElementCopy);
 		}
 
 		/// <summary>
@@ -1324,7 +1323,7 @@ namespace Nevron.Dom
 		}
 
 		/// <summary>
-		/// Gets a copy of the element that will be removed.
+		/// Gets the element that will be removed.
 		/// </summary>
 		public INElement ElementCopy
 		{
@@ -1345,7 +1344,7 @@ namespace Nevron.Dom
 		/// </summary>
 		internal int m_nElementIndex;
 		/// <summary>
-		/// A copy of the element that has to be removed
+		/// The element that has to be removed
 		/// </summary>
 		internal INElement m_ElementCopy;
 		#endregion

@@ -1,0 +1,11 @@
+namespace Nevron.Dom 
+{	
+	#region INServiceManager
+	/// <summary>
+	/// A registry of services.
+	/// </summary>
+	public interface INServiceManager
+	{
+	}
+	#endregion
+}
