@@ -1,6 +1,6 @@
 namespace Nevron.UI.WinForm.Controls;
 
-internal class BandCaptionButtonInfo : ButtonInfoBase
+internal class BandCaptionButtonInfo : NButtonBaseInfo
 {
 	internal BandCaptionButtonInfo(BandCaptionButton button)
 		: base(button)

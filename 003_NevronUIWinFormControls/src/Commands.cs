@@ -307,7 +307,7 @@ namespace Nevron.UI.WinForm.Controls
 				
 				// Invalidation runs before user handlers, so handlers already see the command
 				// marked for a full redraw.
-				m_Parent.InvalidateItems(true, NInvalidateItemsPolicy.Total);
+				m_Parent.InvalidateCommand(true, InvalidationType.Total);
 			}
 
 			CommandPropertyChangedEventHandler eventHandler = m_EventHandlers[s_EventPropertyChanged] as CommandPropertyChangedEventHandler;
@@ -1404,6 +1404,135 @@ namespace Nevron.UI.WinForm.Controls
 		static private readonly object s_EventPropertyChanging = new object();
 		static private readonly object s_EventPropertyChanged = new object();
 		#endregion
+
+		#region Second names and flags of other parts
+		internal NCommand m_Owner
+		{
+			get { return m_Parent; }
+			set { m_Parent = value; }
+		}
+		internal ImageList m_ImageList
+		{
+			get { return m_CommandImageList; }
+			set { m_CommandImageList = value; }
+		}
+		internal ImageList l1Illl1II
+		{
+			get { return m_CommandImageList; }
+			set { m_CommandImageList = value; }
+		}
+		internal ImageList m_ctxImageList
+		{
+			get { return m_CommandImageList; }
+			set { m_CommandImageList = value; }
+		}
+		internal DropDownBehaviour m_DropDownBehaviour
+		{
+			get { return m_CommandDropDownBehaviour; }
+			set { m_CommandDropDownBehaviour = value; }
+		}
+		internal DropDownBehaviour l11I1I1ll
+		{
+			get { return m_CommandDropDownBehaviour; }
+			set { m_CommandDropDownBehaviour = value; }
+		}
+		internal System.Drawing.Image m_Image { get { return m_CommandImage; } }
+		internal int m_ImageIndex { get { return m_iImageIndex; } }
+		internal int m_nImageIndex
+		{
+			get { return m_iImageIndex; }
+			set { m_iImageIndex = value; }
+		}
+		internal int m_HoverImageIndex { get { return m_iSelectedImageIndex; } }
+		internal int m_PushedImageIndex { get { return m_iPressedImageIndex; } }
+		internal string m_sTooltip { get { return m_sTooltipText; } }
+		internal string lIIll11I
+		{
+			get { return m_sTooltipText; }
+			set { m_sTooltipText = value; }
+		}
+		internal Type m_MenuType { get { return m_CommandMenuType; } }
+		internal NMenuOptions m_NMenuProperties { get { return m_MenuOptions; } }
+		internal NMenuOptions l1I1IlIl1 { get { return m_MenuOptions; } }
+		internal int m_idCmd
+		{
+			get { return m_iID; }
+			set { m_iID = value; }
+		}
+		internal int m_ID { get { return m_iID; } }
+		internal int lII11l1ll
+		{
+			get { return m_iID; }
+			set { m_iID = value; }
+		}
+		internal NCommandEventPermissions m_ControllableEvents { get { return m_CommandEventPermissions; } }
+		internal NCommandEventPermissions l1ll1IlIII { get { return m_CommandEventPermissions; } }
+		internal bool l1l1llI1l
+		{
+			get { return m_bBeginGroup; }
+			set { m_bBeginGroup = value; }
+		}
+		internal bool m_Separator { get { return m_bBeginGroup; } }
+		internal ShowArrowStyle l11IlIIl
+		{
+			get { return m_ShowArrowStyle; }
+			set { m_ShowArrowStyle = value; }
+		}
+		internal ShowArrowStyle m_btnDropDown
+		{
+			get { return m_ShowArrowStyle; }
+			set { m_ShowArrowStyle = value; }
+		}
+		internal object l1II1lIIl
+		{
+			get { return m_ParamCommand; }
+			set { m_ParamCommand = value; }
+		}
+		internal object m_Source { get { return m_ParamCommand; } }
+		internal object m_From
+		{
+			get { return m_ParamCommand; }
+			set { m_ParamCommand = value; }
+		}
+		internal bool m_bHasParamCommand { get { return m_ParamCommand != null; } }
+		/// <summary>
+		/// The open menu of the command, which measures itself again when the menu options
+		/// change; null while the menu is closed.
+		/// </summary>
+		internal NMenuWindow m_SharedState { get { return m_Parent == null ? null : m_Parent.m_Menu; } }
+		internal bool m_bEnabled { get { return m_Parent == null || m_Parent.m_bEnabled; } }
+		internal bool m_bHasImages { get { return m_bCommandImageListShouldBeSerialized; } }
+		internal bool m_bIndividualImage { get { return m_bCommandImageListShouldBeSerialized; } }
+		internal bool l1llI1II { get { return m_bCommandImageListShouldBeSerialized; } }
+		internal bool m_Disabled { get { return m_bFadeImage; } }
+		internal bool m_Shadow { get { return m_bImageShadow; } }
+		internal bool lII1lI1II
+		{
+			get { return m_bDesignable; }
+			set { m_bDesignable = value; }
+		}
+		internal bool lIl1II11I
+		{
+			get { return m_bCloseMenuOnClick; }
+			set { m_bCloseMenuOnClick = value; }
+		}
+		/// <summary>The command a pendant or list copy stands for.</summary>
+		[NonSerialized] internal object m_ParamCommand;
+		/// <summary>Whether a menu command draws its caption band outside its bounds.</summary>
+		internal bool m_bShowMenuCaption;
+		/// <summary>Whether the hosted control may take the focus.</summary>
+		internal bool m_bFocusable = true;
+		/// <summary>Whether the command is highlighted under the mouse.</summary>
+		internal bool m_bHighlighting = true;
+		/// <summary>Whether the hosted list executes on a single click.</summary>
+		internal bool m_bImmediateAction;
+		/// <summary>Whether the hosted control stops mouse input reaching the menu.</summary>
+		internal bool m_bCancelsMouseInput = true;
+		/// <summary>Whether a click checks the command.</summary>
+		internal bool m_bAutoCheckOnClick = true;
+		/// <summary>Whether the command is an entry that shows a check box.</summary>
+		internal bool l111IIIll;
+		#endregion
 				
 	}
 	#endregion
@@ -1531,6 +1660,50 @@ namespace Nevron.UI.WinForm.Controls
 		internal int m_VerticalTextOffset = 1;
 		internal int m_HorizontalTextOffset = 0;
 		[NonSerialized] internal NCommand m_Parent;
+		#endregion
+
+		#region Second names and flags of other parts
+		internal bool m_bVisible
+		{
+			get { return m_Visible; }
+			set { m_Visible = value; }
+		}
+		internal Size m_TextSize { get { return m_szText; } }
+		internal CommandStyle m_TextStyle { get { return m_Style; } }
+		internal CommandStyle m_CommandStyle
+		{
+			get { return m_Style; }
+			set { m_Style = value; }
+		}
+		internal CommandStyle lIII1lII1
+		{
+			get { return m_Style; }
+			set { m_Style = value; }
+		}
+		/// <summary>Whether the command is laid out on its parent now.</summary>
+		internal bool m_bDisplayed;
+		/// <summary>Whether a pendant copy shows when its source is visible.</summary>
+		internal bool m_bVisPendForVis;
+		/// <summary>Width of the image part, set by measuring.</summary>
+		internal int m_ImageWidth;
+		/// <summary>Width of the text part, set by measuring.</summary>
+		internal int m_TextWidth;
+		/// <summary>Whether the hosted control shows the command's caption.</summary>
+		internal bool m_bControlHasCaption;
+		/// <summary>Whether the mouse pressed the command.</summary>
+		internal bool m_bPushedByMouse;
+		/// <summary>Whether the layout engine leaves the command out.</summary>
+		internal bool m_NoLayout;
+		/// <summary>Whether the command is a copy in a pendant menu.</summary>
+		internal bool m_bIsPendant;
+		/// <summary>Whether the command is shown on its bar.</summary>
+		internal bool l1lI1I11 = true;
+		/// <summary>Whether the command overflowed into the pendant.</summary>
+		internal bool l1l1l1IIl;
+		/// <summary>Whether the command takes width on its bar.</summary>
+		internal bool lIll1l = true;
+		/// <summary>Index of the copy in the Hidden submenu of the pendant.</summary>
+		internal int l11Il1Il1;
 		#endregion
 	}
 	#endregion

@@ -160,7 +160,7 @@ public class NBand : UserControl, INImageListProvider
 
 	/// <summary>
 	/// With no expanded band, this expands at once and raises no expand events. Otherwise the
-	/// animation runs on a new thread.
+	/// animation runs on the UI thread, which owns the controls it moves.
 	/// </summary>
 	internal void ExpandWithAnimation()
 	{
@@ -173,9 +173,7 @@ public class NBand : UserControl, INImageListProvider
 		else
 		{
 			Thread.Sleep(0);
-			ThreadStart start = RunExpandAnimation;
-			Thread thread = new Thread(start);
-			thread.Start();
+			RunExpandAnimation();
 		}
 	}
 

@@ -230,6 +230,15 @@ namespace Nevron.UI.WinForm.Controls
 			}
 		}
 		#endregion
+
+		#region Second names and drop-down limits
+		internal NComboBox m_Combo { get { return m_cmbComboBox; } }
+		internal NComboBox m_ComboBox { get { return m_cmbComboBox; } }
+		/// <summary>Smallest width of the drop-down list of the generated combo boxes; 0 for none.</summary>
+		internal int m_iMinDropDownWidth;
+		/// <summary>Largest height of the drop-down list of the generated combo boxes; 0 for none.</summary>
+		internal int m_iMaxDropDownHeight;
+		#endregion
 	}
 	#endregion
 }

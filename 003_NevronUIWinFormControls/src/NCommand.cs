@@ -42,9 +42,9 @@ namespace Nevron.UI.WinForm.Controls
 		[NonSerialized]
 		internal NCommandCollection m_Commands;
 		[NonSerialized]
-		internal NCommandStateInfo m_State;
+		internal NCommandState m_State;
 		internal NCommandProperties m_Properties;
-		internal CommandType m_CommandType;
+		internal CommandMeaning m_CommandType;
 		[NonSerialized]
 		internal bool m_bDisposing;
 		[NonSerialized]
@@ -117,8 +117,8 @@ namespace Nevron.UI.WinForm.Controls
 		protected internal virtual void InitDefault()
 		{
 			m_Properties = new NCommandProperties(this);
-			m_State = new NCommandStateInfo(this);
-			m_CommandType = CommandType.Normal;
+			m_State = new NCommandState(this);
+			m_CommandType = CommandMeaning.Normal;
 			m_Commands = new NCommandCollection(this);
 			m_ParentCollection = null;
 			m_bOwnState = true;
@@ -1181,8 +1181,8 @@ namespace Nevron.UI.WinForm.Controls
 			get
 			{
 				// Only normal and control-host commands report true.
-				return this.m_CommandType == CommandType.Normal ||
-					   this.m_CommandType == CommandType.ControlHost;
+				return this.m_CommandType == CommandMeaning.Normal ||
+					   this.m_CommandType == CommandMeaning.ControlHost;
 			}
 		}
 		/// <summary>
@@ -1487,12 +1487,78 @@ namespace Nevron.UI.WinForm.Controls
 		/// Used internally.
 		/// </summary>
 		[Browsable(false)]
-		public NCommandStateInfo VisualState
+		public NCommandState VisualState
 		{
 			get
 			{
 				return m_State;
 			}
+		}
+		#endregion
+		#region Second names and flags of other parts
+		/// <summary>
+		/// Gets the control the command hosts; an ordinary command hosts none.
+		/// </summary>
+		[Browsable(false)]
+		public virtual Control Control
+		{
+			get { return null; }
+		}
+		internal NCommandProperties l1l1Il1l11 { get { return m_Properties; } }
+		internal NCommandProperties m_InnerCommand { get { return m_Properties; } }
+		internal NCommandProperties m_Info { get { return m_Properties; } }
+		internal NCommandProperties m_Props { get { return m_Properties; } }
+		internal NCommandCollection l11I1Ill1 { get { return m_Commands; } }
+		internal NCommandCollection m_arrCommands { get { return m_Commands; } }
+		internal CommandMeaning m_Meaning { get { return m_CommandType; } }
+		internal CommandMeaning l1l1lIlll1
+		{
+			get { return m_CommandType; }
+			set { m_CommandType = value; }
+		}
+		internal bool m_bUserDraw { get { return m_bOwnPaint; } }
+		internal bool m_bUserMeasureHandler { get { return m_bOwnMetrics; } }
+		internal bool m_Enabled { get { return m_bEnabled; } }
+		internal bool m_bEffectiveEnabled { get { return m_bEnabled; } }
+		internal bool m_Checked { get { return m_bChecked; } }
+		internal bool IsEnabledInternal
+		{
+			get { return m_bEnabled; }
+			set { m_bEnabled = value; }
+		}
+		internal bool IsCheckedInternal
+		{
+			get { return m_bChecked; }
+			set { m_bChecked = value; }
+		}
+		internal bool l1l1lI1lII
+		{
+			get { return m_bEnabled; }
+			set { m_bEnabled = value; }
+		}
+		internal bool m_Designing { get { return DesignMode; } }
+		internal bool PointInDropDownSpan(Point pt, bool bArrow)
+		{
+			return DroppedDown(pt, bArrow);
+		}
+		internal bool HasDropArrow()
+		{
+			return ShowArrow();
+		}
+		internal bool HasDropDownStyle()
+		{
+			return ShowArrow();
+		}
+		/// <summary>Set while the mouse went down on the command; cleared when focus leaves it.</summary>
+		internal bool l1l1I11I11;
+		/// <summary>Whether the command is measured again each time its menu pops up.</summary>
+		internal bool m_bMeasureOnPopup;
+		/// <summary>The check mark of an Add or Remove entry of a toolbar's options menu.</summary>
+		internal bool l1I1lll;
+		internal bool l1lIlIlI1
+		{
+			get { return m_bOwnState; }
+			set { m_bOwnState = value; }
 		}
 		#endregion
 	}

@@ -1196,7 +1196,7 @@ namespace Nevron.UI.WinForm.Controls
                         m_bMnemonicRouted = false;
                         // Entering the loop with the first default command selected gives keyboard
                         // focus to the menu bar. If that list is empty, the loop is never entered.
-                        ArrayList popup = mainMenu.Commands.GetCommands(l111Ill11.Default, false);
+                        ArrayList popup = mainMenu.Commands.GetCommands(CommandMeaning.Default, false);
                         if (popup.Count == 0)
                             return true;
 
@@ -1444,6 +1444,30 @@ namespace Nevron.UI.WinForm.Controls
 		private const int WM_SYSKEYUP	= 0x0105;
 		private const int WM_SYSCHAR	= 0x0106;
 
+		#endregion
+
+		#region Second names and switches of the command model
+		internal Control m_FormOwner { get { return m_ParentControl; } }
+		internal Control lI1lIIIII { get { return m_ParentControl; } }
+		internal NCommandManager ResultsManager { get { return m_CommandManager; } }
+		internal NDockingToolbarCollection l1ll1l11II { get { return m_Toolbars; } }
+		internal bool l1lll1ll11 { get { return m_bAllowCustomize; } }
+		/// <summary>
+		/// Removes a disposed toolbar from the manager's toolbars.
+		/// </summary>
+		internal void lI11Ill1l(NDockingToolbar toolbar)
+		{
+			if (m_Toolbars != null && !m_Toolbars.m_bDisposed && m_Toolbars.Contains(toolbar))
+				m_Toolbars.Remove(toolbar);
+		}
+		/// <summary>When set, menus are shown without animation.</summary>
+		internal static bool m_bFakeAnimation;
+		/// <summary>When set, bars offer the pendant "Toolbar Options" command and reopen a dropped-down command after a relayout.</summary>
+		internal static bool m_bPendantsSupport = true;
+		/// <summary>When set, a toolbar reopens its dropped-down command after it moved.</summary>
+		internal static bool lIIII11Il = true;
+		/// <summary>Whether the toolbars may float.</summary>
+		internal bool lIIlIllll = true;
 		#endregion
 	}
     #endregion

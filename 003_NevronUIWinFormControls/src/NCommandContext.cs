@@ -716,5 +716,16 @@ namespace Nevron.UI.WinForm.Controls
 			return NUISystem.ShouldSerializeObject(m_Properties);
 		}
 		#endregion
+
+		#region Second names
+		internal NCommandProperties l1l1Il1l11 { get { return m_Properties; } }
+		internal NCommandProperties m_Info { get { return m_Properties; } }
+		internal ArrayList m_Commands { get { return m_arrCommands; } }
+		internal int m_RangeID { get { return m_nRangeID; } }
+		internal bool m_bVisibleInEditor { get { return m_bEditorBrowsable; } }
+		internal ContextType m_Type { get { return m_ContextType; } }
+		internal string m_sTooltip { get { return m_sTooltipText; } }
+		internal bool m_bDesignMode { get { return IsDesignMode; } }
+		#endregion
 	}
 }

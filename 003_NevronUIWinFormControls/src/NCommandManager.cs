@@ -166,6 +166,20 @@ namespace Nevron.UI.WinForm.Controls
 		internal bool m_bFireQueryUIState;
 		internal bool m_bAllowBubbledEvents;
 		#endregion
+
+		#region Second names
+		internal bool m_bSelect { get { return m_bFireSelect; } }
+		internal bool m_bPopup { get { return m_bFirePopup; } }
+		internal bool m_bDeselect { get { return m_bFireDeselect; } }
+		internal bool m_bClick { get { return m_bFireClick; } }
+		internal bool m_bQueryUIState { get { return m_bFireQueryUIState; } }
+		internal bool m_bIndirect { get { return m_bAllowBubbledEvents; } }
+		internal bool l1lllIl11I
+		{
+			get { return m_bFireClick; }
+			set { m_bFireClick = value; }
+		}
+		#endregion
 	};
 	/// <summary>
 	/// This class is reponsible for administrating the command ranges 
@@ -402,6 +416,18 @@ namespace Nevron.UI.WinForm.Controls
 			// are hidden from GetEditorBrowsableContexts.
 			return false;
 		}
+		/// <summary>
+		/// Returns every command of the managed toolbars to the Default state before a palette is
+		/// applied, so no command stays drawn hovered or pressed in the old colours.
+		/// </summary>
+		internal void l1llI1IIIl()
+		{
+			foreach (NCommand command in GetAllCommands(false))
+			{
+				command.m_State.m_State = CommandState.Default;
+				command.m_State.m_bPushedByMouse = false;
+			}
+		}
 		internal void UpdatePopuPalettes()
 		{
 			ArrayList combos = GetContexts(ContextType.ComboBox);
@@ -468,6 +494,10 @@ namespace Nevron.UI.WinForm.Controls
 		[NonSerialized]
 		internal bool						m_bDisposed;
 
+		#endregion
+
+		#region Second names
+		internal NCommandBarsManager m_Manager { get { return m_CommandBarsManager; } }
 		#endregion
 
 		#region IDisposable Members

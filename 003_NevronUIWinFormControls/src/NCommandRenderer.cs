@@ -435,7 +435,7 @@ namespace Nevron.UI.WinForm.Controls
 		}			
 		protected internal virtual void DrawCaption(Graphics g)
 		{
-			NCommand closeCommand = m_Parent.m_CommandIndex[CommandType.Caption];
+			NCommand closeCommand = m_Parent.m_CommandIndex[CommandMeaning.Caption];
 			int borderMargin = m_Parent.m_CaptionMargin;
 			// When a caption command is present, the margin is doubled so the title text leaves
 			// room for it. For a width of 200 and a margin of 16, the text gets 200 - 32 - 1 = 167

@@ -25,6 +25,8 @@ namespace Nevron.UI.WinForm.Controls
 			this.m_DownArrowButton.m_Direction = Direction.Left;
 			this.m_UpArrowButton.m_Direction = Direction.Right;
 			this.m_ThumbButton.m_Direction = Direction.Left;
+			// The buttons are laid out once their directions are known.
+			this.RefreshControl();
 		}
 
 		#endregion

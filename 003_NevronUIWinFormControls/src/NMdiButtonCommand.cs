@@ -26,7 +26,7 @@ namespace Nevron.UI.WinForm.Controls
 			m_ButtonType = command;
 			l1ll1IlI = true;
 			l11II1ll = true;
-			l1l1lIlll1 = l111Ill11.Mdi;
+			l1l1lIlll1 = CommandMeaning.Mdi;
 		
 			l1l1Il1l11.lII1lI1II = false;
 			l1l1Il1l11.lIIll11I = ((Enum)command).ToString();

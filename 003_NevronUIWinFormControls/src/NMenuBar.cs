@@ -515,7 +515,7 @@ namespace Nevron.UI.WinForm.Controls
 			for(int i=0;i<cnt;i++)
 			{
 				comm = (NCommand)this.l11I1Ill1[i];
-				if(comm.l1l1lIlll1 == l111Ill11.Mdi)
+				if(comm.l1l1lIlll1 == CommandMeaning.Mdi)
 				{
 					comm.SetLocation(comm.m_State.m_Bounds.Location);
 				}
@@ -583,7 +583,7 @@ namespace Nevron.UI.WinForm.Controls
 			for(int i=cnt-1;i>=0;i--)
 			{
 				NCommand comm = (NCommand)this.l11I1Ill1[i];
-				if(comm.l1l1lIlll1 == l111Ill11.Mdi)
+				if(comm.l1l1lIlll1 == CommandMeaning.Mdi)
 				{
 					this.l11I1Ill1.Remove(comm);
 				}

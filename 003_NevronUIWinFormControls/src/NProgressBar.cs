@@ -698,15 +698,14 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>
 		/// <param name="info">SerializationInfo</param>
 		/// <param name="context">StreamingContext</param>
-		protected NProgressBarProperties(SerializationInfo info, StreamingContext context)
+		protected NProgressBarProperties(SerializationInfo info, StreamingContext context) : this()
 		{
 			// Serialization skips the event list as [NonSerialized], so it has to be recreated
 			// here.
 			m_PropertyChanged = new EventHandlerList();
 
 			// Every read happens inside one try block. If a name is missing, the read stops there
-			// and the fields not yet read keep their zero, null or false values; for example
-			// Maximum can stay 0 and Text can stay null.
+			// and the fields not yet read keep the defaults of the parameterless constructor.
 			try
 			{
 				m_bSegments = info.GetBoolean("segments");

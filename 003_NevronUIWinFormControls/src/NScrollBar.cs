@@ -5,6 +5,8 @@ using System.Drawing;
 using System.Windows.Forms;
 using System.ComponentModel;
 using Nevron.Utility;
+// States is the one hit enum of the scroll bars, HitButton.
+using States = Nevron.UI.WinForm.Controls.HitButton;
 
 #endregion
 
@@ -242,13 +244,34 @@ namespace Nevron.UI.WinForm.Controls
 			Refresh();
 		}
 		/// <summary>
-		/// Virtual method for updating NScrollBarButtons - inheritors should update the buttons to apply a change
+		/// Virtual method for updating NScrollBarButtons - lays the arrow buttons out at both ends, ButtonSize large
 		/// </summary>
-		virtual protected internal void UpdateButtons(){}
+		virtual protected internal void UpdateButtons()
+		{
+			// The constructor sets Size before it creates the buttons.
+			if(m_Thumb == null) return;
+			Size size = ButtonSize;
+			bool horizontal = m_FirstButton.m_Direction == Direction.Left;
+			m_FirstButton.m_Bounds = new Rectangle(Point.Empty, size);
+			m_SecondButton.m_Bounds = horizontal ? new Rectangle(Width - size.Width, 0, size.Width, size.Height) : new Rectangle(0, Height - size.Height, size.Width, size.Height);
+			int arrow = Math.Max(2, Math.Min(size.Width, size.Height) / 4);
+			Size arrowSize = horizontal ? new Size(arrow, arrow * 2) : new Size(arrow * 2, arrow);
+			foreach(NScrollBarButton button in new NScrollBarButton[] { m_FirstButton, m_SecondButton })
+			{
+				Rectangle r = button.m_Bounds;
+				button.m_ArrowRect = new Rectangle(r.X + (r.Width - arrowSize.Width) / 2, r.Y + (r.Height - arrowSize.Height) / 2, arrowSize.Width, arrowSize.Height);
+			}
+		}
 		/// <summary>
-		/// Virtual method for updating the Thumb NScrollBarButton - inheritors should update the Thumb to apply a change
+		/// Virtual method for updating the Thumb NScrollBarButton - places it by GetThumbPixelPosition and GetThumbPixelSize
 		/// </summary>
-		virtual protected internal void UpdateThumb(){}
+		virtual protected internal void UpdateThumb()
+		{
+			if(m_Thumb == null) return;
+			int pos = GetThumbPixelPosition();
+			int size = GetThumbPixelSize();
+			m_Thumb.m_Bounds = m_FirstButton.m_Direction == Direction.Left ? new Rectangle(pos, 0, size, Height) : new Rectangle(0, pos, Width, size);
+		}
 		/// <summary>
 		/// Virtual method for getting the size of the Thumb
 		/// </summary>
@@ -421,6 +444,36 @@ namespace Nevron.UI.WinForm.Controls
 		}
 		#endregion
 
+		#region OnMouseDown
+		/// <summary>
+		/// Called when a mouse button is pressed. An arrow or the track changes Value at once and then
+		/// repeats on the Timer; the thumb is captured for dragging
+		/// </summary>
+		/// <param name="e"></param>
+		protected override void OnMouseDown(MouseEventArgs e)
+		{
+			base.OnMouseDown (e);
+			if(e.Button != MouseButtons.Left) return;
+			m_bLeftButtonDown = true;
+			m_State = HitTest(new Point(e.X,e.Y));
+			NScrollBarButton button = m_State == States.FirstButtonPressed ? m_FirstButton : m_State == States.SecondButtonPressed ? m_SecondButton : m_State == States.ThumbPressed ? m_Thumb : null;
+			if(button != null)
+			{
+				button.m_bCaptured = true;
+				button.State = InteractiveState.Pressed;
+			}
+			if(m_State == States.ThumbPressed)
+			{
+				m_ptMouseOffset = new Point(e.X - m_Thumb.m_Bounds.X, e.Y - m_Thumb.m_Bounds.Y);
+				m_ptLast = new Point(e.X,e.Y);
+				return;
+			}
+			OnTimer(this, EventArgs.Empty);
+			m_Timer.Interval = m_nInterval;
+			m_Timer.Start();
+		}
+		#endregion
+
 		#region OnMouseUp
 		/// <summary>
 		/// Called when a mouse button is up. Resets the mouse state and the Timer
@@ -451,6 +504,7 @@ namespace Nevron.UI.WinForm.Controls
 		protected override void OnMouseMove(MouseEventArgs e)
 		{
 			base.OnMouseMove (e);
+			m_IsMouseOver = true;
 			Point pt = new Point(e.X,e.Y);
 			// The result is ignored; subclasses are expected to update state inside HitTest
 			// itself.
@@ -483,6 +537,7 @@ namespace Nevron.UI.WinForm.Controls
 		protected override void OnMouseLeave(EventArgs e)
 		{
 			base.OnMouseLeave (e);
+			m_IsMouseOver = false;
 			m_Timer.Stop();
 			Reset();
 		}
@@ -860,6 +915,26 @@ namespace Nevron.UI.WinForm.Controls
 		/// The key of the ValueChanged event that occurs when the Value property has changed
 		/// </summary>
 		private static object ValueChangedEvent;
+		/// <summary>
+		/// Determines whether the mouse is over the control
+		/// </summary>
+		internal bool							m_IsMouseOver;
+		/// <summary>
+		/// The thumb length before it is fitted to the track; set by GetThumbPixelSize
+		/// </summary>
+		internal int							m_DefaultThumbPixelSize;
+		// The names NHScrollBar, NVScrollBar and the renderer use for the fields above.
+		internal NScrollBarButton m_DownArrowButton { get { return m_FirstButton; } }
+		internal NScrollBarButton m_UpArrowButton { get { return m_SecondButton; } }
+		internal NScrollBarButton m_ThumbButton { get { return m_Thumb; } }
+		internal int m_Maximum { get { return m_nMax; } }
+		internal int m_Minimum { get { return m_nMin; } }
+		internal int m_VisualCaptureStart { get { return m_nValue; } }
+		internal int m_VisualCaptureSize { get { return m_nLargeChange; } }
+		internal States m_HitButton { get { return m_State; } }
+		internal bool m_IsPressed { get { return m_bLeftButtonDown; } }
+		internal Point m_ThumbCaptureOffset { get { return m_ptMouseOffset; } }
+		internal Point m_PrevThumbMovePosition { get { return m_ptLast; } set { m_ptLast = value; } }
 		#endregion
 	}
 	#endregion

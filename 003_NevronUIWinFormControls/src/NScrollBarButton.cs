@@ -82,6 +82,13 @@ namespace Nevron.UI.WinForm.Controls
 				this.State = InteractiveState.Default;
 			}
 		}
+		/// <summary>
+		/// Returns the button to its hover or default look, or keeps it pressed while captured
+		/// </summary>
+		internal void ResetState()
+		{
+			UpdateState();
+		}
 		#endregion
 
 		#region Public Properties
@@ -166,6 +173,9 @@ namespace Nevron.UI.WinForm.Controls
 		internal bool					m_IsThumb;
 		internal bool					m_IsPressed;
 		internal NScrollBar				m_Parent;
+		// The names NScrollBar uses for m_IsThumb and m_IsPressed.
+		internal bool m_bIsThumb { get { return m_IsThumb; } set { m_IsThumb = value; } }
+		internal bool m_bCaptured { get { return m_IsPressed; } set { m_IsPressed = value; } }
 		internal Direction				m_Direction;
 		#endregion
 

@@ -317,6 +317,9 @@ namespace Nevron.UI.WinForm.Controls
 
 			bool bGripperVisible= this.IsGripperVisible();
 			int nClientWidth	= rClient.Width;
+			int nLast			= nPanelCount - 1;
+			while (nLast >= 0 && (this.m_arrPanels[nLast] == null || !this.m_arrPanels[nLast].m_bVisible))
+				nLast--;
 			
 			// Lays out panels in collection order and then repositions each hosted control, which
 			// reads the client rectangle stored by SetBounds.
@@ -324,8 +327,7 @@ namespace Nevron.UI.WinForm.Controls
 			{
 				panel			= this.m_arrPanels[i] ;
 
-				// Null entries and hidden panels are skipped, but the last-panel check still
-				// compares against the raw index, so a hidden last panel means no panel gets the
+				// Null entries and hidden panels are skipped; the last visible panel gets the
 				// gripper allowance.
 				if ( (panel == null) || !panel.m_bVisible)
 				{
@@ -338,9 +340,9 @@ namespace Nevron.UI.WinForm.Controls
 				// upper bound and is cut down to the space left.
 				nAvailWidth		= nClientWidth - x ;
 				
-				if ( i == nPanelCount - 1)
+				if ( i == nLast)
 				{
-					// The last visible-or-not panel is clamped so it stops short of the right
+					// The last visible panel is clamped so it stops short of the right
 					// edge: 16 pixels are left for the gripper when it shows, otherwise 1 pixel.
 					// Example: client width 300, x at 200, gripper visible gives at most 84.
 					nAvailWidth = (bGripperVisible) ? nClientWidth - x - 16 : nClientWidth - x - 1;
@@ -718,6 +720,7 @@ namespace Nevron.UI.WinForm.Controls
 		internal bool					m_bLoaded			;
 		internal bool					m_Separators		;
 		internal GripperStyle			m_GripperStyle		;
+		internal bool					m_bUseParentFormBorderDecoration;
 		protected internal Color		m_BackColor			;
 
 		#endregion
@@ -1243,6 +1246,7 @@ namespace Nevron.UI.WinForm.Controls
 		internal BorderStyle3D	m_BorderStyle;
 		
 		internal NPadding		m_Padding;
+		internal int			m_nContentIndent;
 
 		[NonSerialized()]
 		internal NStatusBar		m_Parent;

@@ -60,7 +60,7 @@ namespace Nevron.UI.WinForm.Controls
 			NStatusBar sb = m_Parent as NStatusBar;
 			if (sb == null) return;
 
-			Rectangle r = panel.FullBounds;
+			Rectangle r = panel.m_Bounds;
 
 			// Color.Empty means no panel colour, and the bar background already drawn shows
 			// through.
@@ -122,7 +122,7 @@ namespace Nevron.UI.WinForm.Controls
 
 				// Built_In resolves to a concrete style from the palette: Diagonal for Blend,
 				// otherwise the classic rectangle grip.
-				GripperStyle gripStyle = sb.m_GripStyle == GripperStyle.Built_In ? (m_Palette.NStyle == NStyle.Blend ? GripperStyle.Diagonal : GripperStyle.WinClassicRectangular) : sb.m_GripStyle;
+				GripperStyle gripStyle = sb.m_GripperStyle == GripperStyle.Built_In ? (m_Palette.NStyle == NStyle.Blend ? GripperStyle.Diagonal : GripperStyle.WinClassicRectangular) : sb.m_GripperStyle;
 
 				// The 12 by 12 grip sits in the bottom right corner, one pixel in from the right
 				// edge of the 13 pixel strip.
@@ -133,7 +133,7 @@ namespace Nevron.UI.WinForm.Controls
 		}
 		protected internal virtual void DrawPanelBorder(Graphics g, NStatusBarPanel panel)
 		{
-			Rectangle r = panel.FullBounds;
+			Rectangle r = panel.m_Bounds;
 			// One pixel narrower so the right border edge stays inside the panel.
 			r.Width -= 1;
 
@@ -175,8 +175,8 @@ namespace Nevron.UI.WinForm.Controls
 
 			// A panel colour is used only while the bar is enabled; a disabled bar always shows
 			// the grayed control text colour.
-			Color color = panel.m_TextColor != Color.Empty ? 
-					(m_Parent.Enabled ? panel.m_TextColor : 
+			Color color = panel.m_ForeColor != Color.Empty ? 
+					(m_Parent.Enabled ? panel.m_ForeColor : 
 					m_Palette.m_ColorTable.m_ControlText.GetGrayed(-60))
 					: (m_Parent.Enabled ? 
 					m_Palette.m_ColorTable.m_ControlText.Color : 
@@ -214,7 +214,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			if (img == null) return Rectangle.Empty;
 						
-			Rectangle r		= panel.FullBounds;
+			Rectangle r		= panel.m_Bounds;
 			Size contSize	= panel.m_TextSize;
 			int width		= contSize.Width + 16;
 			// Vertical centre of a 16 pixel image, moved one pixel down.
@@ -254,7 +254,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>
 		protected internal virtual Rectangle GetTextRect(NStatusBarPanel panel)
 		{
-			Rectangle r		= panel.FullBounds;
+			Rectangle r		= panel.m_Bounds;
 			// Two pixels of padding on each side before the layout.
 			r.Inflate(-2,0);
 			Rectangle rt	= r;

@@ -64,6 +64,24 @@ namespace Nevron.UI.WinForm.Controls
 		internal bool						m_bDisposed				= false;
 		[NonSerialized]
 		internal object						m_Param;
+		/// <summary>Whether this is the first tab of the strip (set on every layout).</summary>
+		[NonSerialized]
+		internal bool l1l1I111l;
+		/// <summary>Whether this is the last tab of the strip (set on every layout).</summary>
+		[NonSerialized]
+		internal bool lI1II11lI;
+		/// <summary>The measured bounds, before any shrinking.</summary>
+		[NonSerialized]
+		internal Rectangle l111IIIIl;
+		/// <summary>Whether the tab paints itself through OnPaint instead of the renderer.</summary>
+		[NonSerialized]
+		internal bool l1ll1IlI;
+		/// <summary>Whether the tab measures itself through OnMeasure instead of the layout.</summary>
+		[NonSerialized]
+		internal bool l11II1ll;
+		/// <summary>Whether the mouse can select and hover the tab.</summary>
+		[NonSerialized]
+		internal bool lIIl1lIl1 = true;
 
 		#endregion
 
@@ -344,6 +362,18 @@ namespace Nevron.UI.WinForm.Controls
 			// Closes the open outlines so the path can be filled and hit-tested.
 			m_Path.CloseAllFigures();
 		}
+		/// <summary>
+		/// Gets whether the mouse can select and hover the tab.
+		/// </summary>
+		internal bool Visible { get { return lIIl1lIl1; } }
+		/// <summary>
+		/// Gets whether the tab paints itself through OnPaint.
+		/// </summary>
+		internal bool IsAnimating { get { return l1ll1IlI; } }
+		/// <summary>
+		/// Gets the text shift of the tab: 1 for the pushed (selected) tab of the Buttons style.
+		/// </summary>
+		internal int lIIlIlII { get { return (m_bSelected && m_Info.Style == TabStyle.Buttons) ? 1 : 0; } }
 		#endregion
 
 		// ------------------------------------------------------------------------------------------

@@ -109,7 +109,7 @@ namespace Nevron.UI.WinForm.Controls
 				Control parent = Parent.Parent;
 				if (parent is NTabStrip)
 					return (parent as NTabStrip).Renderer;
-				if (parent is NTabStripEditor)
+				if (parent is NTabBar)
 					return (parent.Parent as NTabControl).m_Renderer;
 
 				return null;

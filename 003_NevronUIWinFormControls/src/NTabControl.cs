@@ -442,12 +442,12 @@ namespace Nevron.UI.WinForm.Controls
 			
 			NUISystem.CopyControlValues(control, this);
 			
-			m_TabBar.m_TabStrip.TabAlignment = control.TextOrientation;
+			m_TabBar.m_TabStrip.TextOrientation = control.TextOrientation;
 			m_TabBar.m_bHasArrows = control.HasArrows;
 			m_TabBar.m_bHasClose = control.HasClose;
 			m_TabBar.m_TabStrip.TabCurveWidth = control.TabCurveWidth;
 			m_TabBar.m_TabStrip.ShowToolTips = control.ShowToolTips;
-			m_TabBar.m_TabStrip.m_bAllowTabReorder = control.AllowTabReorder;
+			m_TabBar.m_TabStrip.m_bTabReorder = control.AllowTabReorder;
 			m_TabBar.m_TabStrip.m_bHotTrack = control.HotTrack;
 			m_TabBar.m_TabStrip.m_bShowFocusRect = control.ShowFocusRect;
 
@@ -503,7 +503,7 @@ namespace Nevron.UI.WinForm.Controls
 				NControlHelper.BeginUpdate(this);
 
 			//hide the rest of the pages
-			NTabPage selPage = tab.m_Parent as NTabPage;
+			NTabPage selPage = tab.m_Param as NTabPage;
 			if(selPage != null)
 			{
 				// Every other page is hidden before the selected one is shown, so only one page is
@@ -717,7 +717,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <param name="page">the page to remove</param>
 		internal void RemovePage(NTabPage page)
 		{
-			m_TabPages.RemovePage(page);
+			m_TabPages.RemoveInner(page);
 
 			//get the tab of that page
 			NTab tab = page.m_Tab;
@@ -744,14 +744,14 @@ namespace Nevron.UI.WinForm.Controls
 		internal void AddPage(NTabPage page)
 		{
 			//add to the list
-			m_TabPages.AddPage(page);
+			m_TabPages.MoveToEnd(page);
 
 			NTab tab = new NTab(page);
 			
 			// The page is linked to its tab before InitHeaderTemplate, which works on the page's
 			// tab.
 			page.m_Tab = tab;
-			page.InitHeaderTemplate();
+			page.UpdateTab();
 			m_TabBar.m_TabStrip.m_Tabs.Add(tab);
 
 			//init
@@ -933,14 +933,14 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			get
 			{
-				return m_TabBar.m_TabStrip.TabAlignment;
+				return m_TabBar.m_TabStrip.TextOrientation;
 			}
 			set
 			{
-				if(m_TabBar.m_TabStrip.TabAlignment == value)
+				if(m_TabBar.m_TabStrip.TextOrientation == value)
 					return;
 
-				m_TabBar.m_TabStrip.TabAlignment = value;
+				m_TabBar.m_TabStrip.TextOrientation = value;
 				Init();
 			}
 		}
@@ -1092,12 +1092,12 @@ namespace Nevron.UI.WinForm.Controls
 				if(tab == null)
 					return null;
 
-				return tab.m_Parent as NTabPage;
+				return tab.m_Param as NTabPage;
 			}
 			set
 			{
 				// A page that has no tab in this control leaves the selection unchanged.
-				NTab tab = m_TabPages.GetTabByTabPage(value);
+				NTab tab = m_TabPages.FindTab(value);
 				if(tab != null)
 					m_TabBar.m_TabStrip.SetSelected(tab);
 			}
@@ -1135,11 +1135,11 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			get
 			{
-				return m_TabBar.m_TabStrip.m_bAllowTabReorder;
+				return m_TabBar.m_TabStrip.m_bTabReorder;
 			}
 			set
 			{
-				m_TabBar.m_TabStrip.m_bAllowTabReorder = value;
+				m_TabBar.m_TabStrip.m_bTabReorder = value;
 			}
 		}
 		
@@ -1238,7 +1238,7 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			get
 			{
-				return m_TabBar.m_TabStrip.m_bActiveSelect;
+				return m_TabBar.m_TabStrip.m_bSelectable;
 			}
 			set
 			{

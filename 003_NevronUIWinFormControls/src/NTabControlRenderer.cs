@@ -34,7 +34,7 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			get
 			{
-				return (m_Parent as NTabControl).GetParentBorderRect();
+				return (m_Parent as NTabControl).GetClientRectangle();
 			}
 		}
 
@@ -50,7 +50,7 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			NTabControl tabControl = m_Parent as NTabControl;
 
-			Rectangle borderRect =  tabControl.GetParentBorderRect();
+			Rectangle borderRect =  tabControl.GetClientRectangle();
 
 			// Clipping to the client rectangle keeps the border from drawing outside the control,
 			// whatever size GetParentBorderRect returns.

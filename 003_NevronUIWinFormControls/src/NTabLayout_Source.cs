@@ -90,7 +90,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>
 		protected override void UpdateFirstTabOffset()
 		{
-			switch (this.l1lIIl1I1)
+			switch (this.m_TabStyle)
 			{
 				case TabStyle.Standard:
 					this.m_iFirstTabOffset = 2;
@@ -348,7 +348,7 @@ namespace Nevron.UI.WinForm.Controls
 			// They are calculated from the border width.
 			// The first coordinate we calculate in coordinate space.
 			// The second coordinate we calculate in distance space.
-			int borderWidth = this.m_Info.Parent.lI1II1ll1;
+			int borderWidth = this.m_Info.Parent.m_iFirstTabStart;
 			// Both running coordinates start at the same value; only one is advanced, depending on
 			// alignment.
 			int iFirstCoord = borderWidth + this.m_Info.FirstTabOffset;
@@ -401,7 +401,7 @@ namespace Nevron.UI.WinForm.Controls
 		internal void LayoutButtons()
 		{
 			// Used to get the border with from the parent
-			int borderWidth = this.m_Info.Parent.lI1II1ll1;
+			int borderWidth = this.m_Info.Parent.m_iFirstTabStart;
 			int iFirstCoord = borderWidth + this.m_Info.FirstTabOffset;
 			int iSecondCoord = borderWidth + this.m_Info.FirstTabOffset;
 
@@ -444,7 +444,7 @@ namespace Nevron.UI.WinForm.Controls
 		internal void LayoutMultiDocument()
 		{
 			// Used to get the border with from the parent
-			int borderWidth = this.m_Info.Parent.lI1II1ll1;
+			int borderWidth = this.m_Info.Parent.m_iFirstTabStart;
 			int iFirstCoord = borderWidth + this.m_Info.FirstTabOffset;
 			int iSecondCoord = borderWidth + this.m_Info.FirstTabOffset;
 
@@ -673,7 +673,7 @@ namespace Nevron.UI.WinForm.Controls
 
 				// Indices and first/last flags are rewritten from collection order on each call,
 				// so reordering tabs requires calling this again.
-				tab.l1Il1llll = i;
+				tab.m_TabIndex = i;
 				tab.l1l1I111l = (i == 0);
 				tab.lI1II11lI = (i == tabCount - 1);
 
@@ -695,8 +695,8 @@ namespace Nevron.UI.WinForm.Controls
             System.Drawing.Size imageSize = this.m_Info.ImageSize;
             System.Drawing.Rectangle bounds = tab.m_Bounds;
 
-            bool shiftSelected = (this.m_Info.Style == TabStyle.Standard) && tab.l1111lI;
-            int padding = this.m_Info.Parent.l11I1lIIl;
+            bool shiftSelected = (this.m_Info.Style == TabStyle.Standard) && tab.m_bSelected;
+            int padding = this.m_Info.Parent.m_iTabWidthPadding;
 
             switch (this.m_Info.Align)
             {
@@ -818,17 +818,17 @@ namespace Nevron.UI.WinForm.Controls
             int width = 0;
             int height = 0;
 
-            System.Drawing.Size textSize = tab.l111ll1Il;
+            System.Drawing.Size textSize = tab.m_TextSize;
             System.Drawing.Rectangle bounds = tab.m_Bounds;
 
             bool xpTheme = this.m_Info.Palette.IsXPThemeEnabled;
-            int padding = this.m_Info.Parent.l11I1lIIl;
+            int padding = this.m_Info.Parent.m_iTabWidthPadding;
 
             int available;
             // Text position depends on the image rectangle already stored on the tab, so the image
             // rectangle must be computed first.
             bool hasImage = tab.m_ImageRect != System.Drawing.Rectangle.Empty;
-            bool shiftSelected = (this.m_Info.Style == TabStyle.Standard) && tab.l1111lI;
+            bool shiftSelected = (this.m_Info.Style == TabStyle.Standard) && tab.m_bSelected;
 			System.Drawing.Size imageSize = hasImage ? this.m_Info.ImageSize : System.Drawing.Size.Empty;
             int imageSpacing = hasImage ? NTabStrip.l11Il1II1 : 0;
 

@@ -143,7 +143,7 @@ namespace Nevron.UI.WinForm.Controls
 
 		        // Image list belongs to the parent tab control; the cast throws if the parent is
 		        // another control type.
-		        return ((NTabControl)this.Parent).l1l1I111l1.l1l11IIlI1.l1Illl1II;
+		        return ((NTabControl)this.Parent).m_TabBar.m_TabStrip.m_ImageList;
 	        }
 	        set
 	        {
@@ -165,7 +165,7 @@ namespace Nevron.UI.WinForm.Controls
 	        }
 
 	        // Check for xp theme because we may have a transparent border
-	        if (tabControl.m_Renderer.m_Palette.IsXPThemeEnabled && tabControl.lIl1I1III == true)
+	        if (tabControl.m_Renderer.m_Palette.IsXPThemeEnabled && tabControl.DrawThemeBackground == true)
 	        {
 		        // Copy parent background
 		        NUIRenderer.DrawThemeParentBackground(this.Handle, e.Graphics, this.ClientRectangle);
@@ -197,9 +197,9 @@ namespace Nevron.UI.WinForm.Controls
 			    return;
 
 		    // Set members
-		    this.m_Tab.l1llI1lIIl = this.m_iImageIndex;
+		    this.m_Tab.m_nImageIndex = this.m_iImageIndex;
 		    this.m_Tab.m_sText = this.Text;
-            this.m_Tab.lIIll11I = this.m_sToolTipText;
+            this.m_Tab.m_sTooltip = this.m_sToolTipText;
 	    }
 
 
@@ -309,7 +309,7 @@ namespace Nevron.UI.WinForm.Controls
                 if (this.Parent == null)
                     return;
 
-                ((NTabControl) this.Parent).l1l1I111l1.l1l11IIlI1.Init();
+                ((NTabControl) this.Parent).m_TabBar.m_TabStrip.Init();
             }
 	    }
 

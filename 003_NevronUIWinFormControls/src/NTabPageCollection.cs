@@ -112,12 +112,12 @@ public class NTabPageCollection : NCollectionBase
     /// </summary>
     internal NTab FindTab(NTabPage page)
     {
-        var tabs = this.m_TabControl.l1l1I111l1.Strip.lI11II1l1;
+        var tabs = this.m_TabControl.m_TabBar.m_TabStrip.m_Tabs;
         int count = tabs.Count;
         for (int i = 0; i < count; i++)
         {
             NTab tab = tabs[i];
-            NTabPage tabPage = (NTabPage)tab.l1II1lIIl;
+            NTabPage tabPage = (NTabPage)tab.m_Param;
             if (tabPage == page)
                 return tab;
         }
@@ -128,7 +128,7 @@ public class NTabPageCollection : NCollectionBase
     /// </summary>
     internal NTabPage FindPage(NTab tab)
     {
-        NTabPage tabPage = tab.l1II1lIIl as NTabPage;
+        NTabPage tabPage = tab.m_Param as NTabPage;
         int count = this.Count;
         for (int i = 0; i < count; i++)
         {

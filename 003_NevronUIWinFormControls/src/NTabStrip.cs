@@ -150,7 +150,7 @@ namespace Nevron.UI.WinForm.Controls
          }
 
          Init();
-         m_Buttons.CalculateButtons();
+         m_Buttons.UpdateLayout();
          RemoveEmptySpace();
       }
       [Browsable(false)]
@@ -296,7 +296,7 @@ namespace Nevron.UI.WinForm.Controls
 				return;
 			}
 
-         m_Buttons.CalculateButtons();
+         m_Buttons.UpdateLayout();
 		}
 		/// <summary>
 		/// Called by the framework when the font changes.
@@ -389,7 +389,7 @@ namespace Nevron.UI.WinForm.Controls
 				return;
 			}
 			
-			tab.m_bMouseCapture = true;
+			tab.m_lMouseDown = true;
 			this.SetSelected(tab);
 		}
 		protected override void OnMouseUp(MouseEventArgs e)
@@ -713,7 +713,7 @@ namespace Nevron.UI.WinForm.Controls
 					Invalidate();
 				}
 
-				m_Buttons.InvalidateArrows();
+				m_Buttons.UpdateButtonStates();
 			}
 		
 			OnSelectedTabChanged(EventArgs.Empty);
@@ -1125,7 +1125,7 @@ namespace Nevron.UI.WinForm.Controls
 				c.m_InnerCommand.m_sText = tab.m_sText;
 				c.m_InnerCommand.Tag = tab;
 				c.m_InnerCommand.m_ImageList = m_ImageList;
-				c.m_InnerCommand.m_iImageIndex = tab.m_iImageIndex;
+				c.m_InnerCommand.m_iImageIndex = tab.m_nImageIndex;
 				m_ContextMenu.Commands.Add(c);
 			}
 
@@ -1154,7 +1154,7 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			m_Layout.Layout();
 			Invalidate();
-			m_Buttons.InvalidateArrows();
+			m_Buttons.UpdateButtonStates();
 		}
 
       /// <summary>
@@ -1195,7 +1195,7 @@ namespace Nevron.UI.WinForm.Controls
 
       public void UpdateButtons()
       {
-         m_Buttons.CalculateButtons();
+         m_Buttons.UpdateLayout();
       }
 
       #endregion
@@ -1252,7 +1252,7 @@ namespace Nevron.UI.WinForm.Controls
 
       internal Size GetSizeOfTabs()
       {
-         Size sizeOfTabs = m_Layout.m_sizeOfTabs;
+         Size sizeOfTabs = m_Layout.m_TabsSize;
 
          int count = m_Tabs.Count;
 
@@ -1387,7 +1387,7 @@ namespace Nevron.UI.WinForm.Controls
          info.TextOrientation = m_TextOrientation;
          info.TextVisibility = m_TextVisibility;
          m_Layout.SetTabInfo(info);
-         m_Layout.m_Measurements.NewSize = Size;
+         m_Layout.m_ResizeInfo.NewSize = Size;
       }
 
       internal bool areTabsLargerThanControl()
@@ -1453,11 +1453,11 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			get
 			{
-				return m_Buttons.ArrowsVisible;
+				return m_Buttons.m_ShowScroll;
 			}
 			set 
 			{
-				if (value == m_Buttons.ArrowsVisible)
+				if (value == m_Buttons.m_ShowScroll)
 				{
 					return;
 				}
@@ -1470,7 +1470,7 @@ namespace Nevron.UI.WinForm.Controls
 					return;
 				}
 
-				m_Buttons.SetArrowsVisibility(value);
+				m_Buttons.SetShowScroll(value);
 			}
 		}
 		/// <summary>
@@ -1483,11 +1483,11 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			get
 			{
-				return m_Buttons.CloseButtonVisible;
+				return m_Buttons.m_ShowClose;
 			}
 			set 
 			{
-				if (value == m_Buttons.CloseButtonVisible)
+				if (value == m_Buttons.m_ShowClose)
 				{
 					return;
 				}
@@ -1496,7 +1496,7 @@ namespace Nevron.UI.WinForm.Controls
 					return;
 				}
 
-				m_Buttons.SetCloseButtonVisible(value);
+				m_Buttons.SetShowClose(value);
 			}
 		}
 		/// <summary>
@@ -1509,11 +1509,11 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			get
 			{
-				return m_Buttons.DropDownButtonVisible;
+				return m_Buttons.m_ShowDropDown;
 			}
 			set
 			{
-				if (value == m_Buttons.DropDownButtonVisible)
+				if (value == m_Buttons.m_ShowDropDown)
 				{
 					return;
 				}
@@ -1522,7 +1522,7 @@ namespace Nevron.UI.WinForm.Controls
 					return;
 				}
 
-				m_Buttons.SetDropdownButtonVisible(value);
+				m_Buttons.SetShowDropDown(value);
 			}
 		}
 		[Browsable(false)]
@@ -1586,8 +1586,8 @@ namespace Nevron.UI.WinForm.Controls
 
 				if (value != TabFitMode.None)
 				{
-					m_Buttons.SetArrowsVisibility(false);
-					m_Buttons.SetCloseButtonVisible(false);
+					m_Buttons.SetShowScroll(false);
+					m_Buttons.SetShowClose(false);
 				}
 				m_TabFitMode = value;
 				
@@ -2128,7 +2128,7 @@ namespace Nevron.UI.WinForm.Controls
 		internal int m_iMaxSize;
 		internal NTabCollection m_Tabs;
 		internal NTabLayout m_Layout;
-		internal NTabStripButtons m_Buttons;
+		internal TabStripButtonPanel m_Buttons;
 
       internal Size m_ImageSize;
 

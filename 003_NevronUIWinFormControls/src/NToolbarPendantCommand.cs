@@ -34,7 +34,7 @@ namespace Nevron.UI.WinForm.Controls
 		internal NToolbarPendantCommand()
 		{
 			l1l1Il1l11.l11IlIIl = ShowArrowStyle.Never;
-			l1l1lIlll1 = l111Ill11.Pendant;
+			l1l1lIlll1 = CommandMeaning.Pendant;
 		
 			l1l1Il1l11.l1ll1IlIII.SetAll(false);
 			l1l1Il1l11.lII1lI1II = false;
@@ -123,7 +123,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>
 		internal void ArrangeHorizontally()
 		{
-			ArrayList arrange = m_Parent.l11I1Ill1.GetCommands(l111Ill11.Default, true);
+			ArrayList arrange = m_Parent.l11I1Ill1.GetCommands(CommandMeaning.Default, true);
 		
 			int count = arrange.Count;
 			m_bHasHidden = false;
@@ -173,7 +173,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>
 		internal void ArrangeVertically()
 		{
-			ArrayList arrange = m_Parent.l11I1Ill1.GetCommands(l111Ill11.Default, true);
+			ArrayList arrange = m_Parent.l11I1Ill1.GetCommands(CommandMeaning.Default, true);
 		
 			int count = arrange.Count;
 
@@ -258,7 +258,7 @@ namespace Nevron.UI.WinForm.Controls
 		}
 		internal void FillAddRemoveMenu()
 		{		
-			ArrayList arrange = m_Parent.l11I1Ill1.GetCommands(l111Ill11.Default, true);
+			ArrayList arrange = m_Parent.l11I1Ill1.GetCommands(CommandMeaning.Default, true);
 
 			int count = arrange.Count;
 
@@ -417,7 +417,7 @@ namespace Nevron.UI.WinForm.Controls
 					// left of the caption command when there is one, otherwise one more pixel in.
 					int diameter = m_Parent.lI1I1IlI1 - 1;
 					int x = rect.Width - diameter;
-					NCommand command = m_Parent.l11I1Ill1[l111Ill11.Caption];
+					NCommand command = m_Parent.l11I1Ill1[CommandMeaning.Caption];
 
 					if(command != null)
 						x -= command.m_State.m_Bounds.Width;

@@ -346,7 +346,7 @@ namespace Nevron.UI.WinForm.Controls
 			
 			
 			command = l11I1Ill1[CommandState.DroppedDown] as NCommand;
-			if (command == null || command.l1l1lIlll1 == l111Ill11.Pendant) return ;
+			if (command == null || command.l1l1lIlll1 == CommandMeaning.Pendant) return ;
 			
 			ClearDropped(command);
 			SetDropped(command);		
@@ -1343,7 +1343,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>		
 		internal void lI1II1II1(bool docked)
 		{
-			ArrayList commands = l11I1Ill1.GetCommands(l111Ill11.Default,true);
+			ArrayList commands = l11I1Ill1.GetCommands(CommandMeaning.Default,true);
 			
 			foreach(NCommand command in commands)
 			{				
@@ -1366,7 +1366,7 @@ namespace Nevron.UI.WinForm.Controls
 			for(int i=l11I1Ill1.Count - 1;i>=0;i--)
 			{
 				command = l11I1Ill1[i];
-				if (command.l1l1lIlll1 == l111Ill11.Caption)
+				if (command.l1l1lIlll1 == CommandMeaning.Caption)
 				{
 					command.Dispose();
 				}

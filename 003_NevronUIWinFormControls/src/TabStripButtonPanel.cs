@@ -8,13 +8,13 @@ namespace Nevron.UI.WinForm.Controls;
 /// </summary>
 internal class TabStripButtonPanel : Control
 {
-	internal l111l1II m_CloseButton;
+	internal NTabCloseButton m_CloseButton;
 
-	internal l111l1II m_ScrollLeftButton;
+	internal NTabCloseButton m_ScrollLeftButton;
 
-	internal l111l1II m_ScrollRightButton;
+	internal NTabCloseButton m_ScrollRightButton;
 
-	internal l111l1II m_DropDownButton;
+	internal NTabCloseButton m_DropDownButton;
 
 	internal bool m_ShowClose;
 
@@ -43,7 +43,7 @@ internal class TabStripButtonPanel : Control
 		{
 			Rectangle clientRectangle = base.ClientRectangle;
 			Graphics graphics = e.Graphics;
-			renderer.l1lllllll1(graphics, clientRectangle, m_Parent.m_Layout.l1lllI11lI);
+			renderer.l1lllllll1(graphics, clientRectangle, m_Parent.m_Layout.OutlineInfo);
 		}
 	}
 
@@ -53,18 +53,18 @@ internal class TabStripButtonPanel : Control
 	/// </summary>
 	internal void CreateButtons()
 	{
-		m_CloseButton = new l111l1II(l1l1111I.Close);
+		m_CloseButton = new NTabCloseButton(NCloseButtonStyle.Close);
 		m_CloseButton.Parent = this;
-		m_CloseButton.lIIll11I = "Close";
-		m_ScrollLeftButton = new l111l1II(l1l1111I.LeftScroll);
+		m_CloseButton.m_sTooltip = "Close";
+		m_ScrollLeftButton = new NTabCloseButton(NCloseButtonStyle.LeftScroll);
 		m_ScrollLeftButton.Parent = this;
-		m_ScrollLeftButton.lIIll11I = "Scroll Left";
-		m_ScrollRightButton = new l111l1II(l1l1111I.RightScroll);
+		m_ScrollLeftButton.m_sTooltip = "Scroll Left";
+		m_ScrollRightButton = new NTabCloseButton(NCloseButtonStyle.RightScroll);
 		m_ScrollRightButton.Parent = this;
-		m_ScrollRightButton.lIIll11I = "Scroll Right";
-		m_DropDownButton = new l111l1II(l1l1111I.DropDown);
+		m_ScrollRightButton.m_sTooltip = "Scroll Right";
+		m_DropDownButton = new NTabCloseButton(NCloseButtonStyle.DropDown);
 		m_DropDownButton.Parent = this;
-		m_DropDownButton.lIIll11I = "Active Tabs";
+		m_DropDownButton.m_sTooltip = "Active Tabs";
 		m_CloseButton.Click += ButtonClose_Click;
 		m_ScrollLeftButton.Click += ButtonScrollLeft_Click;
 		m_ScrollRightButton.Click += ButtonScrollRight_Click;
@@ -75,7 +75,7 @@ internal class TabStripButtonPanel : Control
 
 	internal void UpdateButtons()
 	{
-		TabAlign align = m_Parent.l1llll1lIl;
+		TabAlign align = m_Parent.m_TabAlign;
 		m_ScrollLeftButton.Visible = m_ShowScroll;
 		m_ScrollRightButton.Visible = m_ShowScroll;
 		m_CloseButton.Visible = m_ShowClose;
@@ -132,9 +132,10 @@ internal class TabStripButtonPanel : Control
 
 	internal void UpdateButtonStates()
 	{
-		if (m_Parent.lI11II1l1 != null)
+		if (m_Parent.m_Tabs != null)
 		{
-			int count = m_Parent.lI11II1l1.Count;
+			base.Visible = HasVisibleButtons();
+			int count = m_Parent.m_Tabs.Count;
 			// With zero or one tab there is nothing to scroll.
 			if (count <= 1)
 			{
@@ -142,9 +143,9 @@ internal class TabStripButtonPanel : Control
 				m_ScrollRightButton.Enabled = false;
 				return;
 			}
-			NTab lastTab = m_Parent.lI11II1l1[count - 1];
-			TabAlign align = m_Parent.l1llll1lIl;
-			int offset = m_Parent.lI1II1ll1;
+			NTab lastTab = m_Parent.m_Tabs[count - 1];
+			TabAlign align = m_Parent.m_TabAlign;
+			int offset = m_Parent.m_iFirstTabStart;
 			int margin = 2;
 			switch (align)
 			{
@@ -162,14 +163,13 @@ internal class TabStripButtonPanel : Control
 				m_ScrollRightButton.Enabled = lastTab.m_Bounds.Bottom + margin > base.Top;
 				break;
 			}
-			m_CloseButton.Enabled = m_Parent.lI11II1l1.Count > 0;
-			base.Visible = HasVisibleButtons();
+			m_CloseButton.Enabled = m_Parent.m_Tabs.Count > 0;
 		}
 	}
 
 	internal void UpdateBounds()
 	{
-		TabAlign align = m_Parent.l1llll1lIl;
+		TabAlign align = m_Parent.m_TabAlign;
 		int buttonCount = 0;
 		Size size = Size.Empty;
 		Point point = Point.Empty;
@@ -250,7 +250,7 @@ internal class TabStripButtonPanel : Control
 	{
 		// A positive value appears to suspend layout; updates are skipped until it drops to zero
 		// or below.
-		if (m_Parent != null && m_Parent.lIlIl1I11 <= 0)
+		if (m_Parent != null && m_Parent.m_nSuspendCount <= 0)
 		{
 			UpdateBounds();
 			UpdateButtons();

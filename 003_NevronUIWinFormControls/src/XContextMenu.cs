@@ -558,6 +558,11 @@ namespace Nevron.UI.WinForm.Controls
         //default menu type, if you create a descendant you may wish to set the value of this field 
         internal Type m_Type;
         #endregion
+
+        #region Second names
+        internal Type m_tDefaultMenuType { get { return m_Type; } }
+        internal int DropDownHoverDelay { get { return DropDownDelay; } }
+        #endregion
     }
     #endregion
 

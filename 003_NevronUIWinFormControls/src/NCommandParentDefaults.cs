@@ -1,0 +1,111 @@
+using System;
+using System.Drawing;
+
+namespace Nevron.UI.WinForm.Controls
+{
+	/// <summary>
+	/// The initialisation of a command parent and the second names its callers use.
+	/// </summary>
+	public abstract partial class NCommandParent
+	{
+		#region Initialization
+		/// <summary>
+		/// Creates the renderer, the commands and the tools of the parent through their factories
+		/// and sets the defaults the properties declare. Subclasses call the base first.
+		/// </summary>
+		protected virtual void InitDefault()
+		{
+			PreInit();
+
+			m_Renderer = CreateRendererCore();
+			m_Commands = CreateCommandsCore();
+			m_OwnCommands = m_Commands != null;
+			if (m_Commands != null)
+			{
+				m_Commands.AfterInsert += new EventHandler(OnAfterInsertCommand);
+				m_Commands.AfterRemove += new EventHandler(OnAfterRemoveCommand);
+			}
+
+			CreateMouseToolCore();
+			CreateDragDropTool();
+			CreateAmbientCommands();
+			CreatePopinTool();
+			CreateLayoutEngine();
+
+			m_DefaultCommandSize = new Size(20, 20);
+			m_DefaultImageSize = new Size(16, 16);
+			m_CommandStyle = CommandStyle.Image;
+			m_CommandLayout = CommandLayout.HorizontalSingleRow;
+			m_BackgroundType = BackgroundType.ControlSpecific;
+			m_ShowTooltips = true;
+			m_bAllowReset = true;
+			m_bAutoDropDownDelay = true;
+			m_DefaultRangeID = -1;
+			m_Renderer.m_Palette.PaletteInheritance = PaletteInheritance.All;
+		}
+		#endregion
+
+		#region Second names
+		internal NCommandCollection l11I1Ill1 { get { return m_Commands; } }
+		internal NCommandCollection m_CommandIndex { get { return m_Commands; } }
+		internal CommandLayout l11l11I1 { get { return m_CommandLayout; } }
+		internal BackgroundType l1l1lIll1l
+		{
+			get { return m_BackgroundType; }
+			set { m_BackgroundType = value; }
+		}
+		internal bool lIllI1llI
+		{
+			get { return m_bShowGrip; }
+			set { m_bShowGrip = value; }
+		}
+		internal bool m_bHasGripper { get { return m_bShowGrip; } }
+		internal int l11I1l1I { get { return m_GripperSize; } }
+		internal bool l1II11
+		{
+			get { return m_bHasCaption; }
+			set { m_bHasCaption = value; }
+		}
+		internal bool m_bCaption { get { return m_bHasCaption; } }
+		internal bool m_ShowCaption { get { return m_bHasCaption; } }
+		internal int lI1I1IlI1 { get { return m_CaptionMargin; } }
+		internal int m_CaptionHeight { get { return m_CaptionMargin; } }
+		internal Size m_iImageSize { get { return m_DefaultImageSize; } }
+		internal Size m_iCommandSize { get { return m_DefaultCommandSize; } }
+		internal CommandStyle m_ChildCommandStyle { get { return m_CommandStyle; } }
+		internal bool l1l1IlII1
+		{
+			get { return m_bHasBorder; }
+			set { m_bHasBorder = value; }
+		}
+		internal int lIIIIIlI1
+		{
+			get { return m_CheckPendantsContextLevel; }
+			set { m_CheckPendantsContextLevel = value; }
+		}
+		internal Size l1lIIlIl { get { return m_MinSize; } }
+		internal NCommandBarsManager lI1l1IlII
+		{
+			get { return m_Manager; }
+			set { m_Manager = value; }
+		}
+		internal bool lI1I1ll
+		{
+			get { return m_bAllowReset; }
+			set { m_bAllowReset = value; }
+		}
+		/// <summary>
+		/// Thickness of the gripper.
+		/// </summary>
+		internal int m_GripperSize = 8;
+		/// <summary>
+		/// Height of the caption of a floating bar.
+		/// </summary>
+		internal int m_CaptionMargin = 16;
+		/// <summary>
+		/// Whether the layout of the commands is frozen.
+		/// </summary>
+		internal bool lI1II11I1;
+		#endregion
+	}
+}
