@@ -64,11 +64,29 @@ namespace Nevron.Diagram.Layout
 	}
 
 	[TypeConverter(typeof(ExpandableObjectConverter))]
-	[Editor(typeof(NClusterLayoutEditor), typeof(UITypeEditor))]
+	[Editor(typeof(CLayoutClusterEditor), typeof(UITypeEditor))]
 	[Serializable]
 	public class NClusterLayout : ICloneable, INMeasurements
 	{
 		#region Constructors & initializers
+		/// <summary>
+		/// Constructor: a horizontal minimal table constrained by its width, contents centred in their cells
+		/// </summary>
+		public NClusterLayout()
+		{
+			m_PrimaryCellsOrigin = new PointF(0, 0);
+			m_HorizontalSpacing = 20f;
+			m_VerticalSpacing = 20f;
+			m_ConstrainMode = ClusterLayoutConstrainMode.Expand;
+			m_MaxWidth = 1000f;
+			m_MaxHeight = 1000f;
+			m_MaxColumnCount = 4;
+			m_nMaxRowCount = 4;
+			m_ExpandMode = ClusterLayoutExpandMode.Horizontal;
+			m_SizeMode = ClusterLayoutSizeMode.MinimalTable;
+			m_ClusterContentAlignment = ContentAlignment.MiddleCenter;
+		}
+
 		/// <summary>
 		/// Clones this object
 		/// </summary>

@@ -17,7 +17,42 @@ namespace Nevron.Diagram.Layout
 	public class NForceDirectedLayout : NLayout
 	{
 		#region Construction
-
+		/// <summary>
+		/// Constructor
+		/// </summary>
+		public NForceDirectedLayout()
+		{
+			this.SetDefaults();
+		}
+		/// <summary>
+		/// Constructor
+		/// </summary>
+		/// <param name="document">NDocument instance with which the layout must be associated</param>
+		public NForceDirectedLayout(NDocument document) : base(document)
+		{
+			this.SetDefaults();
+		}
+		/// <summary>
+		/// Sets the defaults of the force model (lengths in pixels)
+		/// </summary>
+		private void SetDefaults()
+		{
+			m_LayoutName = "Force directed layout";
+			m_SpringLength = 100f;
+			m_SpringStiffness = 1f;
+			m_ElectricalRepulsion = 100000f;
+			m_ForceMagnitudeFactor = 0.05f;
+			m_LogarithmicSprings = false;
+			m_MaxForce = new PointF(50f, 50f);
+			m_StopForce = new PointF(1f, 1f);
+			m_MaxIterations = 500;
+			m_RandomizePositions = false;
+			m_RandomizeFactor = 500f;
+			m_PreserveNodesPositions = false;
+			m_MinDelta = 10f;
+			m_EdgeModifyMode = EdgeModifyMode.DoNotModify;
+			m_RerouteReflexiveEdges = true;
+		}
 		#endregion
 
 		#region Methods Public
@@ -48,8 +83,8 @@ namespace Nevron.Diagram.Layout
 			this.CreateClusters(nodes);
 
 			// Start transaction
-			if (m_Diagram != null)
-				m_Diagram.StartTransaction(NDLR.TransactionForceDirectedLayout); 
+			if (m_Document != null)
+				m_Document.StartTransaction(NDLR.TransactionForceDirectedLayout); 
 		
 			// Stays false unless every step in the try finished, so the transaction below is
 			// committed only for a complete layout and rolled back otherwise.
@@ -57,12 +92,12 @@ namespace Nevron.Diagram.Layout
 			try
 			{
 				// Iterate through the layout area clusters and layout each one of them
-				for (int i = 0; i < m_ClusterCollection.Count; ++i )
-					this.LayoutGraph(m_ClusterCollection[i] as NGraphCluster);
+				for (int i = 0; i < m_Clusters.Count; ++i )
+					this.LayoutGraph(m_Clusters[i] as NGraphCluster);
 
 				// Layout the isolated vertices
 				if (!m_PreserveNodesPositions)
-					m_IsolatedVerticesLayout.Layout(m_ClusterCollection);
+					m_ClusterLayout.Layout(m_Clusters);
 
 				// Update the nodes
 				this.UpdateNodes();
@@ -78,12 +113,12 @@ namespace Nevron.Diagram.Layout
 
 			// Commit or rollback happens after the catch so the whole run is undone as one step on
 			// failure; without a diagram there is no transaction to close.
-			if (m_Diagram != null)
+			if (m_Document != null)
 			{
 				if (success)
-					m_Diagram.Commit();
+					m_Document.Commit();
 				else
-					m_Diagram.Rollback();
+					m_Document.Rollback();
 			}
 
 			Cursor.Current = oldCursor;
@@ -133,14 +168,14 @@ namespace Nevron.Diagram.Layout
 		{
 			// A fresh collection per run, so clusters from an earlier layout never leak into this
 			// one.
-			m_ClusterCollection = new NClusterCollection();
+			m_Clusters = new NClusterCollection();
 
 			// One cluster per connected graph, so each component is laid out independently.
 			NGenericGraph[] graphs = NGenericGraph.FromVertices(nodes);
 			
 			// Create a cluster for each graph
 			for (int i = 0; i < graphs.Length; ++i)
-				m_ClusterCollection.Add(new NGraphCluster(graphs[i]));
+				m_Clusters.Add(new NGraphCluster(graphs[i]));
 
 			// In case preserver nodes positions is set, lock all clusters
 			if (m_PreserveNodesPositions)
@@ -150,9 +185,9 @@ namespace Nevron.Diagram.Layout
 				for (int i = 0; i < nodes.Count; ++i)
 				{
 					NVertexCluster cluster = null;
-					for (int j = 0; j < m_ClusterCollection.Count; ++j)
+					for (int j = 0; j < m_Clusters.Count; ++j)
 					{
-						NGraphCluster graph = m_ClusterCollection[j] as NGraphCluster;
+						NGraphCluster graph = m_Clusters[j] as NGraphCluster;
 						cluster = graph.GetVertexByNode(nodes[i] as INGraphVertex);
 						if (cluster != null)
 							break;
@@ -162,15 +197,15 @@ namespace Nevron.Diagram.Layout
 			}
 
 			// Update the cluster collection
-			m_ClusterCollection.Update(false);
+			m_Clusters.Update(false);
 			
 			// Randomize positions
 			if (m_RandomizePositions)
 			{
 				// Randomizing runs after Update so it starts from the clusters' current state.
-				for (int i = 0 ; i < m_ClusterCollection.Count; i++)
+				for (int i = 0 ; i < m_Clusters.Count; i++)
 				{
-					NGraphCluster cluster = m_ClusterCollection[i] as NGraphCluster;
+					NGraphCluster cluster = m_Clusters[i] as NGraphCluster;
 					cluster.RandomizePositions(m_RandomizeFactor);
 				}
 			}
@@ -181,8 +216,8 @@ namespace Nevron.Diagram.Layout
 		protected override void OnAnimationFrame()
 		{
 			// Update the edges
-			for (int i = 0; i < m_ClusterCollection.Count; ++i)
-				(m_ClusterCollection[i] as NGraphCluster).UpdateEdges(this);
+			for (int i = 0; i < m_Clusters.Count; ++i)
+				(m_Clusters[i] as NGraphCluster).UpdateEdges(this);
 		}
 		/// <summary>
 		/// Occurs when the nodes are updated
@@ -190,8 +225,8 @@ namespace Nevron.Diagram.Layout
 		protected override void OnNodesUpdated()
 		{
 			// Update the edges
-			for (int i = 0; i < m_ClusterCollection.Count; ++i)
-				(m_ClusterCollection[i] as NGraphCluster).UpdateEdges(this);
+			for (int i = 0; i < m_Clusters.Count; ++i)
+				(m_Clusters[i] as NGraphCluster).UpdateEdges(this);
 		}
 		/// <summary>
 		/// Performs the actual layout of a single graph

@@ -173,7 +173,7 @@ namespace Nevron.Diagram.Layout
 
 		public virtual bool ShowLayoutDialog(NNodeList nodes)
 		{
-            NLayoutBaseEditor dialog = new NLayoutBaseEditor(this, nodes);
+            NLayoutForm dialog = new NLayoutForm(this, nodes);
 
 			dialog.Text = this.m_LayoutName;
 			dialog.StartPosition = FormStartPosition.CenterParent;

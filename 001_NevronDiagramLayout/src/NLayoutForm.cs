@@ -162,12 +162,18 @@ namespace Nevron.Diagram.Layout
 			// later.
 			m_Layout.Layout(this.m_Nodes);
 			// A layout need not be attached to a diagram; views are refreshed only when it is.
-			if (m_Layout.m_Diagram != null)
-				this.m_Layout.m_Diagram.SmartRefreshAllViews();
+			if (m_Layout.m_Document != null)
+				this.m_Layout.m_Document.SmartRefreshAllViews();
 		}
 
 		private void OKBtn_Click(object sender, System.EventArgs e)
 		{
+			// OK applies the layout as Apply does; a layout that does not complete is not reported
+			// as OK.
+			if (!m_Layout.Layout(this.m_Nodes))
+				this.DialogResult = DialogResult.Abort;
+			else if (m_Layout.m_Document != null)
+				this.m_Layout.m_Document.SmartRefreshAllViews();
 		}
 		#endregion
 		// --------------------------------------------------------------------

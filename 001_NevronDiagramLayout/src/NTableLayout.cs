@@ -19,7 +19,7 @@ namespace Nevron.Diagram.Layout
 		public NTableLayout()
 		{
 			// Defaults exclude strokes and keep the current position rather than the old center.
-			m_Name = "Table layout";
+			m_LayoutName = "Table layout";
 			m_ApplyToStrokes = false;
 			m_ApplyToShapes2DOnly = false;
 			m_PreserveNodesCenter = false;
@@ -30,7 +30,7 @@ namespace Nevron.Diagram.Layout
 		/// <param name="document">NDocument instance with which the layout must be associated</param>
 		public NTableLayout(NDocument document) : base(document)
 		{
-			m_Name = "Table layout";
+			m_LayoutName = "Table layout";
 			m_ApplyToStrokes = false;
 			m_ApplyToShapes2DOnly = false;
 			m_PreserveNodesCenter = false;
@@ -62,8 +62,8 @@ namespace Nevron.Diagram.Layout
 			this.CreateClusters(nodes);
 
 			// Start transaction
-			if (m_Diagram != null)
-				m_Diagram.StartTransaction(NDLR.TransactionTableLayout); 
+			if (m_Document != null)
+				m_Document.StartTransaction(NDLR.TransactionTableLayout); 
 
 			bool success = false;
 			try
@@ -73,17 +73,17 @@ namespace Nevron.Diagram.Layout
                 // The center is captured before arranging so the table can be shifted back onto it
                 // afterwards.
                 if (m_PreserveNodesCenter)
-                    center = m_ClusterCollection.ContentBounds.GetCenterPoint();
+                    center = m_Clusters.ContentBounds.GetCenterPoint();
 
 				// Layout the clusters
-				m_IsolatedVerticesLayout.Layout(m_ClusterCollection);
+				m_ClusterLayout.Layout(m_Clusters);
 
                 if (m_PreserveNodesCenter)
                 {
                     // For example, an old center of (100, 50) and a new one of (40, 20) shifts
                     // every cluster by (60, 30).
-                    PointF newCenter = m_ClusterCollection.ContentBounds.GetCenterPoint();
-                    m_ClusterCollection.Translate(center.X - newCenter.X, center.Y - newCenter.Y);
+                    PointF newCenter = m_Clusters.ContentBounds.GetCenterPoint();
+                    m_Clusters.Translate(center.X - newCenter.X, center.Y - newCenter.Y);
                 }
 
 				// Update the nodes
@@ -97,12 +97,12 @@ namespace Nevron.Diagram.Layout
 				MessageBox.Show("Table layout failed. Exception was: " + ex.Message);
             }
 
-			if (m_Diagram != null)
+			if (m_Document != null)
 			{
 				if (success)
-					m_Diagram.Commit();
+					m_Document.Commit();
 				else
-					m_Diagram.Rollback();
+					m_Document.Rollback();
 			}
 
 			Cursor.Current = oldCursor;

@@ -21,7 +21,7 @@ namespace Nevron.Diagram.Layout
 		{
 			// The scheme is loaded last so its alignment, resize and compression values set the
 			// starting state.
-			m_Name = "Tree layout";
+			m_LayoutName = "Tree layout";
 			m_Target = TreeLayoutTarget.EntireTree;
 			m_LevelAlignment = TreeLayoutAlign.Center;
 			m_SpanSpacing = 20f;
@@ -34,7 +34,7 @@ namespace Nevron.Diagram.Layout
 		/// <param name="document">A diagram instance with which the tree layout must be associated</param>
 		public NTreeLayout(NDocument document) : base(document)
 		{
-			m_Name = "Tree layout";
+			m_LayoutName = "Tree layout";
 			m_Target = TreeLayoutTarget.EntireTree;
 			m_LevelAlignment = TreeLayoutAlign.Center;
 			m_SpanSpacing = 20f;
@@ -66,8 +66,8 @@ namespace Nevron.Diagram.Layout
 			this.CreateClusters(nodes);
 
 			// Start transaction
-			if (m_Diagram != null)
-				m_Diagram.StartTransaction(NDLR.TransactionTreeLayout);
+			if (m_Document != null)
+				m_Document.StartTransaction(NDLR.TransactionTreeLayout);
 
 			// Stays false unless every step finished, choosing commit or rollback below.
 			bool success = false;
@@ -78,14 +78,14 @@ namespace Nevron.Diagram.Layout
 					this.StorePointsAndRects();
 				
 				// Iterate through the clusters and layout each one of them
-				for (int i = 0; i < m_ClusterCollection.Count; ++i)
-					this.LayoutRoot(m_ClusterCollection[i] as NTreeItemCluster);
+				for (int i = 0; i < m_Clusters.Count; ++i)
+					this.LayoutRoot(m_Clusters[i] as NTreeItemCluster);
 
 				// Preserve roots positions, this is done by translating the roots to their original positions
 				if (m_PreserveRootsPosition)
 					this.ApplyStoredPointsAndRects();
 				else
-					m_IsolatedVerticesLayout.Layout(m_ClusterCollection);
+					m_ClusterLayout.Layout(m_Clusters);
 
 				// Update the nodes
 				this.UpdateNodes();
@@ -99,12 +99,12 @@ namespace Nevron.Diagram.Layout
 				MessageBox.Show("Tree layout failed. Exception was: " + ex.Message);
 			}
 
-			if (m_Diagram != null)
+			if (m_Document != null)
 			{
 				if (success)
-					m_Diagram.Commit();
+					m_Document.Commit();
 				else
-					m_Diagram.Rollback();
+					m_Document.Rollback();
 			}
 			
 			Cursor.Current = oldCursor;
@@ -394,13 +394,14 @@ namespace Nevron.Diagram.Layout
 		/// <param name="nodes">NNodeList instance that specifies the nodes to be layout</param>
 		protected override void CreateClusters(NNodeList nodes)
 		{
-			m_ClusterCollection = new NClusterCollection();
+			m_Clusters = new NClusterCollection();
 
 			switch (m_Target)
 			{
 				case (TreeLayoutTarget.SubTree):
 					// Each pass removes at least nodes[0], so the loop always ends; a subtree root
-					// also removes its successors so they do not start clusters of their own.
+					// also removes the vertices below it so they do not start clusters of their own,
+					// and replaces the clusters of listed vertices below it made before.
 					while (nodes.Count > 0)
 					{
 						INGraphVertex vertex = nodes[0] as INGraphVertex;
@@ -408,9 +409,17 @@ namespace Nevron.Diagram.Layout
 						// A vertex that does not root a subtree is dropped without a cluster.
 						if (NGenericTree.IsVertexRootOfSubTree(vertex))
 						{
-							m_ClusterCollection.Add(new NTreeItemCluster(vertex, null));
-							// Remove all the vertices connected to this vertex from the nodes
-							nodes.RemoveRange(vertex.SuccessorVertices);
+							NTreeItemCluster item = new NTreeItemCluster(vertex, null);
+							NNodeList subTree = new NNodeList();
+							item.CollectNodes(subTree);
+							for (int i = m_Clusters.Count - 1; i >= 0; i--)
+							{
+								if (subTree.Contains((m_Clusters[i] as NTreeItemCluster).Node))
+									m_Clusters.RemoveAt(i);
+							}
+							m_Clusters.Add(item);
+							// Remove all the vertices below this vertex from the nodes
+							nodes.RemoveRange(subTree);
 						}
 
 						// Remove this vertex from the nodes
@@ -425,12 +434,12 @@ namespace Nevron.Diagram.Layout
 					{
 						NGenericTree tree = graph.AsGenericTree();
 						if (tree != null)
-							m_ClusterCollection.Add(new NTreeItemCluster(tree.RootVertex, null));
+							m_Clusters.Add(new NTreeItemCluster(tree.RootVertex, null));
 					}
 					break;
 			}
 
-			m_ClusterCollection.Update(false);
+			m_Clusters.Update(false);
 		}	
 		/// <summary>
 		/// Occurs when an animation frame is shown
@@ -438,8 +447,8 @@ namespace Nevron.Diagram.Layout
 		protected override void OnAnimationFrame()
 		{
 			// Update the edges
-			for (int i = 0; i < m_ClusterCollection.Count; ++i)
-				(m_ClusterCollection[i] as NTreeItemCluster).UpdateEdges(this);
+			for (int i = 0; i < m_Clusters.Count; ++i)
+				(m_Clusters[i] as NTreeItemCluster).UpdateEdges(this);
 		}
 		/// <summary>
 		/// Occurs when the nodes are updated
@@ -447,8 +456,8 @@ namespace Nevron.Diagram.Layout
 		protected override void OnNodesUpdated()
 		{
 			// Update the edges
-			for (int i = 0; i < m_ClusterCollection.Count; ++i)
-				(m_ClusterCollection[i] as NTreeItemCluster).UpdateEdges(this);
+			for (int i = 0; i < m_Clusters.Count; ++i)
+				(m_Clusters[i] as NTreeItemCluster).UpdateEdges(this);
 		}
 		/// <summary>
 		/// Performs the actual layout of a single tree
@@ -484,20 +493,20 @@ namespace Nevron.Diagram.Layout
 		{
 			// One center per cluster, indexed in collection order; ApplyStoredPointsAndRects
 			// relies on the collection keeping that order in between.
-			int count = (int)m_ClusterCollection.Count;
+			int count = (int)m_Clusters.Count;
 			m_CenterPoints = new PointF[count];
 			for (int i = 0; i < count; i++)
 			{
-				NTreeItemCluster cluster = m_ClusterCollection[i] as NTreeItemCluster;
+				NTreeItemCluster cluster = m_Clusters[i] as NTreeItemCluster;
 				m_CenterPoints[i] = cluster.Bounds.GetCenterPoint();
 			}
 		}
 		internal void ApplyStoredPointsAndRects()
 		{
-			int count = (int)m_ClusterCollection.Count;
+			int count = (int)m_Clusters.Count;
 			for (int i = 0; i < count; i++)
 			{
-				NTreeItemCluster cluster = m_ClusterCollection[i] as NTreeItemCluster;
+				NTreeItemCluster cluster = m_Clusters[i] as NTreeItemCluster;
 				PointF oldCenter = m_CenterPoints[i];
 				PointF newCenter = cluster.Bounds.GetCenterPoint();
 				// For example, a stored center of (200, 100) and a new one of (150, 80) moves the

@@ -20,12 +20,12 @@ namespace Nevron.Diagram.Layout
 			this.Layout = layout;
 			this.Root = root;
 
-			this.Vertical = layout.m_Direction == TreeLayoutExpand.TopToBottom || layout.m_Direction == TreeLayoutExpand.BottomToTop;
+			this.Vertical = layout.m_Expand == TreeLayoutExpand.TopToBottom || layout.m_Expand == TreeLayoutExpand.BottomToTop;
 
 			if (this.Vertical)
-				this.Inverted = layout.m_Direction == TreeLayoutExpand.BottomToTop;
+				this.Inverted = layout.m_Expand == TreeLayoutExpand.BottomToTop;
 			else
-				this.Inverted = layout.m_Direction == TreeLayoutExpand.RightToLeft;
+				this.Inverted = layout.m_Expand == TreeLayoutExpand.RightToLeft;
 		}
 
 		#endregion
@@ -41,7 +41,7 @@ namespace Nevron.Diagram.Layout
 			int levelCount = this.Root.Depth;
 			this.MaxLevelSizes = new float[levelCount];
 
-			switch (this.Layout.m_Resize)
+			switch (this.Layout.m_ExpandResize)
 			{
 				default:
 					break;
@@ -88,17 +88,17 @@ namespace Nevron.Diagram.Layout
 			{
 				// The distance between neighbouring centers is half of each level's size plus the
 				// spacing. For sizes 40 and 20 with spacing 10, this is 30 + 10 = 40.
-				float dOffset = (this.MaxLevelSizes[i-1] + this.MaxLevelSizes[i])/2 + this.Layout.m_Spacing;
+				float dOffset = (this.MaxLevelSizes[i-1] + this.MaxLevelSizes[i])/2 + this.Layout.m_ExpandSpacing;
 
 				if (this.Vertical)
 				{
 					// Inverted directions stack the levels toward negative coordinates.
-					if (this.Layout.m_Direction == TreeLayoutExpand.BottomToTop)
+					if (this.Layout.m_Expand == TreeLayoutExpand.BottomToTop)
 						dOffset = -dOffset;
 				}
 				else
 				{
-					if (this.Layout.m_Direction == TreeLayoutExpand.RightToLeft)
+					if (this.Layout.m_Expand == TreeLayoutExpand.RightToLeft)
 						dOffset = -dOffset;
 				}
 

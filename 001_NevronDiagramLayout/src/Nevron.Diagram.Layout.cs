@@ -236,8 +236,7 @@ namespace Nevron.Diagram.Layout
 		}
 
 		/// <summary>
-		/// Only positive components are tracked, because maxForce starts at zero. Forces pushing
-		/// only left or up report 0.
+		/// Largest force magnitude on each axis, whichever way the forces point.
 		/// </summary>
 		public virtual PointF ComputeMaxForce()
 		{
@@ -245,10 +244,10 @@ namespace Nevron.Diagram.Layout
 			for(int i = 0; i < VertexCount; i++)
 			{
 				PointF force = Vertices[i].CurrentForce;
-				if(force.X > maxForce.X)
-					maxForce.X = force.X;
-				if(force.Y > maxForce.Y)
-					maxForce.Y = force.Y;
+				if(Math.Abs(force.X) > maxForce.X)
+					maxForce.X = Math.Abs(force.X);
+				if(Math.Abs(force.Y) > maxForce.Y)
+					maxForce.Y = Math.Abs(force.Y);
 			}
 
 			return maxForce;
@@ -394,7 +393,7 @@ namespace Nevron.Diagram.Layout
 
 		#region Public Methods
 		/// <summary>
-		/// The step is scaled by LerpFactor and clamped only from above by MaxTranslate. The force
+		/// The step is scaled by ForceMagnitudeFactor and clamped only from above by MaxForce. The force
 		/// is cleared afterwards so the next iteration sums from zero.
 		/// </summary>
 		public virtual void ApplyForce(NForceDirectedLayout layout)
@@ -402,20 +401,36 @@ namespace Nevron.Diagram.Layout
 			if(Locked)
 				return;
 
-			float dx = CurrentForce.X * layout.LerpFactor;
-			float dy = CurrentForce.Y * layout.LerpFactor;
-			if(dx > layout.MaxTranslate.X)
-				dx = layout.MaxTranslate.X;
-			if(dy > layout.MaxTranslate.Y)
-				dy = layout.MaxTranslate.Y;
+			float dx = CurrentForce.X * layout.ForceMagnitudeFactor;
+			float dy = CurrentForce.Y * layout.ForceMagnitudeFactor;
+			if(dx > layout.MaxForce.X)
+				dx = layout.MaxForce.X;
+			if(dy > layout.MaxForce.Y)
+				dy = layout.MaxForce.Y;
 			Translate(dx, dy);
 
 			CurrentForce = new PointF();
 		}
 		/// <summary>
-		/// Pulls toward neighbours when they are farther than IdealEdgeLength and pushes away when
+		/// Sets CurrentForce to this iteration's spring plus electrical force. A locked vertex does
+		/// not move, so it reports no force to the stop test.
+		/// </summary>
+		public virtual void ComputeForce(NForceDirectedLayout layout, NGraphCluster graph)
+		{
+			if(Locked)
+			{
+				CurrentForce = new PointF();
+				return;
+			}
+
+			PointF spring = ComputeSpringForce(layout);
+			PointF electrical = ComputeElectricalForce(layout, graph);
+			CurrentForce = new PointF(spring.X + electrical.X, spring.Y + electrical.Y);
+		}
+		/// <summary>
+		/// Pulls toward neighbours when they are farther than SpringLength and pushes away when
 		/// closer. With the log option the force is Stiffness*ln(d/ideal), which is zero at d ==
-		/// ideal. The coincident case replaces a zero vector with (MinDistance, MinDistance) so the
+		/// ideal. The coincident case replaces a zero vector with (MinDelta, MinDelta) so the
 		/// direction division is defined.
 		/// </summary>
 		public virtual PointF ComputeSpringForce(NForceDirectedLayout layout)
@@ -423,7 +438,7 @@ namespace Nevron.Diagram.Layout
 			PointF force = new PointF(0, 0);
 			PointF currentCenter = Center;
 			PointF neighbourCenter = new PointF();
-			float optimalEdgeLength = layout.IdealEdgeLength;
+			float optimalEdgeLength = layout.SpringLength;
 			float dx, dy, force_magnitude, fs;
 
 			for(int i = 0; i < NeighboursCount; i++)
@@ -434,21 +449,21 @@ namespace Nevron.Diagram.Layout
 				if(dx == 0 && dy == 0)
 				{
 					// push coincident vertices apart by the minimal distance
-					dx = layout.MinDistance;
-					dy = layout.MinDistance;
+					dx = layout.MinDelta;
+					dy = layout.MinDelta;
 				}
 
 				force_magnitude = (float)Math.Sqrt(dx * dx + dy * dy);
 				
-				if(layout.UseLogarithmicForce)
+				if(layout.LogarithmicSprings)
 				{
-					fs = layout.Stiffness * (float)Math.Log((force_magnitude / optimalEdgeLength));
+					fs = layout.SpringStiffness * (float)Math.Log((force_magnitude / optimalEdgeLength));
 					force.X += fs * (dx / force_magnitude);
 					force.Y += fs * (dy / force_magnitude);
 				}
 				else
 				{
-					fs = layout.Stiffness * (force_magnitude - optimalEdgeLength);
+					fs = layout.SpringStiffness * (force_magnitude - optimalEdgeLength);
 					force.X += fs * (dx / force_magnitude);
 					force.Y += fs * (dy / force_magnitude);
 				}
@@ -459,16 +474,17 @@ namespace Nevron.Diagram.Layout
 
 		/// <summary>
 		/// Repulsion from every other vertex falls off as 1/d². Each axis difference below
-		/// MinDistance in magnitude is raised to +MinDistance, which prevents division by zero;
-		/// that axis then points positive.
+		/// MinDelta in magnitude is raised to MinDelta keeping its sign, which prevents division
+		/// by zero; coincident vertices are pushed apart, the earlier listed one positive.
 		/// </summary>
 		public virtual PointF ComputeElectricalForce(NForceDirectedLayout layout, NGraphCluster graph)
 		{
 			PointF force = new PointF(0, 0);
 			PointF currentCenter = Center;
 			PointF vertexCenter = new PointF();
-			float optimalEdgeLength = layout.MinDistance;
+			float optimalEdgeLength = layout.MinDelta;
 			float dx, dy, force_magnitude;
+			int self = graph.Vertices.IndexOf(this);
 
 			for (int i = 0; i < graph.VertexCount; i++)
 			{
@@ -478,14 +494,15 @@ namespace Nevron.Diagram.Layout
 					vertexCenter = vertex.Center;
 					dx = currentCenter.X - vertexCenter.X;
 					dy = currentCenter.Y - vertexCenter.Y;
+					float push = (dx == 0 && dy == 0 && i < self) ? -optimalEdgeLength : optimalEdgeLength;
 					if(Math.Abs(dx) < optimalEdgeLength)
-						dx = optimalEdgeLength;
+						dx = dx < 0 ? -optimalEdgeLength : push;
 					if(Math.Abs(dy) < optimalEdgeLength)
-						dy = optimalEdgeLength;
+						dy = dy < 0 ? -optimalEdgeLength : push;
 					force_magnitude = (float)Math.Sqrt(dx * dx + dy * dy);
 					float absForce = force_magnitude * force_magnitude * force_magnitude;
-					force.X += layout.ElectricalForceConstant * dx / absForce;
-					force.Y += layout.ElectricalForceConstant * dy / absForce;
+					force.X += layout.ElectricalRepulsion * dx / absForce;
+					force.Y += layout.ElectricalRepulsion * dy / absForce;
 				}
 			}
 
@@ -509,7 +526,7 @@ namespace Nevron.Diagram.Layout
 			}
 
 			// reroute the reflexive links
-			if (layout.RerouteReflexive)
+			if (layout.RerouteReflexiveEdges)
 			{
 				edges = NGenericGraph.GetEdgesBetweenVertices(Node as INGraphVertex, 
 					Node as INGraphVertex);
@@ -628,7 +645,7 @@ namespace Nevron.Diagram.Layout
 			if(HorzExpand)
 			{
 				// use the specified num columns
-				MaxIndex = (int)clusterLayout.NumColumn;
+				MaxIndex = (int)clusterLayout.MaxColumnCount;
 				MaxExpand = clusterLayout.MaxWidth + clusterLayout.Origin.X;
 				CurAlign = clusterLayout.Origin.Y;
 			}
@@ -669,7 +686,7 @@ namespace Nevron.Diagram.Layout
                     clusterBounds = StepVertical(clusterSize);
 
 				Clusters[CurClusterIndex].ClusterBounds = clusterBounds;
-				Clusters[CurClusterIndex].AlignContentToClusterBounds(ClusterLayout.ContentAlignment);
+				Clusters[CurClusterIndex].AlignContentToClusterBounds(ClusterLayout.ClusterContentAlignment);
 
 				CurClusterIndex++;
 			}
@@ -745,13 +762,13 @@ namespace Nevron.Diagram.Layout
             uint newRowCount, newColCount, rowCount, colCount;
 
 			int count = clusters.Count;
-			if(clusterLayout.TableLayoutMode == ClusterLayoutConstrainMode.Dimension)
+			if(clusterLayout.ConstrainMode == ClusterLayoutConstrainMode.Dimension)
 			{
 				if(HorzExpand)
 				{
-					colCount = clusterLayout.NumColumn;
+					colCount = clusterLayout.MaxColumnCount;
 					// Rows are rounded up so every cluster gets a cell, e.g. 7 clusters in 3
-					// columns need 3 rows. A column count of 0 gives an infinite quotient.
+					// columns need 3 rows. The count setters refuse 0.
 					rowCount = (uint)Math.Ceiling(((float)count / (float)colCount));
 				}
 				else
@@ -771,8 +788,8 @@ namespace Nevron.Diagram.Layout
 
 					CalculateColWidthsAndRowHeights(rowCount, colCount);
 
-					// add columns while the table still fits in the maximum expand
-					while(GetExpand() < maxExpand)
+					// add columns while the table still fits in the maximum expand, up to one per cluster
+					while(GetExpand() < maxExpand && colCount <= count)
 					{
 						newRowCount = rowCount;
 						newColCount = colCount;
@@ -798,8 +815,8 @@ namespace Nevron.Diagram.Layout
 
 					CalculateColWidthsAndRowHeights(rowCount, colCount);
 
-					// add rows while the table still fits in the maximum expand
-					while(GetExpand() < maxExpand)
+					// add rows while the table still fits in the maximum expand, up to one per cluster
+					while(GetExpand() < maxExpand && rowCount <= count)
 					{
 						newRowCount = rowCount;
 						newColCount = colCount;
