@@ -95,7 +95,7 @@ Imports System.ComponentModel
             Style.FillStyle = New NColorFillStyle(Value)
         End Set
     End Property
-    ReadOnly Property ShapeType() As ToolboxPanel.Shapes Implements IEvbeniaObj.ShapeType
+    ReadOnly Property ShapeType() As ToolboxPanel.Shapes
         Get
             Return ToolboxPanel.Shapes.shpCLOUD
         End Get
@@ -352,7 +352,7 @@ Imports System.ComponentModel
     End Sub
 #End Region
 #Region " NEW Drawing Methods "
-    Public Function CanDrawObject(ByVal ClickPoint As PointF, ByVal PointsQueue As Queue, ByVal shiftKey As Boolean) As Boolean
+    Public Function CanDrawObject(ByVal ClickPoint As PointF, ByVal PointsQueue As Queue, ByVal shiftKey As Boolean) As Boolean Implements IEvbeniaObj.CanDrawObject
         Dim StartPoint As Object = PointsQueue.Peek
         ' Drawing needs the click to differ from the first queued point in both X and Y. From
         ' (10,10), a click at (10,40) returns False.

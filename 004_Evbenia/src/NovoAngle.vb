@@ -14,7 +14,7 @@ Imports Nevron.Dom
 
     <[Property]("Font", "F")> <System.ComponentModel.DescriptionAttribute("Set the font style of the text"), _
            System.ComponentModel.CategoryAttribute("Text")> _
-    Public Property myFont() As Font
+    Public Property myFont() As Font Implements IEvbeniaObj.myFont
         Get
             If Me._lineLabel.Style.TextStyle Is Nothing Then
                 Me._lineLabel.Style.TextStyle = New NTextStyle(New Font("Verdana", 10, Drawing.FontStyle.Regular, GraphicsUnit.Point))
@@ -138,7 +138,7 @@ Imports Nevron.Dom
         End Set
     End Property
     
-    ReadOnly Property ShapeType() As ToolboxPanel.Shapes Implements IEvbeniaObj.ShapeType
+    ReadOnly Property ShapeType() As ToolboxPanel.Shapes
         Get
             Return ToolboxPanel.Shapes.shpANGLE
         End Get
@@ -260,7 +260,7 @@ Public ReadOnly Property oAngle() As Double
 
     End Sub
 
-    Public Overloads Function CanDrawObject(ByVal ClickPoint As System.Drawing.PointF, ByVal PointsQueue As System.Collections.Queue, ByVal shiftKey As Boolean) As Boolean
+    Public Overloads Function CanDrawObject(ByVal ClickPoint As System.Drawing.PointF, ByVal PointsQueue As System.Collections.Queue, ByVal shiftKey As Boolean) As Boolean Implements IEvbeniaObj.CanDrawObject
         Dim LastPoint = PointsQueue.Peek
         If ClickPoint.X <= 0 Then Return False
         If ClickPoint.Y <= 0 Then Return False
@@ -429,11 +429,11 @@ Public ReadOnly Property oAngle() As Double
 
     Private SupportsTrans As Boolean = True
 
-    Public Sub DoneEditing(ByVal sender As Object) Implements IEvbeniaObj.DoneEditing
+    Public Sub DoneEditing(ByVal sender As Object)
 
     End Sub
 
-    Public Sub SetLabelToEdit() Implements IEvbeniaObj.SetLabelToEdit
+    Public Sub SetLabelToEdit()
 
     End Sub
 End Class

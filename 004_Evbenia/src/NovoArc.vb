@@ -195,7 +195,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
     End Sub
 
 
-    Public Function DrawObject(ByVal ClickPoint As System.Drawing.PointF, ByVal PointsQueue As System.Collections.Queue, Optional ByVal shiftKey As Boolean = False, Optional ByVal FinalDraw As Boolean = True) As Object
+    Public Function DrawObject(ByVal ClickPoint As System.Drawing.PointF, ByVal PointsQueue As System.Collections.Queue, Optional ByVal shiftKey As Boolean = False, Optional ByVal FinalDraw As Boolean = True) As Object Implements IEvbeniaObj.DrawObject
         FillColour = mainFrm.pnlColour.FillColour
         StrokeColour = mainFrm.pnlColour.BorderColour
         If CanDrawObject(ClickPoint, PointsQueue, shiftKey) = True Then
@@ -206,7 +206,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
         End If
     End Function
 
-    Public Function CanDrawObject(ByVal ClickPoint As System.Drawing.PointF, ByVal PointsQueue As System.Collections.Queue, ByVal shiftKey As Boolean) As Boolean
+    Public Function CanDrawObject(ByVal ClickPoint As System.Drawing.PointF, ByVal PointsQueue As System.Collections.Queue, ByVal shiftKey As Boolean) As Boolean Implements IEvbeniaObj.CanDrawObject
         Dim aStartPoint As Object = PointsQueue.Peek
         If ClickPoint.X <= 0 Then Return False
         If ClickPoint.Y <= 0 Then Return False
@@ -217,7 +217,7 @@ Imports System.Runtime.Serialization.Formatters.Binary
 
     End Function
 
-    Function Serialize() As String Implements IEvbeniaObj.Serialize
+    Function Serialize() As String
         Dim bf As BinaryFormatter = New BinaryFormatter
         Dim theArray As Byte()
         Dim ms As MemoryStream = New MemoryStream
@@ -236,11 +236,11 @@ Imports System.Runtime.Serialization.Formatters.Binary
         Return rObj
     End Function
 
-    Public Sub DoneEditing(ByVal sender As Object) Implements IEvbeniaObj.DoneEditing
+    Public Sub DoneEditing(ByVal sender As Object)
 
     End Sub
 
-    Public Sub SetLabelToEdit() Implements IEvbeniaObj.SetLabelToEdit
+    Public Sub SetLabelToEdit()
     End Sub
     Public Property myFont() As Font Implements IEvbeniaObj.myFont
         Get

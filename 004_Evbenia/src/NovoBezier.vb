@@ -30,7 +30,7 @@ Imports Nevron.Diagram
     <[Property]("Line Weight", "1,2,3,4,5,6,7,8,9"), _
                   System.ComponentModel.Category("Size"), _
                   System.ComponentModel.Description("Set the stroke weight for this line")> _
-                  Public Property Weight() As Integer Implements Evbenia.IEvbeniaObj.Weight
+                  Public Property Weight() As Integer
         Get
             If Style.StrokeStyle Is Nothing Then
                 Style.StrokeStyle = _
@@ -53,7 +53,7 @@ Imports Nevron.Diagram
 
 
     <[Property]("Line Type", "Solid,Dash,Dot,DashDot")> _
-    Public Property LType() As LinePattern Implements Evbenia.IEvbeniaObj.LType
+    Public Property LType() As LinePattern
         Get
             Return Style.StrokeStyle.Pattern
 
@@ -94,7 +94,7 @@ Imports Nevron.Diagram
 
     End Property
 
-    Public Property StrokeColour() As Color Implements Evbenia.IEvbeniaObj.StrokeColour
+    Public Property StrokeColour() As Color
 
         Get
             If Style.StrokeStyle Is Nothing Then Style.StrokeStyle = New NStrokeStyle(1, mainFrm.pnlColour.BorderColour)
@@ -115,7 +115,7 @@ Imports Nevron.Diagram
 
     End Property
 
-    Public Property FillColour() As Color Implements Evbenia.IEvbeniaObj.FillColour
+    Public Property FillColour() As Color
 
         Get
             If Style.StrokeStyle Is Nothing Then Style.StrokeStyle = New NStrokeStyle(1, mainFrm.pnlColour.BorderColour)
@@ -156,7 +156,7 @@ Imports Nevron.Diagram
         End Set
     End Property
 
-    Public ReadOnly Property ShapeType() As Evbenia.ToolboxPanel.Shapes Implements Evbenia.IEvbeniaObj.ShapeType
+    Public ReadOnly Property ShapeType() As Evbenia.ToolboxPanel.Shapes
         Get
             Return ToolboxPanel.Shapes.shpBEZIER
 
@@ -318,11 +318,11 @@ Imports Nevron.Diagram
         Return Obj
     End Function
 
-    Public Sub DoneEditing(ByVal sender As Object) Implements Evbenia.IEvbeniaObj.DoneEditing
+    Public Sub DoneEditing(ByVal sender As Object)
 
     End Sub
 
-    Public Sub SetLabelToEdit() Implements Evbenia.IEvbeniaObj.SetLabelToEdit
+    Public Sub SetLabelToEdit()
 
     End Sub
 

@@ -21,7 +21,7 @@ Friend Class NovoCloud
  Private SupportsTrans As Boolean = True
 #End Region
 
- Public Function NovoClone() As Object
+ Public Function NovoClone() As Object Implements IEvbeniaObj.NovoClone
   Dim retval As New NovoCloud()
   retval.Rotation = Rotation
   retval.Style.FillStyle = CType(CType(style.FillStyle, Nevron.[Dom].NAttribute).Clone(), NFillStyle)
@@ -109,7 +109,7 @@ Friend Class NovoCloud
  ''' PointsQueue must not be empty, since Peek on an empty Queue throws; its head is the drag start
  ''' point.
  ''' </summary>
- Public Function CanDrawObject(ByVal ClickPoint As PointF, ByVal PointsQueue As Queue, ByVal shiftKey As Boolean) As Boolean
+ Public Function CanDrawObject(ByVal ClickPoint As PointF, ByVal PointsQueue As Queue, ByVal shiftKey As Boolean) As Boolean Implements IEvbeniaObj.CanDrawObject
   'start by looking at the first point in our points list
   Dim StartPoint As Object = PointsQueue.Peek
 
@@ -197,7 +197,7 @@ Friend Class NovoCloud
  End Function
 
  'draw a cloud shape
- Public Function DrawObject(ByVal ClickPoint As PointF, ByVal PointsQueue As Queue, Optional ByVal shiftKey As Boolean = False, Optional ByVal FinalDraw As Boolean = True)
+ Public Function DrawObject(ByVal ClickPoint As PointF, ByVal PointsQueue As Queue, Optional ByVal shiftKey As Boolean = False, Optional ByVal FinalDraw As Boolean = True) Implements IEvbeniaObj.DrawObject
   ' Each draw takes the current palette colours.
   FillColour = mdGlobals.mainFrm.pnlColour.FillColour
   StrokeColour = mdGlobals.mainFrm.pnlColour.BorderColour
@@ -325,7 +325,7 @@ Friend Class NovoCloud
  ''' <summary>
  ''' Get the vertex shape type
  ''' </summary>
- Public ReadOnly Property ShapeType() As ToolboxPanel.Shapes Implements IEvbeniaObj.ShapeType
+ Public ReadOnly Property ShapeType() As ToolboxPanel.Shapes
   Get
    Return ToolboxPanel.Shapes.shpCLOUD
   End Get
@@ -386,7 +386,7 @@ Friend Class NovoCloud
   Get
    ' Height is the distance between ports 0 and 1, which depends on setports adding top then
    ' bottom first.
-   Dim Hline As NLine = New NLine(DirectCast(Me.Ports.GetChildAt(0), NPoint).Center, DirectCast(Me.Ports.GetChildAt(1), NPoint).Center)
+   Dim Hline As NLine = New NLine(DirectCast(Me.Ports.GetChildAt(0), NPort).Center, DirectCast(Me.Ports.GetChildAt(1), NPort).Center)
    ' Model length times the scale factor gives document units, e.g. 25 at factor 2 shows as 50.
    _Height = CType(System.Math.Round(CType(Hline.Length * mdGlobals._CurrentScaleFactor, Double), 2), Single)
    Return _Height.ToString() & mdGlobals.mainFrm.pnlView.NDrawingDocument1.CustomWorldMeasurementUnit.Abbreviation.ToString()
@@ -433,7 +433,7 @@ Friend Class NovoCloud
  Public Property myWidth() As String
   Get
    ' Width is the distance between ports 2 and 3, the left and right ports from setports.
-   Dim line As New NLine(DirectCast(Me.Ports.GetChildAt(2), NPoint).Center, DirectCast(Me.Ports.GetChildAt(3), NPoint).Center)
+   Dim line As New NLine(DirectCast(Me.Ports.GetChildAt(2), NPort).Center, DirectCast(Me.Ports.GetChildAt(3), NPort).Center)
    Return System.Math.Round(CType(line.Length, Double), 2).ToString & mdGlobals.mainFrm.pnlView.drawDocument.CustomWorldMeasurementUnit.Abbreviation
   End Get
   Set(ByVal Value As String)
@@ -489,7 +489,7 @@ Friend Class NovoCloud
  <Category("Text")> _
  <[Property]("Font", "F")> _
  <Description("Set the font style of the text")> _
- Public Overridable Property myFont() As Font
+ Public Overridable Property myFont() As Font Implements IEvbeniaObj.myFont
   Get
    If _textLabel.TextStyle Is Nothing Then
     _textLabel.TextStyle = New NTextStyle(New Font("Verdana", 12, FontStyle.Regular, GraphicsUnit.Point))

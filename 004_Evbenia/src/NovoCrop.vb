@@ -23,7 +23,7 @@
     ''' <summary>
     ''' A crop reports itself as the rectangle tool.
     ''' </summary>
-    Public ReadOnly Property ShapeType() As ToolboxPanel.Shapes Implements IEvbeniaObj.ShapeType
+    Public ReadOnly Property ShapeType() As ToolboxPanel.Shapes
         Get
             Return ToolboxPanel.Shapes.shpRECTANGLE
         End Get
@@ -78,10 +78,10 @@
         End Get
     End Property
 
-    Public Sub DoneEditing(ByVal sender As Object) Implements IEvbeniaObj.DoneEditing
+    Public Sub DoneEditing(ByVal sender As Object)
 
     End Sub
-    Public Sub SetLabelToEdit() Implements IEvbeniaObj.SetLabelToEdit
+    Public Sub SetLabelToEdit()
     End Sub
     Public Property myFont() As System.Drawing.Font Implements IEvbeniaObj.myFont
         Get

@@ -68,7 +68,7 @@ End Class
     Dim LastDrawn As NGraphVertex
     Dim _LineEndSize As Integer
 
-    Public Overloads Property Weight() As Integer Implements Evbenia.IEvbeniaObj.Weight
+    Public Overloads Property Weight() As Integer
         Get
             If Style.StrokeStyle Is Nothing Then
                 Style.StrokeStyle = _
@@ -94,7 +94,7 @@ End Class
     End Property
 
 
-    Public Overloads Property StrokeColour() As Color Implements Evbenia.IEvbeniaObj.StrokeColour
+    Public Overloads Property StrokeColour() As Color
 
         Get
             If Style.StrokeStyle Is Nothing Then
@@ -119,7 +119,7 @@ End Class
 
     End Property
 
-    Public Overloads Property LType() As LinePattern Implements Evbenia.IEvbeniaObj.LType
+    Public Overloads Property LType() As LinePattern
         Get
             Return Style.StrokeStyle.Pattern
 
@@ -132,7 +132,7 @@ End Class
 
     End Property
 
-    Public Overloads Property FillColour() As Color Implements Evbenia.IEvbeniaObj.FillColour
+    Public Overloads Property FillColour() As Color
 
         Get
             If Style.StrokeStyle Is Nothing Then
@@ -149,7 +149,7 @@ End Class
 
     End Property
 
-    Public ReadOnly Property ShapeType() As Evbenia.ToolboxPanel.Shapes Implements Evbenia.IEvbeniaObj.ShapeType
+    Public ReadOnly Property ShapeType() As Evbenia.ToolboxPanel.Shapes
         Get
             Return ToolboxPanel.Shapes.shpARROW
 
@@ -405,9 +405,9 @@ End Class
     Private Sub AddPorts()
         Ports.AddChild(New NPort(Center))
         Ports.AddChild(New NPort(Bounds.Location))
-        Ports.AddChild(New NPort(New PointF(Bounds.Top, Bounds.Right)))
-        Ports.AddChild(New NPort(New PointF(Bounds.Bottom, Bounds.Left)))
-        Ports.AddChild(New NPort(New PointF(Bounds.Bottom, Bounds.Right)))
+        Ports.AddChild(New NPort(New PointF(Bounds.Right, Bounds.Top)))
+        Ports.AddChild(New NPort(New PointF(Bounds.Left, Bounds.Bottom)))
+        Ports.AddChild(New NPort(New PointF(Bounds.Right, Bounds.Bottom)))
 
     End Sub
 
@@ -476,11 +476,11 @@ End Class
     End Function
 
 
-    Public Sub DoneEditing(ByVal sender As Object) Implements Evbenia.IEvbeniaObj.DoneEditing
+    Public Sub DoneEditing(ByVal sender As Object)
 
     End Sub
 
-    Public Sub SetLabelToEdit() Implements Evbenia.IEvbeniaObj.SetLabelToEdit
+    Public Sub SetLabelToEdit()
 
     End Sub
 

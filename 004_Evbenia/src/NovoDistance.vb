@@ -190,7 +190,7 @@
         End Set
     End Property
 
-    Public ReadOnly Property ShapeType() As ToolboxPanel.Shapes Implements IEvbeniaObj.ShapeType
+    Public ReadOnly Property ShapeType() As ToolboxPanel.Shapes
         Get
             Return ToolboxPanel.Shapes.shpDISTANCE
         End Get
@@ -341,10 +341,10 @@
         Return MyBase.OnBoundsChanging(newBounds)
     End Function
 
-    Public Sub DoneEditing(ByVal sender As Object) Implements IEvbeniaObj.DoneEditing
+    Public Sub DoneEditing(ByVal sender As Object)
 
     End Sub
-    Public Sub SetLabelToEdit() Implements IEvbeniaObj.SetLabelToEdit
+    Public Sub SetLabelToEdit()
 
     End Sub
 

@@ -15,6 +15,11 @@ Public Class RotateBmp
         Return myBmp
     End Function
 
+    ''' <summary>The picture box's name for RotateBitmap.</summary>
+    Public Shared Function b(ByVal bm_in As Bitmap, ByVal _rot As Single) As Bitmap
+        Return RotateBitmap(bm_in, _rot)
+    End Function
+
     Public Shared Function RotateBitmap(ByVal bm_in As Bitmap, ByVal _rot As Single) As Bitmap
         Dim rot_cos, rot_sin As Single
         Dim bm_out As Bitmap
@@ -149,9 +154,9 @@ Public Class NovoOutputDetails
 
     Public ReadOnly Property PaperSizeinPixels As System.Drawing.Size
         Get
-            ' Each side is divided by 25 and multiplied by 72, so 250 becomes 720. PaperSize must
-            ' be set.
-            Return New Size(PaperSize.Size.Width / 25.0F * 72.0F, PaperSize.Size.Height / 25.0F * 72.0F)
+            ' Each side in mm is divided by 25.4 and multiplied by 72 (points), so 254 becomes 720.
+            ' PaperSize must be set.
+            Return New Size(PaperSize.Size.Width / 25.4F * 72.0F, PaperSize.Size.Height / 25.4F * 72.0F)
         End Get
     End Property
 
@@ -216,6 +221,12 @@ Public Class MemoryBlock
     Public Declare Unicode Sub GlobalMemoryStatus Lib "Kernel32" (ByRef theMemoryStatus As MEMORYSTATUS)
 
     Public Shared Function GetFreePhysical() As Long
+        ' Kernel32 is missing under Mono on Linux: the kernel's MemAvailable figure (kB) is read.
+        If Environment.OSVersion.Platform = PlatformID.Unix AndAlso System.IO.File.Exists("/proc/meminfo") Then
+            For Each line As String In System.IO.File.ReadAllLines("/proc/meminfo")
+                If line.StartsWith("MemAvailable:") Then Return CLng(line.Split(New Char() {" "c}, StringSplitOptions.RemoveEmptyEntries)(1)) * 1024
+            Next
+        End If
         Dim Memory As MEMORYSTATUS
 
         GlobalMemoryStatus(Memory)

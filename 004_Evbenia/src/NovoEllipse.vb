@@ -226,9 +226,9 @@ Imports Evbenia.mdGlobals
     <System.ComponentModel.Description("Area of this Object (read/only)"), [Property]("Area", ""), System.ComponentModel.Category("Size")> _
     Public ReadOnly Property Area() As String
         Get
-            ' Ellipse area π·(W/2)·(H/2): W 20 and H 10 at scale factor 1 give 157.08 plus the
-            ' squared unit.
-            Return CStr(System.Math.Round(3.14159 * (Width / 2 * (Height / 2)) * _CurrentScaleFactor, 2)) & mainFrm.pnlView.drawDocument.CustomWorldMeasurementUnit.Abbreviation & "²"
+            ' Ellipse area π·(W/2)·(H/2) times the squared scale factor: W 20 and H 10 at scale
+            ' factor 1 give 157.08 plus the squared unit.
+            Return CStr(System.Math.Round(3.14159 * (Width / 2 * (Height / 2)) * _CurrentScaleFactor ^ 2, 2)) & mainFrm.pnlView.drawDocument.CustomWorldMeasurementUnit.Abbreviation & "²"
         End Get
     End Property
     ''' <summary>
@@ -237,9 +237,8 @@ Imports Evbenia.mdGlobals
     <System.ComponentModel.Description("Circumference of this Object (read/only)"), [Property]("Circumference", ""), System.ComponentModel.Category("Size")> _
     Public ReadOnly Property Circumference() As Double
         Get
-            ' The division by 2 binds only to Height squared: W 20 and H 10 at scale factor 1 give
-            ' 6.28318·√450 = 133.29.
-            Return System.Math.Round(6.28318 * System.Math.Sqrt(Math.Pow(Width, 2) + Math.Pow(Height, 2) / 2) * _CurrentScaleFactor, 2)
+            ' 2π·√((a² + b²) / 2) over the half axes: a 10 x 10 circle at scale factor 1 gives 31.42.
+            Return System.Math.Round(6.28318 * System.Math.Sqrt((Math.Pow(Width / 2, 2) + Math.Pow(Height / 2, 2)) / 2) * _CurrentScaleFactor, 2)
         End Get
     End Property
 
@@ -267,7 +266,7 @@ Imports Evbenia.mdGlobals
     ''' Font for the Text of this Object
     ''' </summary>
     <System.ComponentModel.Category("Text"), System.ComponentModel.Description("Set the font style of the text"), [Property]("Font", "F")> _
-    Public Property myFont() As Font
+    Public Property myFont() As Font Implements IEvbeniaObj.myFont
         Get
 
             ' With no text style yet, the font defaults to Verdana 12 point.

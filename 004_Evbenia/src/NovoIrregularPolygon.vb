@@ -101,7 +101,7 @@ Imports Nevron.Dom
         MyBase.New()
     End Sub
 
-    Public ReadOnly Property ShapeType() As ToolboxPanel.Shapes Implements IEvbeniaObj.ShapeType
+    Public ReadOnly Property ShapeType() As ToolboxPanel.Shapes
         Get
             Return ToolboxPanel.Shapes.shpIPOLYGON
         End Get
@@ -124,7 +124,7 @@ Imports Nevron.Dom
         ' this always returns nothing
     End Function
 
-    Public Property StrokeColour() As Color Implements IEvbeniaObj.StrokeColour
+    Public Property StrokeColour() As Color
         Get
             ' A missing stroke is created 2 wide, so reading the colour also installs a border.
             If Style.StrokeStyle Is Nothing Then Style.StrokeStyle = New Nevron.GraphicsCore.NStrokeStyle(2, mainFrm.pnlColour.BorderColour)
@@ -138,7 +138,7 @@ Imports Nevron.Dom
 
     <[Property]("Border Type", "Solid,Dash,Dot,DashDot"), Description("Set the line type for this Border"), _
        Category("Style")> _
-    Public Property LType() As LinePattern Implements IEvbeniaObj.LType
+    Public Property LType() As LinePattern
         Get
             Return Style.StrokeStyle.Pattern
         End Get
@@ -148,7 +148,7 @@ Imports Nevron.Dom
     End Property
 
 
-    Public Property FillColour() As Color Implements IEvbeniaObj.FillColour
+    Public Property FillColour() As Color
         Get
             ' Reading the colour installs a black fill when there is none, so the getter changes
             ' the style.
@@ -162,16 +162,16 @@ Imports Nevron.Dom
     End Property
 
 
-    Public Sub SetLabelToEdit() Implements IEvbeniaObj.SetLabelToEdit
+    Public Sub SetLabelToEdit()
 
     End Sub
 
-    Public Sub DoneEditing(ByVal sender As Object) Implements IEvbeniaObj.DoneEditing
+    Public Sub DoneEditing(ByVal sender As Object)
 
     End Sub
 
 
-    Public ReadOnly Property GetDocument() As Nevron.Diagram.NDrawingDocument Implements IEvbeniaObj.GetDocument
+    Public ReadOnly Property GetDocument() As Nevron.Diagram.NDrawingDocument
         Get
             Dim rtn As Object = RootNode
             Dim cntr As Integer

@@ -357,7 +357,7 @@ Class NovoEraser
 
     End Function
 
-    Public ReadOnly Property GetDocument() As NDrawingDocument Implements IEvbeniaObj.GetDocument
+    Public ReadOnly Property GetDocument() As NDrawingDocument
         Get
 
             Dim NodeCount As Integer
@@ -373,12 +373,12 @@ Class NovoEraser
         End Get
     End Property
 
-    Public Sub DoneEditing(ByVal sender As Object) Implements IEvbeniaObj.DoneEditing
+    Public Sub DoneEditing(ByVal sender As Object)
     End Sub
-    Public Sub SetLabelToEdit() Implements IEvbeniaObj.SetLabelToEdit
+    Public Sub SetLabelToEdit()
     End Sub
 
-    ReadOnly Property ShapeType() As ToolboxPanel.Shapes Implements IEvbeniaObj.ShapeType
+    ReadOnly Property ShapeType() As ToolboxPanel.Shapes
         Get
 
         End Get

@@ -28,7 +28,7 @@ Imports Nevron.Dom
 
     <[Property]("End Cap Size", "1,2,3,4,5,6,7,8,9")> _
         <Category("End Caps"), Description("Set the size of the line ending shape.")> _
-    Public Property LineEndSize() As Integer Implements IEvbeniaObj.LineEndSize
+    Public Property LineEndSize() As Integer
         Get
             Return _LineEndSize
         End Get
@@ -44,7 +44,7 @@ Imports Nevron.Dom
 
     <[Property]("Line Weight", "1,2,3,4,5,6,7,8,9"), Description("Set the stroke weight for this line")> _
     <Category("Size")> _
-        Public Property Weight() As Integer Implements IEvbeniaObj.Weight
+        Public Property Weight() As Integer
         Get
             ' Reading the weight creates a 1-wide stroke if none exists, so the getter never
             ' returns from a Nothing stroke.
@@ -58,7 +58,7 @@ Imports Nevron.Dom
     End Property
 
     <[Property]("Line Type", "Solid,Dash,Dot,DashDot")> _
-    Public Property LType() As LinePattern Implements IEvbeniaObj.LType
+    Public Property LType() As LinePattern
         Get
             Return Style.StrokeStyle.Pattern
         End Get
@@ -70,7 +70,7 @@ Imports Nevron.Dom
 
     <Description("Set the line ending shape."), Category("End Caps"), _
          [Property]("Line Head", "Closed Arrow,Open Arrow,Circle,Square,None")> _
-    Public Property Head() As ArrowheadShape Implements IEvbeniaObj.Head
+    Public Property Head() As ArrowheadShape
         Get
             Return Style.StartArrowheadStyle.Shape
         End Get
@@ -81,7 +81,7 @@ Imports Nevron.Dom
 
     <Description("Set the shape of the line's end."), Category("End Caps"), _
      [Property]("Line Tail", "Closed Arrow,Open Arrow,Circle,Square,None")> _
-    Public Property Tail() As ArrowheadShape Implements IEvbeniaObj.Tail
+    Public Property Tail() As ArrowheadShape
         Get
             Return Style.EndArrowheadStyle.Shape
         End Get
@@ -90,7 +90,7 @@ Imports Nevron.Dom
         End Set
     End Property
 
-    Public Property StrokeColour() As Color Implements IEvbeniaObj.StrokeColour
+    Public Property StrokeColour() As Color
         Get
             If Style.StrokeStyle Is Nothing Then Style.StrokeStyle = New Nevron.GraphicsCore.NStrokeStyle(1, mainFrm.pnlColour.BorderColour)
             Return Style.StrokeStyle.Color
@@ -105,7 +105,7 @@ Imports Nevron.Dom
         End Set
     End Property
 
-    Public Property FillColour() As Color Implements IEvbeniaObj.FillColour
+    Public Property FillColour() As Color
         Get
             If Style.StrokeStyle Is Nothing Then Style.StrokeStyle = New Nevron.GraphicsCore.NStrokeStyle(1, mainFrm.pnlColour.BorderColour)
             Return Style.StrokeStyle.Color
@@ -118,7 +118,7 @@ Imports Nevron.Dom
 
     <Description("Fill the line's end shapes."), Category("End Caps"), _
          [Property]("Fill Line Ends", "Yes,No")> _
-    Public Property FillEnds() As Boolean Implements IEvbeniaObj.FillEnds
+    Public Property FillEnds() As Boolean
         Get
             ' Only the start arrowhead is checked; the end arrowhead is assumed to match.
             Return Not (Style.StartArrowheadStyle.FillStyle Is Nothing)
@@ -135,14 +135,14 @@ Imports Nevron.Dom
         End Set
     End Property
 
-    Public ReadOnly Property ShapeType() As ToolboxPanel.Shapes Implements IEvbeniaObj.ShapeType
+    Public ReadOnly Property ShapeType() As ToolboxPanel.Shapes
         Get
             Return ToolboxPanel.Shapes.shpLINE
         End Get
     End Property
 
     <[Property]("Line Length", "")> _
-    Public ReadOnly Property LLength() As String Implements IEvbeniaObj.LLength
+    Public ReadOnly Property LLength() As String
         Get
             ' Length in world units times the current scale factor, rounded to two places, plus
             ' the unit abbreviation. For example, 123.456 at scale 0.5 gives "61.73" followed by
@@ -259,7 +259,7 @@ Imports Nevron.Dom
         End If
     End Function
 
-    Public ReadOnly Property GetDocument() As Nevron.Diagram.NDrawingDocument Implements IEvbeniaObj.GetDocument
+    Public ReadOnly Property GetDocument() As Nevron.Diagram.NDrawingDocument
         Get
             Dim rtn As Object = RootNode
             Dim cntr As Integer
@@ -273,11 +273,11 @@ Imports Nevron.Dom
         End Get
     End Property
 
-    Public Sub DoneEditing(ByVal sender As Object) Implements IEvbeniaObj.DoneEditing
+    Public Sub DoneEditing(ByVal sender As Object)
 
     End Sub
 
-    Public Sub SetLabelToEdit() Implements IEvbeniaObj.SetLabelToEdit
+    Public Sub SetLabelToEdit()
     End Sub
 
     ''' <summary>

@@ -99,7 +99,7 @@ Class NovoPictureBox
         End Set
     End Property
 
-    Public Shadows Property FillColour() As System.Drawing.Color Implements IEvbeniaObj.FillColour
+    Public Shadows Property FillColour() As System.Drawing.Color
         Get
             ' Always white, and the setter ignores its value, so the FillColour assignment in
             ' DrawObject has no effect.
@@ -110,7 +110,7 @@ Class NovoPictureBox
         End Set
     End Property
 
-    Public ReadOnly Property ShapeType() As ToolboxPanel.Shapes Implements IEvbeniaObj.ShapeType
+    Public ReadOnly Property ShapeType() As ToolboxPanel.Shapes
         Get
             Return ToolboxPanel.Shapes.shpRECTANGLE
         End Get
@@ -293,7 +293,7 @@ Class NovoPictureBox
         End Set
     End Property
 
-    Public Property myFont() As Font
+    Public Property myFont() As Font Implements IEvbeniaObj.myFont
         Get
             If Style.TextStyle Is Nothing Then Style.TextStyle = New NTextStyle(New Font("Verdana", 10, FontStyle.Regular, System.Drawing.GraphicsUnit.Point))
             ' The font is rebuilt in points from the text style's em size, so callers get a new
@@ -365,13 +365,13 @@ Class NovoPictureBox
         End Get
     End Property
 
-    Public ReadOnly Property getHeight() As Single Implements IEvbeniaObj.getHeight
+    Public ReadOnly Property getHeight() As Single
         Get
             Return _height
         End Get
     End Property
 
-    Public ReadOnly Property getWidth() As Single Implements IEvbeniaObj.getWidth
+    Public ReadOnly Property getWidth() As Single
         Get
             Return _width
         End Get

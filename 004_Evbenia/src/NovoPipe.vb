@@ -23,7 +23,7 @@ Imports Nevron.Diagram.Layout
         Return CType(CType(Me.Clone, NDiagramNode), NovoPipe)
     End Function
 
-    Public Property Weight() As Integer Implements IEvbeniaObj.Weight
+    Public Property Weight() As Integer
         Get
             ' Creates the stroke lazily with width 1 and the panel's border colour.
             If Style.StrokeStyle Is Nothing Then Style.StrokeStyle = New NStrokeStyle(1, mainFrm.pnlColour.BorderColour)
@@ -35,7 +35,7 @@ Imports Nevron.Diagram.Layout
         End Set
     End Property
 
-    Public Property StrokeColour() As System.Drawing.Color Implements IEvbeniaObj.StrokeColour
+    Public Property StrokeColour() As System.Drawing.Color
         Get
             If Style.StrokeStyle Is Nothing Then Style.StrokeStyle = New NStrokeStyle(1, mainFrm.pnlColour.BorderColour)
             Return Style.StrokeStyle.Color
@@ -46,7 +46,7 @@ Imports Nevron.Diagram.Layout
         End Set
     End Property
 
-    Public Property LType() As Nevron.GraphicsCore.LinePattern Implements IEvbeniaObj.LType
+    Public Property LType() As Nevron.GraphicsCore.LinePattern
         Get
             Return Style.StrokeStyle.Pattern
         End Get
@@ -55,7 +55,7 @@ Imports Nevron.Diagram.Layout
         End Set
     End Property
 
-    Public Property FillColour() As System.Drawing.Color Implements IEvbeniaObj.FillColour
+    Public Property FillColour() As System.Drawing.Color
         Get
             ' Without a fill, black is used and stored.
             If Style.FillStyle Is Nothing Then Style.FillStyle = New NColorFillStyle(Color.Black)
@@ -170,7 +170,7 @@ Imports Nevron.Diagram.Layout
         End Set
     End Property
 
-    Public Property myFont() As Font
+    Public Property myFont() As Font Implements IEvbeniaObj.myFont
         Get
             If Me.Style.TextStyle Is Nothing Then
                 Me.Style.TextStyle = New NTextStyle(New Font("Verdana", 10, FontStyle.Regular, GraphicsUnit.Point))
@@ -267,7 +267,7 @@ Imports Nevron.Diagram.Layout
         Return True
     End Function
 
-    Function DrawObject(ByVal ClickPoint As PointF, ByVal PointsQueue As Queue, Optional ByVal shiftKey As Boolean = False, Optional ByVal FinalDraw As Boolean = True)
+    Function DrawObject(ByVal ClickPoint As PointF, ByVal PointsQueue As Queue, Optional ByVal shiftKey As Boolean = False, Optional ByVal FinalDraw As Boolean = True) Implements IEvbeniaObj.DrawObject
         Dim newqueue As Queue
 
         Me.FillColour = mainFrm.pnlColour.FillColour
@@ -287,9 +287,9 @@ Imports Nevron.Diagram.Layout
         End If
     End Function
 
-    Public Sub DoneEditing(ByVal sender As Object) Implements IEvbeniaObj.DoneEditing
+    Public Sub DoneEditing(ByVal sender As Object)
     End Sub
 
-    Public Sub SetLabelToEdit() Implements IEvbeniaObj.SetLabelToEdit
+    Public Sub SetLabelToEdit()
     End Sub
 End Class

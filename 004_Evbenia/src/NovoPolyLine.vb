@@ -132,7 +132,7 @@ Friend Class NovoPolyLine : Inherits NPolyline : Implements IEvbeniaObj
         End Set
     End Property
 
-    Public ReadOnly Property ShapeType() As ToolboxPanel.Shapes Implements IEvbeniaObj.ShapeType
+    Public ReadOnly Property ShapeType() As ToolboxPanel.Shapes
         Get
             Return ToolboxPanel.Shapes.shpPOLYLINE
         End Get
@@ -220,7 +220,7 @@ Friend Class NovoPolyLine : Inherits NPolyline : Implements IEvbeniaObj
         Me.Style.EndArrowheadStyle.StrokeStyle = Me.Style.StrokeStyle
     End Sub
 
-    Public Function CanDrawObject(ByVal ClickPoint As System.Drawing.PointF, ByVal PointsQueue As System.Collections.Queue, ByVal shiftKey As Boolean) As Boolean
+    Public Function CanDrawObject(ByVal ClickPoint As System.Drawing.PointF, ByVal PointsQueue As System.Collections.Queue, ByVal shiftKey As Boolean) As Boolean Implements IEvbeniaObj.CanDrawObject
 
         ' Peek returns the oldest queued point and throws InvalidOperationException on an empty
         ' queue.
@@ -251,7 +251,7 @@ Friend Class NovoPolyLine : Inherits NPolyline : Implements IEvbeniaObj
         End If
     End Function
 
-    Public ReadOnly Property GetDocument() As Nevron.Diagram.NDrawingDocument Implements IEvbeniaObj.GetDocument
+    Public ReadOnly Property GetDocument() As Nevron.Diagram.NDrawingDocument
         Get
             Dim x As Int32, Obj As Object
             Obj = Me.RootNode
@@ -265,12 +265,12 @@ Friend Class NovoPolyLine : Inherits NPolyline : Implements IEvbeniaObj
         End Get
     End Property
 
-    Public Sub DoneEditing(ByVal sender As Object) Implements IEvbeniaObj.DoneEditing
+    Public Sub DoneEditing(ByVal sender As Object)
 
 
     End Sub
 
-    Public Sub SetLabelToEdit() Implements IEvbeniaObj.SetLabelToEdit
+    Public Sub SetLabelToEdit()
 
     End Sub
 

@@ -217,9 +217,9 @@ Friend Class NovoPolygon
         Get
             Dim mySide As Single = Me.Width / 1000, BasePoly As New NLine(Me.Points(0), Me.Points(1))
             Dim RadiusCircumscribed As Object = (Me.Width / 2) ^ 2, RadiusInscribed As Object = (BasePoly.Length / 2) ^ 2, r As Double = Math.Sqrt(RadiusCircumscribed - RadiusInscribed)
-            ' Computed as Width / 4 times the first side length times the point count times the
-            ' scale factor. Width 100, side 58.78, 5 points and factor 1 give 7347.5.
-            Return System.Math.Round(Me.Width / 4 * BasePoly.Length * Me.Points.Length * _CurrentScaleFactor, 2)
+            ' Point count times side times apothem r over 2, times the squared scale factor. Width
+            ' 100, side 58.78, 5 points and factor 1 give 5944.1.
+            Return System.Math.Round(Me.Points.Length * BasePoly.Length * r / 2 * _CurrentScaleFactor ^ 2, 2)
 
         End Get
     End Property
@@ -245,7 +245,7 @@ Friend Class NovoPolygon
         End Set
     End Property
     <[Property]("Font", "F"), Category("Text"), Description("Set the font style of the text")> _
-    Public Property myFont() As System.Drawing.Font
+    Public Property myFont() As System.Drawing.Font Implements IEvbeniaObj.myFont
         Get
             If _textLabel.TextStyle Is Nothing Then
                 _textLabel.TextStyle = New NTextStyle(New System.Drawing.Font("Verdana", 12, FontStyle.Regular, GraphicsUnit.Point))
@@ -358,7 +358,7 @@ Friend Class NovoPolygon
     ''' point in both X and Y. The queue must hold at least the start point, because Peek throws on
     ''' an empty queue.
     ''' </summary>
-    Function CanDrawObject(ByVal ClickPoint As System.Drawing.PointF, ByVal PointsQueue As Queue, ByVal shiftKey As Boolean) As Boolean
+    Function CanDrawObject(ByVal ClickPoint As System.Drawing.PointF, ByVal PointsQueue As Queue, ByVal shiftKey As Boolean) As Boolean Implements IEvbeniaObj.CanDrawObject
         Dim StartPoint As Object = PointsQueue.Peek
         If ClickPoint.X <= 0 Then Return False
         If ClickPoint.Y <= 0 Then Return False
@@ -375,7 +375,7 @@ Friend Class NovoPolygon
         Return resultPoint
     End Function
 
-    Function DrawObject(ByVal ClickPoint As System.Drawing.PointF, ByVal PointsQueue As Queue, Optional ByVal shiftKey As Boolean = False, Optional ByVal FinalDraw As Boolean = True)
+    Function DrawObject(ByVal ClickPoint As System.Drawing.PointF, ByVal PointsQueue As Queue, Optional ByVal shiftKey As Boolean = False, Optional ByVal FinalDraw As Boolean = True) Implements IEvbeniaObj.DrawObject
         FillColour = mainFrm.pnlColour.FillColour
         StrokeColour = mainFrm.pnlColour.BorderColour
         ' Forced on, so the drawn bounds are always square.

@@ -129,7 +129,7 @@ Friend Class NovoRectangle
         End Set
     End Property
 
-    Public Overridable ReadOnly Property ShapeType() As ToolboxPanel.Shapes Implements IEvbeniaObj.ShapeType
+    Public Overridable ReadOnly Property ShapeType() As ToolboxPanel.Shapes
         Get
             Return ToolboxPanel.Shapes.shpRECTANGLE
         End Get
@@ -287,7 +287,7 @@ Friend Class NovoRectangle
     End Property
 
     <Category("Text"), Description("Set the font style of the text"), [Property]("Font", "F")> _
-    Public Overridable Property myFont() As Font
+    Public Overridable Property myFont() As Font Implements IEvbeniaObj.myFont
         Get
             If _textLabel.TextStyle Is Nothing Then
                 _textLabel.TextStyle = New NTextStyle(New Font("Verdana", 12, FontStyle.Regular, GraphicsUnit.Point))
@@ -327,7 +327,7 @@ Friend Class NovoRectangle
         End Set
     End Property
 
-    ReadOnly Property SupportsTransparency() As Boolean
+    ReadOnly Property SupportsTransparency() As Boolean Implements IEvbeniaObj.SupportsTransparency
         Get
             Return SupportsTrans
         End Get
@@ -342,7 +342,7 @@ Friend Class NovoRectangle
             Return _Width
         End Get
     End Property
-    Public Property IsInDocument() As Boolean
+    Public Property IsInDocument() As Boolean Implements IEvbeniaObj.IsInDocument
         Get
             Return _AddedToDoc
         End Get
@@ -350,7 +350,7 @@ Friend Class NovoRectangle
             _AddedToDoc = True
         End Set
     End Property
-    Public Overridable Function AddToDocument(ByRef aDoc As NLayer) As Boolean
+    Public Overridable Function AddToDocument(ByRef aDoc As NLayer) As Boolean Implements IEvbeniaObj.AddToDocument
         _AddedToDoc = True
         aDoc.AddChild(Me)
     End Function
@@ -378,7 +378,7 @@ Friend Class NovoRectangle
 
     End Sub
 
-    Function CanDrawObject(ByVal ClickPoint As PointF, ByVal PointsQueue As System.Collections.Queue, ByVal shiftKey As Boolean) As Boolean
+    Function CanDrawObject(ByVal ClickPoint As PointF, ByVal PointsQueue As System.Collections.Queue, ByVal shiftKey As Boolean) As Boolean Implements IEvbeniaObj.CanDrawObject
         Dim sPoint As Object = PointsQueue.Peek 'StartPoint
         ' A click that shares an X or Y with the start point would give zero width or height. Peek
         ' leaves the start point queued, and an empty queue throws.
@@ -391,7 +391,7 @@ Friend Class NovoRectangle
         Return newPoint
     End Function
 
-    Overridable Function DrawObject(ByVal ClickPoint As PointF, ByVal PointsQueue As Queue, Optional ByVal shiftKey As Boolean = False, Optional ByVal FinalDraw As Boolean = True) As Object
+    Overridable Function DrawObject(ByVal ClickPoint As PointF, ByVal PointsQueue As Queue, Optional ByVal shiftKey As Boolean = False, Optional ByVal FinalDraw As Boolean = True) As Object Implements IEvbeniaObj.DrawObject
 
         FillColour = mainFrm.pnlColour.FillColour
         StrokeColour = mainFrm.pnlColour.BorderColour

@@ -4,7 +4,7 @@ Imports Nevron.Utility
 
 <Serializable()> Friend Class NovoTable
     Inherits NGeometryComposite
-    Implements IEvbeniaObj
+    Implements IEvbeniaObj, IShape
 
     ''' <summary>
     ''' Merge log, one entry per successful merge, as "r,x,y" for right or "d,x,y" for down.
@@ -152,7 +152,7 @@ Imports Nevron.Utility
         End Get
     End Property
 
-    Public Property myLocation() As PointF Implements IEvbeniaObj.myLocation
+    Public Property myLocation() As PointF
         Get
             Return _Location
         End Get
@@ -806,7 +806,7 @@ Imports Nevron.Utility
         End Set
     End Property
 
-    Public ReadOnly Property ShapeType() As ToolboxPanel.Shapes Implements IEvbeniaObj.ShapeType
+    Public ReadOnly Property ShapeType() As ToolboxPanel.Shapes
         Get
             Return ToolboxPanel.Shapes.shpTABLE
         End Get
@@ -864,7 +864,7 @@ Imports Nevron.Utility
             Return obj
         End Get
     End Property
-    Public Property myFont() As Font Implements IShape.myFont
+    Public Property myFont() As Font Implements IShape.myFont, IEvbeniaObj.myFont
 
         Get
             ' Fonts live on the individual cells, so the table reports none.

@@ -21,7 +21,7 @@ Imports System.Drawing
     Private _textLabel As NovoExpandingLabel
     Private _Units As String
 
-    Public Function NovoClone() As Object
+    Public Function NovoClone() As Object Implements IEvbeniaObj.NovoClone
 
         ' Diagram services stay off while the clone is built and added, and come back on
         ' below. An exception in between leaves them off.
@@ -211,7 +211,7 @@ Imports System.Drawing
     <System.ComponentModel.Description("Set the font style of the text")> _
          <[Property]("Font", "F")> _
          <System.ComponentModel.Category("Text")> _
-        Property myFont() As Font
+        Property myFont() As Font Implements IEvbeniaObj.myFont
         Get
 
             ' History is paused so rebuilding the text style here is not recorded as an undo
@@ -298,13 +298,13 @@ Imports System.Drawing
         End Get
     End Property
 
-    Public ReadOnly Property getHeight() As Single Implements IEvbeniaObj.getHeight
+    Public ReadOnly Property getHeight() As Single
         Get
             Return _height
         End Get
     End Property
 
-    Public ReadOnly Property getWidth() As Single Implements IEvbeniaObj.getWidth
+    Public ReadOnly Property getWidth() As Single
         Get
             Return _width
         End Get
@@ -378,7 +378,7 @@ Imports System.Drawing
     End Sub
 
     Public Function CanDrawObject(ByVal ClickPoint As Drawing.PointF, ByVal PointsQueue As Queue, _
-        ByVal shiftKey As Boolean) As Boolean
+        ByVal shiftKey As Boolean) As Boolean Implements IEvbeniaObj.CanDrawObject
 
         Dim StartPoint As Object = PointsQueue.Peek
 

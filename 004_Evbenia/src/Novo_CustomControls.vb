@@ -12,6 +12,14 @@ Public Class PumpPanel
     Private _DoPaint As Boolean = True
     Private _DrawCnrs As Integer = 15
 
+    ''' <summary>The rounded corners, as in PumpButton.Corners.</summary>
+    <Flags()> Public Enum Corners
+        TopLeft = 1
+        TopRight = 2
+        BottomLeft = 4
+        BottomRight = 8
+    End Enum
+
     Public Property DrawCorners() As Integer
         Get
             Return _DrawCnrs

@@ -156,7 +156,7 @@ Partial Public Class PanelDocumentView
         Dim ListData As ArrayList
         Dim ObjectList As New NovoDocument
         ListData = New ArrayList
-        Dim newPDoc As NovoDocumentProps = New NovoDocumentProps(mainFrm.GetBackGroundAsBitmap(), 1.0, New Size(drawDocument.Width, drawDocument.Height), drawDocument.CustomWorldMeasurementUnit)
+        Dim newPDoc As NovoDocumentProps = New NovoDocumentProps(mainFrm.GetBackGroundAsBitmap(), _CurrentScaleFactor, New Size(drawDocument.Width, drawDocument.Height), drawDocument.CustomWorldMeasurementUnit)
         newPDoc.DocRes = drawDocument.Resolution
         ObjectList.doc = newPDoc
         SetMarkupLayer()
@@ -380,6 +380,11 @@ Partial Public Class PanelDocumentView
             DrawingView.Grid.Visible = True
         End If
 
+        ' The drawing's scale and units come back with it.
+        If dProp.Units IsNot Nothing Then
+            SetEvbeniaScale(Nevron.GraphicsCore.NMetricUnit.Millimeter, dProp.Units, dProp.Scale)
+            _CurrentScaleFactor = dProp.Scale
+        End If
         Dim ListDoc As ArrayList = aDoc.objects
         NDrawingDocument1.ActiveLayer.RemoveAllChildren()
         For Each obj As String In ListDoc
@@ -481,7 +486,7 @@ Partial Public Class PanelDocumentView
         DrawingView.ViewportOrigin = New PointF(0, 0)
         _CurrentScaleFactor = 1
         SetEvbeniaScale(Nevron.GraphicsCore.NMetricUnit.Millimeter, Nevron.GraphicsCore.NMetricUnit.Millimeter, 1)
-        NDrawingDocument1.Height = 295
+        NDrawingDocument1.Height = 297
         NDrawingDocument1.Width = 210
         drawDocument.Location = New PointF(0, 0)
         DrawingView.GlobalVisibility.ShowConnectionPoints = False

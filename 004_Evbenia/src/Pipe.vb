@@ -174,7 +174,7 @@ Imports System.Drawing.Drawing2D
     End Property
 
 #Region "Evbenia object interface properties and methods"
-    Public Overloads Overrides Property Style() As Nevron.Diagram.NStyle Implements IEvbeniaObj.Style
+    Public Overloads Overrides Property Style() As Nevron.Diagram.NStyle
         Get
             Style = MyBase.Style
         End Get
@@ -264,11 +264,11 @@ Imports System.Drawing.Drawing2D
 
     End Function
 
-    Public Sub DoneEditing(sender As Object) Implements IEvbeniaObj.DoneEditing
+    Public Sub DoneEditing(sender As Object)
 
     End Sub
 
-    Public Sub SetLabelToEdit() Implements IEvbeniaObj.SetLabelToEdit
+    Public Sub SetLabelToEdit()
 
     End Sub
 

@@ -12,11 +12,6 @@ Imports System.IO
 Partial Public Class frmMain
     Inherits System.Windows.Forms.Form
 
-    ''' <summary>
-    ''' This holds the bitmap built by the last page rotation. It must stay referenced while it
-    ''' backs the background.
-    ''' </summary>
-    Public FillBitmap As System.Drawing.Bitmap
 
 #Region "Delete objects, and reorder z planes"
 
@@ -85,12 +80,12 @@ Partial Public Class frmMain
             ' Dirty is cleared only after the load and the pending messages have run, so loading
             ' itself does not count as an unsaved change.
             pnlView.DrawingView.Dirty = False
-            statFileName.Text = dlg.FileName.ToLower
+            statFileName.Text = dlg.FileName
             pnlZoom.ZoomFTW()
 
             ' The Select tool and properties panel are set up only when the active layer has a
             ' first child.
-            If pnlView.drawDocument.ActiveLayer.Children(Nothing)(0) Is Nothing Then
+            If pnlView.drawDocument.ActiveLayer.ChildrenCount = 0 Then
                 Exit Sub
             End If
             pnlToolBox.SelectTool(ToolboxPanel.Shapes.shpSELECT)
@@ -136,7 +131,7 @@ Partial Public Class frmMain
             Me.Cursor = Cursors.Default
             ' Only the last path segment is kept. For example, C:\plans\site.pdf shows as "PDF:
             ' site". Replace is case sensitive, so "SITE.PDF" keeps its extension.
-            pdfNames = dlg.FileName.Split("\"c)
+            pdfNames = dlg.FileName.Split("\"c, "/"c)
             statPDF.Text = "PDF: " & pdfNames(pdfNames.Length - 1).Replace(".pdf", "")
             ' The grid is hidden once a PDF background exists. A new drawing turns it back on.
             pnlView.DrawingView.Grid.Visible = False
@@ -475,6 +470,20 @@ Partial Public Class frmMain
         End If
 
     End Sub
+
+    ''' <summary>
+    ''' Shows a print preview of the drawing's print document, landscape when the page is wider
+    ''' than tall (as Print).
+    ''' </summary>
+    Private Sub mnPrintPreview_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnPrintPreview.Click
+        Dim p As New PrintPreviewDialog()
+
+        p.Document = pnlView.GetPrintDoc
+        If pnlView.drawDocument.Width > pnlView.drawDocument.Height Then
+            p.Document.DefaultPageSettings.Landscape = True
+        End If
+        p.ShowDialog()
+    End Sub
     Private Sub mnCopyBackground_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles mnCopyBackground.Click
 
         ' A zero-width marquee means no area is selected.
@@ -486,8 +495,9 @@ Partial Public Class frmMain
             pnlView.RemoveMarquee()
             Exit Sub
         End If
-        ' True keeps the image on the clipboard after the program exits.
-        Clipboard.SetDataObject(image, True)
+        ' True keeps the image on the clipboard after the program exits. The DataObject wrapper lets
+        ' Mono's clipboard hold the bitmap too.
+        Clipboard.SetDataObject(New DataObject(image), True)
         pnlView.RemoveMarquee()
         ' Background copy and object copy exclude each other. After a background copy only Paste
         ' Background is offered, and mnCopy_Click does the reverse.

@@ -338,8 +338,6 @@ Partial Public Class frmMain
         newbmp = pnlView.GetDocAsImage(myRect)
 
         Me.pnlView.clearDocument()
-        ' The Save As prompt follows the clear; cancelling it does not stop the snapshot.
-        Me.mnSaveAs_Click(Nothing, Nothing)
 
         'get the smallest paper size which will fit the screen size
         Dim myHeight, myWidth As Single
@@ -388,6 +386,8 @@ Partial Public Class frmMain
         GC.Collect()
         ' Redraw.  
         Me.pnlView.DrawingView.Refresh()
+        ' The Save As prompt follows the snapshot; cancelling it keeps the snapshot unsaved.
+        Me.mnSaveAs_Click(Nothing, Nothing)
 
     End Sub
 
