@@ -69,5 +69,14 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			m_CommandType = CommandMeaning.Caption;
 		}
+		/// <summary>
+		/// The close button is a square as high as the caption.
+		/// </summary>
+		protected internal override void OnMeasure(MeasureCommandEventArgs args)
+		{
+			int size = m_Parent != null ? m_Parent.m_CaptionMargin : 16;
+			args.m_Size = new System.Drawing.Size(size, size);
+			base.OnMeasure(args);
+		}
 	}
 }

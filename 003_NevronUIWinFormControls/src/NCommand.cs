@@ -1368,8 +1368,6 @@ namespace Nevron.UI.WinForm.Controls
 					m_Context.SetChecked(value);
 				else
 				{
-					m_bChecked = value;
-
 					if (m_Parent != null)
 					{
 						// The parent may veto a Checked change with an exception, for example to
@@ -1517,6 +1515,16 @@ namespace Nevron.UI.WinForm.Controls
 			set { m_CommandType = value; }
 		}
 		internal bool m_bUserDraw { get { return m_bOwnPaint; } }
+		internal bool l11II1ll
+		{
+			get { return m_bOwnPaint; }
+			set { m_bOwnPaint = value; }
+		}
+		internal bool l1ll1IlI
+		{
+			get { return m_bOwnMetrics; }
+			set { m_bOwnMetrics = value; }
+		}
 		internal bool m_bUserMeasureHandler { get { return m_bOwnMetrics; } }
 		internal bool m_Enabled { get { return m_bEnabled; } }
 		internal bool m_bEffectiveEnabled { get { return m_bEnabled; } }
@@ -1554,7 +1562,11 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>Whether the command is measured again each time its menu pops up.</summary>
 		internal bool m_bMeasureOnPopup;
 		/// <summary>The check mark of an Add or Remove entry of a toolbar's options menu.</summary>
-		internal bool l1I1lll;
+		internal bool l1I1lll
+		{
+			get { return m_bChecked; }
+			set { m_bChecked = value; }
+		}
 		internal bool l1lIlIlI1
 		{
 			get { return m_bOwnState; }

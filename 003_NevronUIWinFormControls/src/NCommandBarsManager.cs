@@ -1452,6 +1452,7 @@ namespace Nevron.UI.WinForm.Controls
 		internal NCommandManager ResultsManager { get { return m_CommandManager; } }
 		internal NDockingToolbarCollection l1ll1l11II { get { return m_Toolbars; } }
 		internal bool l1lll1ll11 { get { return m_bAllowCustomize; } }
+		internal bool IsDesignMode { get { return DesignMode; } }
 		/// <summary>
 		/// Removes a disposed toolbar from the manager's toolbars.
 		/// </summary>

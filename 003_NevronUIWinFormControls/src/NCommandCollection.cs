@@ -184,6 +184,21 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Gets the first command of the kind, or null.
 		/// </summary>
+		/// <summary>
+		/// Gets the displayed command whose bounds hold the point, or null.
+		/// </summary>
+		public NCommand this[System.Drawing.Point pt]
+		{
+			get
+			{
+				foreach (NCommand command in InnerList)
+				{
+					if (command.m_State.m_bDisplayed && command.m_State.m_Bounds.Contains(pt))
+						return command;
+				}
+				return null;
+			}
+		}
 		public NCommand this[CommandMeaning kind]
 		{
 			get
@@ -209,6 +224,7 @@ namespace Nevron.UI.WinForm.Controls
 			NCommand command = (NCommand)value;
 			command.m_ParentCollection = this;
 			command.m_Parent = m_Parent;
+			command.Disposed += new EventHandler(OnCommandDisposed);
 
 			if (AfterInsert != null)
 				AfterInsert(command, EventArgs.Empty);
@@ -216,6 +232,7 @@ namespace Nevron.UI.WinForm.Controls
 		protected override void OnRemoveComplete(int index, object value)
 		{
 			NCommand command = (NCommand)value;
+			command.Disposed -= new EventHandler(OnCommandDisposed);
 			if (command.m_ParentCollection == this)
 			{
 				command.m_ParentCollection = null;
@@ -240,6 +257,14 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			if (AfterRemove != null)
 				AfterRemove(null, EventArgs.Empty);
+		}
+		/// <summary>
+		/// A disposed command leaves the collection.
+		/// </summary>
+		private void OnCommandDisposed(object sender, EventArgs e)
+		{
+			if (InnerList.Contains(sender))
+				List.Remove(sender);
 		}
 		#endregion
 

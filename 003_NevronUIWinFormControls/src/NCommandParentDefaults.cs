@@ -1,5 +1,6 @@
 using System;
 using System.Drawing;
+using System.Windows.Forms;
 
 namespace Nevron.UI.WinForm.Controls
 {
@@ -42,13 +43,28 @@ namespace Nevron.UI.WinForm.Controls
 			m_bAutoDropDownDelay = true;
 			m_DefaultRangeID = -1;
 			m_Renderer.m_Palette.PaletteInheritance = PaletteInheritance.All;
+			m_iArrowWidth = 12;
+			m_ToolTip = new NTooltip();
+		}
+		/// <summary>
+		/// Hands a press to the mouse tool, which pushes or drops down the command under it.
+		/// </summary>
+		protected override void OnMouseDown(MouseEventArgs e)
+		{
+			if (m_MouseTool != null)
+				m_MouseTool.OnMouseDown(e);
+			base.OnMouseDown(e);
 		}
 		#endregion
 
 		#region Second names
 		internal NCommandCollection l11I1Ill1 { get { return m_Commands; } }
 		internal NCommandCollection m_CommandIndex { get { return m_Commands; } }
-		internal CommandLayout l11l11I1 { get { return m_CommandLayout; } }
+		internal CommandLayout l11l11I1
+		{
+			get { return m_CommandLayout; }
+			set { m_CommandLayout = value; }
+		}
 		internal BackgroundType l1l1lIll1l
 		{
 			get { return m_BackgroundType; }

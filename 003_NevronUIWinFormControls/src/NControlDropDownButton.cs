@@ -162,7 +162,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			// Moving the control into the menu raises ParentChanged. The handler is attached only
 			// afterwards, so that first move is not handled twice.
-			m_DropDownControl.Parent = m_ContextMenu;
+			m_DropDownControl.Parent = m_ContextMenu.m_Menu;
 
 			//subscribe for events
 			m_DropDownControl.ParentChanged += new EventHandler(this.OnDropDownControlParentChanged);
@@ -187,8 +187,8 @@ namespace Nevron.UI.WinForm.Controls
 		protected virtual void OnDropDownControlParentChanged(object sender, EventArgs e)
 		{
 			// Any re-parenting of the control elsewhere is undone while it is assigned.
-			if (m_DropDownControl.Parent != m_ContextMenu)
-				m_DropDownControl.Parent = m_ContextMenu;
+			if (m_DropDownControl.Parent != m_ContextMenu.m_Menu)
+				m_DropDownControl.Parent = m_ContextMenu.m_Menu;
 		}
 		protected virtual void OnDropDownControlSizeChanged(object sender, EventArgs e)
 		{

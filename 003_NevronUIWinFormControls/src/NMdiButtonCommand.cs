@@ -19,6 +19,8 @@ namespace Nevron.UI.WinForm.Controls
 
 		[NonSerialized]
 		internal NUIDocument m_Document;
+		/// <summary>Second name of m_Document.</summary>
+		internal NUIDocument l111I1Il1 { get { return m_Document; } set { m_Document = value; } }
 		internal lI1ll11l1 m_ButtonType;
 	
 		internal NMdiButtonCommand(lI1ll11l1 command)
@@ -211,25 +213,25 @@ namespace Nevron.UI.WinForm.Controls
 			if(!(m_Parent is NMenuBar))
 				return;
 
-			NMdiChild child = m_Document.lIll1l111 as NMdiChild;
+			NMdiChild child = m_Document.m_Host as NMdiChild;
 
 			if(child == null)
 				return;
 
-			if(!(child.Parent is l1l11l1lI1))
+			if(!(child.Parent is NMdiClient))
 				return;
 
-			l1l11l1lI1 panel = child.Parent as l1l11l1lI1;
+			NMdiClient panel = child.Parent as NMdiClient;
 
 			// If the panel has no active child yet, WM_MDIGETACTIVE is sent and the field is read
 			// again. Nothing happens when it is still null.
-			child = panel.l1llII1I1l;
+			child = panel.m_ActiveChild;
 
 			if(child == null)
 				NUser32.SendMessage(panel.Handle, WM_MDIGETACTIVE, 
 					IntPtr.Zero, IntPtr.Zero);
 
-			child = panel.l1llII1I1l;
+			child = panel.m_ActiveChild;
 
 			if(child == null)
 				return;
@@ -262,12 +264,12 @@ namespace Nevron.UI.WinForm.Controls
 			if(!(m_Parent is NMenuBar))
 				return;
 
-			NMdiChild window = m_Document.lIll1l111 as NMdiChild;
+			NMdiChild window = m_Document.m_Host as NMdiChild;
 
 			if(window == null)
 				return;
 
-			lIl1IIlII frame = window.Frame;
+			NMdiHost frame = window.Frame;
 
 			if(frame == null)
 				return;

@@ -8,8 +8,9 @@ using Nevron.Utility;
 namespace Nevron.UI.WinForm.Controls
 {
     /// <summary>
-    /// Hosts the MDI children in a native MDICLIENT window; children are tracked in m_Children
-    /// alongside the Controls collection.
+    /// Hosts the MDI children; children are tracked in m_Children alongside the Controls
+    /// collection. The WM_MDI* messages are answered by managed code, which also runs where no
+    /// native MDICLIENT exists (Mono).
     /// </summary>
     internal class NMdiClient : Control
     {
@@ -118,12 +119,12 @@ namespace Nevron.UI.WinForm.Controls
 				case (int)NUser32.Messages.WM_MDITILE:
 				case (int)NUser32.Messages.WM_MDICASCADE:
 				case (int)NUser32.Messages.WM_MDIICONARRANGE:
-					// Redrawing is suspended during the native layout so children do not repaint
-					// once per move; EndUpdate runs even if the layout throws.
+					// Redrawing is suspended during the layout so children do not repaint once per
+					// move; EndUpdate runs even if the layout throws.
 					try
 					{
 						NControlHelper.BeginUpdate(this);
-						base.WndProc(ref m);
+						LayoutChildren(m.Msg, m.WParam);
 					}
 					finally
 					{
@@ -141,10 +142,8 @@ namespace Nevron.UI.WinForm.Controls
 					}
 					return;
 				case (int)NUser32.Messages.WM_MDIGETACTIVE:
-					base.WndProc(ref m);
-					// Caches the active child returned by the native client so ActiveChild and the
-					// window menu see the current one.
-					m_ActiveChild = Control.FromHandle(m.Result) as NMdiChild;
+					// Answers with the active child, which activation keeps in m_ActiveChild.
+					m.Result = m_ActiveChild == null ? IntPtr.Zero : m_ActiveChild.Handle;
 					return;
 				default:
 					base.WndProc (ref m);
@@ -179,7 +178,12 @@ namespace Nevron.UI.WinForm.Controls
 				{
 					IntPtr handle = mdiChild.Handle;
 
-					NUser32.GetWindowPlacement(handle, ref wndPlace);
+					// Without native placements (Mono) the child itself is moved.
+					if (!NUser32.GetWindowPlacement(handle, ref wndPlace))
+					{
+						mdiChild.Top -= dChange;
+						continue;
+					}
 					wndPlace.ptMinPosition_y -= dChange;
 
                     // A minimized position of -1 means the default position to Windows, so a
@@ -342,9 +346,8 @@ namespace Nevron.UI.WinForm.Controls
 				if (child.l111I1Il1.m_Manager != null)
 					child.l111I1Il1.m_Manager.RemoveDocument(child.l111I1Il1);
 
-			// DefWndProc performs the native destroy, which also picks the next active child read
-			// below.
-			base.DefWndProc(ref m);
+			// Destroys the child, which also picks the next active child read below.
+			DestroyChild(child);
 			
 			if (!bMaximized)
 				return;
@@ -391,7 +394,8 @@ namespace Nevron.UI.WinForm.Controls
 					child.OnRestored();
 				}
 				
-				base.WndProc(ref m);
+				// NMdiHost.NextWindow sends LPARAM 1 for the next child and 0 for the previous one.
+				ActivateNext(m.WParam, m.LParam == IntPtr.Zero);
 				
 				child = m_ActiveChild;
 				if (child != null)
@@ -427,6 +431,111 @@ namespace Nevron.UI.WinForm.Controls
             (*prop).rgc1.bottom				= rec.Height;
 		}
 		#endregion
+		#endregion
+
+		#region Managed MDI
+		/// <summary>
+		/// Cascades (WM_MDICASCADE) or tiles (WM_MDITILE; wParam 1 one above the other, 0 side by
+		/// side) the children that are not minimized, restoring a maximized one first; or lines
+		/// the minimized ones up at the bottom in the order they were added (WM_MDIICONARRANGE).
+		/// </summary>
+		internal void LayoutChildren(int msg, IntPtr wParam)
+		{
+			bool arrange = msg == (int)NUser32.Messages.WM_MDIICONARRANGE;
+			ArrayList children = new ArrayList();
+			foreach (Control control in arrange ? (IEnumerable)m_Children : Controls)
+			{
+				NMdiChild child = control as NMdiChild;
+				if (child == null || !child.Visible || arrange != (child.m_State == FormWindowState.Minimized))
+					continue;
+				if (arrange)
+					child.Bounds = GetIconBounds(children.Count);
+				else
+					child.SetState(FormWindowState.Normal);
+				children.Add(child);
+			}
+			if (arrange)
+				return;
+
+			// The children come topmost first: the active child is tiled first and cascaded last.
+			Rectangle area = ClientRectangle;
+			int count = children.Count;
+			int delta = SystemInformation.CaptionHeight + SystemInformation.FrameBorderSize.Height;
+			for (int i = 0; i < count; i++)
+			{
+				NMdiChild child = (NMdiChild)children[i];
+				int back = count - 1 - i;
+				if (msg == (int)NUser32.Messages.WM_MDICASCADE)
+					child.Bounds = new Rectangle(back * delta, back * delta, Math.Max(100, area.Width - (count - 1) * delta), Math.Max(60, area.Height - (count - 1) * delta));
+				else if (wParam != IntPtr.Zero)
+					child.Bounds = Rectangle.FromLTRB(0, area.Height * i / count, area.Width, area.Height * (i + 1) / count);
+				else
+					child.Bounds = Rectangle.FromLTRB(area.Width * i / count, 0, area.Width * (i + 1) / count, area.Height);
+				child.m_NormalBounds = child.Bounds;
+			}
+		}
+
+		/// <summary>
+		/// Returns the slot at the bottom of the client for a minimized child, the first slot that
+		/// no other minimized child holds.
+		/// </summary>
+		internal Rectangle GetIconBounds(NMdiChild child)
+		{
+			for (int slot = 0; ; slot++)
+			{
+				Rectangle rect = GetIconBounds(slot);
+				bool taken = false;
+				foreach (NMdiChild other in m_Children)
+				{
+					if (other != child && other.m_State == FormWindowState.Minimized && other.Bounds.IntersectsWith(rect))
+						taken = true;
+				}
+				if (!taken)
+					return rect;
+			}
+		}
+
+		private Rectangle GetIconBounds(int slot)
+		{
+			Size size = new Size(160, NMdiChild.CaptionHeight + 2 * SystemInformation.FrameBorderSize.Width);
+			int perRow = Math.Max(1, ClientSize.Width / size.Width);
+			return new Rectangle(slot % perRow * size.Width, ClientSize.Height - (slot / perRow + 1) * size.Height, size.Width, size.Height);
+		}
+
+		/// <summary>
+		/// Activates the child after (or, with previous, before) the specified one in the order of
+		/// the children (WM_MDINEXT).
+		/// </summary>
+		internal void ActivateNext(IntPtr hChild, bool previous)
+		{
+			NMdiChild current = Control.FromHandle(hChild) as NMdiChild;
+			if (current == null)
+				current = m_ActiveChild;
+			int count = m_Children.Count;
+			int index = m_Children.IndexOf(current);
+			if (count < 2 || index < 0)
+				return;
+			index = (index + (previous ? count - 1 : 1)) % count;
+			((NMdiChild)m_Children[index]).Activate();
+		}
+
+		/// <summary>
+		/// Removes and disposes the child (what WM_MDIDESTROY does); the topmost other child becomes
+		/// active.
+		/// </summary>
+		internal void DestroyChild(NMdiChild child)
+		{
+			m_Children.Remove(child);
+			Controls.Remove(child);
+			if (child.m_Document != null && child.m_Document.m_Host == child)
+				child.m_Document.SetHost(null);
+			child.Dispose();
+			if (m_ActiveChild != child)
+				return;
+			m_ActiveChild = null;
+			if (Controls.Count > 0 && Controls[0] is NMdiChild)
+				((NMdiChild)Controls[0]).Activate();
+		}
 		#endregion
 
 		#region MasterFormMenuTarget

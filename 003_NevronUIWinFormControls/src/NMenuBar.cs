@@ -23,13 +23,13 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>
 		/// <param name="manager">A command bar manager that will manage this command bar.</param>
 		public NMenuBar(NCommandBarsManager manager) : base (manager)
-		{}
+		{ CreateMdiCommands(); }
 
 		/// <summary>
 		/// Initializes a new instance of the NMenuBar class.
 		/// </summary>
 		public NMenuBar()
-		{}
+		{ CreateMdiCommands(); }
 
 		#endregion
 
@@ -39,7 +39,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// Specifies whether the Window caption will be changed to reflect the name of 
 		/// the active mdi child.
 		/// </summary>
-		[DefaultValue(true)]
+		[DefaultValue(false)]
 		[Category("MdiTarget")]
 		public bool UpdateFormCaption
 		{
@@ -61,7 +61,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// Gets/Sets whether the menu bar will interact with the active mdi child 
 		/// by displaying a SystemMenu.
 		/// </summary>
-		[DefaultValue(true)]
+		[DefaultValue(false)]
 		[Category("MdiTarget")]
 		public bool MdiEnabled
 		{
@@ -248,7 +248,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <returns>The created renderer</returns>
 		protected override NCommandRenderer CreateRendererCore()
 		{
-			return new l1ll1I11II(this);
+			return new MenuRenderer(this);
 		}
 		#endregion
 
@@ -389,7 +389,7 @@ namespace Nevron.UI.WinForm.Controls
 			// The command is created lazily, and it is added only if it is not already in the
 			// list, so repeated calls add it once.
 			if(this.l1l1l1lII == null)
-				this.l1l1l1lII = new lIl11ll1l();
+				this.l1l1l1lII = new NToolbarPendantCommand();
 
 			if(!this.l11I1Ill1.Contains(this.l1l1l1lII))
 				this.l11I1Ill1.Add(this.l1l1l1lII);
@@ -498,13 +498,13 @@ namespace Nevron.UI.WinForm.Controls
 		internal void CreateMdiCommands()
 		{
 			this.m_MdiCommands = new ArrayList();
-			lI1IIlI11 mdiComm = new lI1IIlI11(lI1ll11l1.Icon);
+			NMdiButtonCommand mdiComm = new NMdiButtonCommand(lI1ll11l1.Icon);
 			this.m_MdiCommands.Add(mdiComm);
-			mdiComm = new lI1IIlI11(lI1ll11l1.Minimize);
+			mdiComm = new NMdiButtonCommand(lI1ll11l1.Minimize);
 			this.m_MdiCommands.Add(mdiComm);
-			mdiComm = new lI1IIlI11(lI1ll11l1.Restore);
+			mdiComm = new NMdiButtonCommand(lI1ll11l1.Restore);
 			this.m_MdiCommands.Add(mdiComm);
-			mdiComm = new lI1IIlI11(lI1ll11l1.Close);
+			mdiComm = new NMdiButtonCommand(lI1ll11l1.Close);
 			this.m_MdiCommands.Add(mdiComm);
 		}
 		internal void AdjustMdiCommands()
@@ -523,12 +523,12 @@ namespace Nevron.UI.WinForm.Controls
 		}
 		protected virtual void UpdateMdiMenu(NUIDocument doc)
 		{
-			lI1IIlI11 menu;
+			NMdiButtonCommand menu;
 			// This assumes CreateMdiCommands has already filled m_MdiCommands with exactly four
 			// commands: icon, minimize, restore and close, in that order.
 			for(int i=0;i<4;i++)
 			{
-				menu = (lI1IIlI11)this.m_MdiCommands[i];
+				menu = (NMdiButtonCommand)this.m_MdiCommands[i];
 				menu.l111I1Il1 = doc;
 			}
 
@@ -551,16 +551,16 @@ namespace Nevron.UI.WinForm.Controls
 			this.Suspend = true;
 			// The first MDI command goes to the front of the list so it sits before every menu
 			// item; the other three are appended so they follow the last one.
-			lI1IIlI11 menu = (lI1IIlI11)this.m_MdiCommands[0];
+			NMdiButtonCommand menu = (NMdiButtonCommand)this.m_MdiCommands[0];
 			this.l11I1Ill1.Insert(0,menu);			
 
-			menu = (lI1IIlI11)this.m_MdiCommands[1];
+			menu = (NMdiButtonCommand)this.m_MdiCommands[1];
 			this.l11I1Ill1.Add(menu);
 
-			menu = (lI1IIlI11)this.m_MdiCommands[2];
+			menu = (NMdiButtonCommand)this.m_MdiCommands[2];
 			this.l11I1Ill1.Add(menu);
 
-			menu = (lI1IIlI11)this.m_MdiCommands[3];
+			menu = (NMdiButtonCommand)this.m_MdiCommands[3];
 			this.l11I1Ill1.Add(menu);
 			
 			this.UpdateMdiMenu(doc);
@@ -626,6 +626,7 @@ namespace Nevron.UI.WinForm.Controls
 		[NonSerialized]internal bool m_bMdiMenuSet;
 		[NonSerialized]internal INDocumentManager m_DocumentManager;
 		[NonSerialized]internal ArrayList m_MdiCommands;
+		internal ArrayList lII11lIII { get { return m_MdiCommands; } }
 		#endregion
 	}
 }

@@ -1289,7 +1289,9 @@ namespace Nevron.UI.WinForm.Controls
 				throw new ArgumentException("You may add only NStatusBarPanel panels to a NStatusBar!");
 			}
 		
-			int ret					= base.Add(panel);
+			// Adding goes through Insert, which sets the panel's parent and lays the bar out.
+			int ret					= this.Count;
+			this.Insert(ret, panel);
 		
 			return ret;
 		}
@@ -1420,7 +1422,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <returns>The position in the collection to which the panel is added.</returns>
 		public int Add(NStatusBarPanel panel) 
 		{
-			return base.Add(panel);
+			return this.Add((StatusBarPanel)panel);
 		}
 		
 		/// <summary>

@@ -132,7 +132,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			m_Shortcut						= new NShortcut(Keys.None, Keys.None);
 
-			l1l1l1lII						= new lIl11ll1l();
+			l1l1l1lII						= new NToolbarPendantCommand();
 			
 			l1I1IlI1						= null;
 			
@@ -320,9 +320,9 @@ namespace Nevron.UI.WinForm.Controls
 			UpdateRegion();
 			
 		
-			if (Parent is lIl1lI11l)
+			if (Parent is NFloatingWindow)
 			{
-				((lIl1lI11l)Parent).SetSize();
+				((NFloatingWindow)Parent).SetSize();
 				Parent.Invalidate(true);
 			}
 			
@@ -444,7 +444,7 @@ namespace Nevron.UI.WinForm.Controls
 				case 0x204://WM_RBUTTONDOWN
 				{
 
-					if (Parent is lIl1lI11l)
+					if (Parent is NFloatingWindow)
 					{					
 						// A floating window is brought to the front before its context menu is
 						// shown.
@@ -738,7 +738,7 @@ namespace Nevron.UI.WinForm.Controls
 					case DockStyle.None:					
 						if (value)
 						{							
-							if (Parent is lIl1lI11l)
+							if (Parent is NFloatingWindow)
 							{
 								// The floating window is shown without activating it, so focus
 								// stays where it was.
@@ -747,7 +747,7 @@ namespace Nevron.UI.WinForm.Controls
 						}
 						else
 						{						
-							if (Parent is lIl1lI11l)
+							if (Parent is NFloatingWindow)
 							{
 								Parent.Hide();					
 							}
@@ -1166,7 +1166,7 @@ namespace Nevron.UI.WinForm.Controls
 			// false is passed while undocking.
 			lI1l1IlII.l1ll1l11II.l1llII1l1l(this,!undocking);
 
-			lIl1lI11l floatingWindow = new lIl1lI11l(lI1l1IlII.lI1lIIIII.FindForm() , this);
+			NFloatingWindow floatingWindow = new NFloatingWindow(lI1l1IlII.lI1lIIIII.FindForm() , this);
 		
 			// A saved floating position wins over the requested point, except while undocking.
 			// After that comes the FloatingLocation property, and the point passed in is used only
@@ -1352,7 +1352,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			if (lIIllIII)
 			{
-				l1l1l1lII.l1lI111lI();
+				l1l1l1lII.ResetHiddenState();
 			}
 		}
 		/// <summary>
@@ -1516,13 +1516,13 @@ namespace Nevron.UI.WinForm.Controls
 
 			// The dock style is stored before the membership check. An unregistered toolbar keeps
 			// the new value without moving.
-			m_DockStyle = style;
-			if (lI1l1IlII.l1ll1l11II.IndexOf(this) == -1) return;
-			
-			if (m_DockStyle == DockStyle.None)
+			// A floating toolbar leaves its floating window first.
+			if (Parent is NFloatingWindow)
 			{
 				MakeDocked(false); 							
 			}
+			m_DockStyle = style;
+			if (lI1l1IlII.l1ll1l11II.IndexOf(this) == -1) return;
 
 			// Removing and then re-adding the toolbar makes the manager place it on the dock that
 			// matches the new style.

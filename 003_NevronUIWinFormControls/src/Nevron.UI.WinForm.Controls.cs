@@ -117,7 +117,7 @@ namespace Nevron.UI.WinForm.Controls
 		[
 		Category("Nevron.Tooltip"),
 		Description("Gets or sets a value indicating the delay before the tooltip is shown."),
-		DefaultValue(500)
+		DefaultValue(700)
 		]
 		public int ShowDelay
 		{
@@ -138,7 +138,7 @@ namespace Nevron.UI.WinForm.Controls
 		[
 		Category("Nevron.Tooltip"),
 		Description("Gets or sets a value indicating the delay before the tooltip is closed."),
-		DefaultValue(0)
+		DefaultValue(100)
 		]
 		public int HideDelay
 		{
@@ -221,6 +221,8 @@ namespace Nevron.UI.WinForm.Controls
 		/// Specifies whether the object is disposed or not
 		/// </summary>
 		internal bool m_bDisposed = false;
+
+		internal TooltipWindow m_Window { get { return controller.m_Window; } }
 		#endregion
 	}
 

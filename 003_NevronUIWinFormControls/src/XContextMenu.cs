@@ -18,7 +18,7 @@ namespace Nevron.UI.WinForm.Controls
 	[ToolboxBitmap(typeof(NContextMenu), "Resources.ToolboxBitmaps.NContextMenu.bmp")]
 	[Designer(typeof(ContextMenuDesigner))]
 	[LicenseProvider(typeof(XLicenseProvider))]
-	public class NContextMenu : Component
+	public partial class NContextMenu : Component
 	{
         /// <summary>
         /// The menu window hosted by the context menu.
@@ -818,7 +818,7 @@ namespace Nevron.UI.WinForm.Controls
                 return;
             }
 
-            bool bFloating = m_Parent.Parent is BarsForm;
+            bool bFloating = m_Parent.Parent is NFloatingWindow;
             bool bGradient = m_Parent.m_CommandLayout == CommandLayout.HorizontalWrapping && bFloating;
 
             // The per-row gradient is only used for floating, horizontally wrapping toolbars that

@@ -1,0 +1,514 @@
+using System;
+using System.Collections;
+using System.Drawing;
+using System.Windows.Forms;
+
+namespace Nevron.UI.WinForm.Controls
+{
+	#region NToolbarDock
+	/// <summary>
+	/// A dock strip along one edge of the manager's host control that lays its toolbars out in
+	/// rows (columns for the left and right docks).
+	/// </summary>
+	public class NToolbarDock : NDockBase
+	{
+		#region Constructors
+		/// <summary>
+		/// Creates a dock of the manager.
+		/// </summary>
+		public NToolbarDock(NCommandBarsManager manager)
+		{
+			m_Manager = manager;
+			m_HotAreaInflate = 8;
+			m_Rows = new ArrayList();
+			Size = Size.Empty;
+		}
+		#endregion
+
+		#region Overrides
+		/// <summary>
+		/// Creates the renderer that paints the dock background.
+		/// </summary>
+		protected internal override NControlRenderer CreateRendererCore()
+		{
+			return new NToolbarDockRenderer(this);
+		}
+		/// <summary>
+		/// Accepts the manager's docking toolbars that may dock on this edge.
+		/// </summary>
+		public override bool CanAcceptControl(INDockingControl dockingControl)
+		{
+			return dockingControl is NDockingToolbar && CanDock((NDockingToolbar)dockingControl);
+		}
+		/// <summary>
+		/// The first time the dock is shown, the manager lays out its rows and floats the
+		/// toolbars that start floating.
+		/// </summary>
+		protected override void OnHandleCreated(EventArgs e)
+		{
+			base.OnHandleCreated(e);
+			if (m_Manager != null && m_Manager.m_ParentControl != null && m_Manager.m_ParentControl.IsHandleCreated)
+				m_Manager.OnLoad();
+		}
+		/// <summary>
+		/// The toolbars are placed by the rows, never by their Dock value.
+		/// </summary>
+		protected override void OnLayout(LayoutEventArgs e)
+		{
+		}
+		/// <summary>
+		/// Lays the rows out again when the host is resized.
+		/// </summary>
+		protected override void OnResize(EventArgs e)
+		{
+			base.OnResize(e);
+			if (m_bUpdating)
+				return;
+			UpdateRows(false);
+		}
+		#endregion
+
+		#region Rows
+		/// <summary>
+		/// Gets whether the dock is a top or bottom dock.
+		/// </summary>
+		public bool Horizontal
+		{
+			get { return Dock == DockStyle.Top || Dock == DockStyle.Bottom; }
+		}
+		/// <summary>
+		/// Gets whether the toolbar may dock on this dock's edge.
+		/// </summary>
+		public bool CanDock(NDockingToolbar toolbar)
+		{
+			switch (Dock)
+			{
+				case DockStyle.Left: return toolbar.CanDockLeft;
+				case DockStyle.Right: return toolbar.CanDockRight;
+				case DockStyle.Top: return toolbar.CanDockTop;
+				default: return toolbar.CanDockBottom;
+			}
+		}
+		/// <summary>
+		/// Appends a row.
+		/// </summary>
+		public void AddRow(l1llIl11Il row)
+		{
+			AddRow(row, m_Rows.Count);
+		}
+		/// <summary>
+		/// Inserts a row at the index.
+		/// </summary>
+		public void AddRow(l1llIl11Il row, int index)
+		{
+			row.l1l11111 = this;
+			m_Rows.Insert(Math.Max(0, Math.Min(index, m_Rows.Count)), row);
+		}
+		/// <summary>
+		/// Returns the row under the client point, or null.
+		/// </summary>
+		public l1llIl11Il RowAt(Point pt)
+		{
+			return Horizontal ? lIl11llI1(pt.Y, true) : lI11Il1lI(pt.X, true);
+		}
+		/// <summary>
+		/// Lays out the rows and their toolbars and sizes the dock to them.
+		/// </summary>
+		public void UpdateRows(bool invalidate)
+		{
+			if (m_Suspend > 0 || m_bUpdating || IsDisposed)
+				return;
+			m_bUpdating = true;
+			try
+			{
+				l1l1llll();
+				bool horizontal = Horizontal;
+				int length = horizontal ? (Parent != null ? Parent.ClientSize.Width : Width) : (Parent != null ? Parent.ClientSize.Height : Height);
+				int offset = 0;
+				foreach (l1llIl11Il row in m_Rows)
+				{
+					int thickness = 0;
+					int position = 0;
+					foreach (NDockingToolbar bar in row.l1ll1l11II)
+					{
+						if (Visible && !bar.Visible)
+							continue;
+						// A menu bar spans the whole dock and wraps to it.
+						if (bar is NMenuBar && (horizontal ? bar.Width : bar.Height) != length)
+						{
+							if (horizontal)
+								bar.Width = length;
+							else
+								bar.Height = length;
+							bar.UpdateCommands(false, true);
+						}
+						Size size = bar.Size;
+						int along = horizontal ? bar.DefaultLocation.X : bar.DefaultLocation.Y;
+						if (bar is NMenuBar)
+							along = 0;
+						position = Math.Max(position, along);
+						int extent = horizontal ? size.Width : size.Height;
+						if (position + extent > length)
+							position = Math.Max(0, length - extent);
+						bar.Location = horizontal ? new Point(position, offset) : new Point(offset, position);
+						position += extent;
+						thickness = Math.Max(thickness, horizontal ? size.Height : size.Width);
+					}
+					row.m_Bounds = horizontal ? new Rectangle(0, offset, length, thickness) : new Rectangle(offset, 0, thickness, length);
+					offset += thickness;
+				}
+				if (horizontal)
+					Height = offset;
+				else
+					Width = offset;
+			}
+			finally
+			{
+				m_bUpdating = false;
+			}
+			if (invalidate)
+				Invalidate(true);
+		}
+		/// <summary>
+		/// Drops toolbars that left the dock from their rows and empty rows; toolbars of the dock
+		/// without a row get a new one.
+		/// </summary>
+		internal void l1l1llll()
+		{
+			for (int i = m_Rows.Count - 1; i >= 0; i--)
+			{
+				l1llIl11Il row = (l1llIl11Il)m_Rows[i];
+				for (int j = row.l1ll1l11II.Count - 1; j >= 0; j--)
+				{
+					NDockingToolbar bar = (NDockingToolbar)row.l1ll1l11II[j];
+					if (bar.Parent != this || bar.IsDisposed)
+						row.l1lllllIll(bar, false);
+				}
+				if (row.l1ll1l11II.Count == 0)
+					m_Rows.RemoveAt(i);
+			}
+			foreach (Control c in Controls)
+			{
+				NDockingToolbar bar = c as NDockingToolbar;
+				if (bar == null || (bar.l1I1IlI1 != null && m_Rows.Contains(bar.l1I1IlI1)))
+					continue;
+				l1llIl11Il row = new l1llIl11Il(this);
+				AddRow(row);
+				row.lIIl11lII(bar);
+			}
+		}
+		/// <summary>
+		/// Returns the row whose vertical span holds y, or null.
+		/// </summary>
+		internal l1llIl11Il lIl11llI1(int y, bool inside)
+		{
+			foreach (l1llIl11Il row in m_Rows)
+			{
+				if (y >= row.m_Bounds.Top && y < row.m_Bounds.Bottom)
+					return row;
+			}
+			return null;
+		}
+		/// <summary>
+		/// Returns the column whose horizontal span holds x, or null.
+		/// </summary>
+		internal l1llIl11Il lI11Il1lI(int x, bool inside)
+		{
+			foreach (l1llIl11Il row in m_Rows)
+			{
+				if (x >= row.m_Bounds.Left && x < row.m_Bounds.Right)
+					return row;
+			}
+			return null;
+		}
+		/// <summary>
+		/// Swaps two rows as a whole.
+		/// </summary>
+		internal void l1I1I1l1l(l1llIl11Il first, l1llIl11Il second)
+		{
+			int i = m_Rows.IndexOf(first);
+			int j = m_Rows.IndexOf(second);
+			if (i < 0 || j < 0)
+				return;
+			m_Rows[i] = second;
+			m_Rows[j] = first;
+			UpdateRows(true);
+		}
+		/// <summary>
+		/// Repaints the area of a row.
+		/// </summary>
+		public void Update(Rectangle bounds, bool invalidateChildren)
+		{
+			Invalidate(bounds, invalidateChildren);
+			Update();
+		}
+		#endregion
+
+		#region Second names
+		internal ArrayList lIII1lIl { get { return m_Rows; } }
+		internal int lIIIIIlI1
+		{
+			get { return m_Suspend; }
+			set { m_Suspend = value; }
+		}
+		internal int l11IllIl1 { get { return m_HotAreaInflate; } }
+		#endregion
+
+		#region Fields
+		internal NCommandBarsManager m_Manager;
+		internal ArrayList m_Rows;
+		internal int m_Suspend;
+		internal bool m_bUpdating;
+		#endregion
+	}
+	#endregion
+
+	#region NToolbarDockRenderer
+	/// <summary>
+	/// Paints the background of a toolbar dock.
+	/// </summary>
+	public class NToolbarDockRenderer : NControlRenderer
+	{
+		/// <summary>
+		/// Creates the renderer of the dock.
+		/// </summary>
+		public NToolbarDockRenderer(Control parent)
+			: base(parent)
+		{
+		}
+		/// <summary>
+		/// Fills the dock with the palette's control colour.
+		/// </summary>
+		protected internal override void DrawParentBackground(Graphics g)
+		{
+			g.Clear(m_Palette.m_ColorTable.m_Control.Color);
+		}
+	}
+	#endregion
+
+	#region l1llIl11Il (toolbar row)
+	/// <summary>
+	/// One row (column) of toolbars in a dock.
+	/// </summary>
+	public class l1llIl11Il
+	{
+		/// <summary>
+		/// Creates an empty row of the dock.
+		/// </summary>
+		public l1llIl11Il(NToolbarDock dock)
+		{
+			l1l11111 = dock;
+			l1ll1l11II = new ArrayList();
+			lIIl1I11I = new NRowDropInfo();
+		}
+		/// <summary>
+		/// Adds the toolbar at the end of the row.
+		/// </summary>
+		internal void lIIl11lII(NDockingToolbar bar)
+		{
+			if (!l1ll1l11II.Contains(bar))
+				l1ll1l11II.Add(bar);
+			bar.l1I1IlI1 = this;
+		}
+		/// <summary>
+		/// Removes the toolbar from the row.
+		/// </summary>
+		internal void l1lllllIll(NDockingToolbar bar, bool update)
+		{
+			l1ll1l11II.Remove(bar);
+			if (bar.l1I1IlI1 == this)
+				bar.l1I1IlI1 = null;
+			if (update && l1l11111 != null)
+				l1l11111.UpdateRows(false);
+		}
+		/// <summary>
+		/// Returns the index at which a toolbar dropped at the row's drop point goes.
+		/// </summary>
+		internal int l1I1llI1I()
+		{
+			Point pt = l1l11111 == null ? Point.Empty : l1l11111.PointToClient(Control.MousePosition);
+			bool horizontal = l1l11111 == null || l1l11111.Horizontal;
+			for (int i = 0; i < l1ll1l11II.Count; i++)
+			{
+				Rectangle r = ((Control)l1ll1l11II[i]).Bounds;
+				if (horizontal ? pt.X < r.Left + r.Width / 2 : pt.Y < r.Top + r.Height / 2)
+					return i;
+			}
+			return l1ll1l11II.Count;
+		}
+		/// <summary>
+		/// Moves the toolbar to the index in the row.
+		/// </summary>
+		internal void l1lIl1I1I(NDockingToolbar bar, int index)
+		{
+			l1ll1l11II.Remove(bar);
+			l1ll1l11II.Insert(Math.Max(0, Math.Min(index, l1ll1l11II.Count)), bar);
+			bar.l1I1IlI1 = this;
+			if (l1l11111 != null)
+				l1l11111.UpdateRows(true);
+		}
+		/// <summary>
+		/// Gets whether the row holds a menu bar, which takes the whole row.
+		/// </summary>
+		internal bool lIIlII11I
+		{
+			get
+			{
+				foreach (object bar in l1ll1l11II)
+				{
+					if (bar is NMenuBar)
+						return true;
+				}
+				return false;
+			}
+		}
+		/// <summary>The bounds of the row in its dock.</summary>
+		internal Rectangle m_Bounds;
+		/// <summary>The dock of the row.</summary>
+		internal NToolbarDock l1l11111;
+		/// <summary>The toolbars of the row, in order.</summary>
+		internal ArrayList l1ll1l11II;
+		/// <summary>Where a toolbar was dropped on the row.</summary>
+		internal NRowDropInfo lIIl1I11I;
+	}
+	/// <summary>
+	/// The point at which a toolbar was dropped on a row.
+	/// </summary>
+	public class NRowDropInfo
+	{
+		internal Point lI111IIIl;
+	}
+	#endregion
+
+	#region l1ll1lIll1 and l11lIllI (docked and floating position memory)
+	/// <summary>
+	/// Remembers the dock, row and location of a toolbar before it floats, and docks it there
+	/// again.
+	/// </summary>
+	public class l1ll1lIll1
+	{
+		/// <summary>
+		/// Creates the memory of the toolbar.
+		/// </summary>
+		public l1ll1lIll1(NDockingToolbar bar)
+		{
+			m_Bar = bar;
+			m_Dock = DockStyle.Top;
+			m_Row = -1;
+		}
+		/// <summary>
+		/// Saves the current dock, row and location.
+		/// </summary>
+		public void Save()
+		{
+			if (m_Bar.m_DockStyle == DockStyle.None)
+				return;
+			m_Dock = m_Bar.m_DockStyle;
+			m_Row = m_Bar.RowIndex;
+			m_Location = m_Bar.Location;
+		}
+		/// <summary>
+		/// Docks the toolbar where it was; with restoreRow into its former row.
+		/// </summary>
+		public void Restore(bool restoreRow)
+		{
+			NCommandBarsManager manager = m_Bar.lI1l1IlII;
+			m_Bar.m_DockStyle = m_Dock;
+			m_Bar.lIllI1llI = m_Bar.HasGripper;
+			m_Bar.l11l11I1 = (m_Dock == DockStyle.Left || m_Dock == DockStyle.Right) ? CommandLayout.VerticalSingleColumn : CommandLayout.HorizontalSingleRow;
+			if (m_Bar is NMenuBar)
+				m_Bar.l11l11I1 = (m_Dock == DockStyle.Left || m_Dock == DockStyle.Right) ? CommandLayout.VerticalWrapping : CommandLayout.HorizontalWrapping;
+			if (manager == null)
+				return;
+			NToolbarDock dock = manager.GetDock(m_Dock);
+			l1llIl11Il row = null;
+			if (restoreRow && m_Row >= 0 && m_Row < dock.lIII1lIl.Count)
+				row = (l1llIl11Il)dock.lIII1lIl[m_Row];
+			m_Bar.DefaultLocation = m_Location;
+			manager.m_Toolbars.lI1l11l1l(dock, m_Bar, row, true);
+		}
+		internal NDockingToolbar m_Bar;
+		internal DockStyle m_Dock;
+		internal int m_Row;
+		internal Point m_Location;
+	}
+	/// <summary>
+	/// Remembers the bounds of a toolbar's floating window.
+	/// </summary>
+	public class l11lIllI
+	{
+		/// <summary>
+		/// Creates the memory of the toolbar.
+		/// </summary>
+		public l11lIllI(NDockingToolbar bar)
+		{
+			m_Bar = bar;
+		}
+		/// <summary>
+		/// Saves the bounds of the floating window.
+		/// </summary>
+		public void Save()
+		{
+			if (m_Bar.Parent is NFloatingWindow)
+			{
+				m_Bounds = m_Bar.Parent.Bounds;
+				lI11111ll = true;
+			}
+		}
+		internal NDockingToolbar m_Bar;
+		/// <summary>Whether bounds were saved.</summary>
+		internal bool lI11111ll;
+		internal Rectangle m_Bounds;
+	}
+	#endregion
+
+	#region NFloatingWindow
+	/// <summary>
+	/// The borderless top-level window of a floating toolbar, owned by the host form. The
+	/// toolbar draws its own caption; the window sizes itself to the toolbar.
+	/// </summary>
+	public class NFloatingWindow : Form
+	{
+		/// <summary>
+		/// Creates the window for the toolbar.
+		/// </summary>
+		public NFloatingWindow(Form owner, NDockingToolbar toolbar)
+		{
+			m_Toolbar = toolbar;
+			FormBorderStyle = FormBorderStyle.None;
+			ShowInTaskbar = false;
+			StartPosition = FormStartPosition.Manual;
+			Text = toolbar.Text;
+			Owner = owner;
+			if (toolbar.Parent != null)
+				toolbar.Parent.Controls.Remove(toolbar);
+			toolbar.Location = Point.Empty;
+			Controls.Add(toolbar);
+			SetSize();
+		}
+		/// <summary>
+		/// Shows the window at the screen point without activating the owner away.
+		/// </summary>
+		public void Show(Point location)
+		{
+			Location = location;
+			Show();
+			// The toolbar is laid out for floating once the move that shows it has ended.
+			BeginInvoke(new MethodInvoker(Relayout));
+		}
+		private void Relayout()
+		{
+			if (!IsDisposed && m_Toolbar.Parent == this)
+				m_Toolbar.UpdateCommands(true, true);
+		}
+		/// <summary>
+		/// Sizes the window to its toolbar.
+		/// </summary>
+		public void SetSize()
+		{
+			ClientSize = m_Toolbar.Size;
+		}
+		internal NDockingToolbar m_Toolbar;
+	}
+	#endregion
+}
