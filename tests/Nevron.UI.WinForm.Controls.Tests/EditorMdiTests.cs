@@ -191,6 +191,8 @@ namespace Nevron.UI.WinForm.Controls.Tests
 			{
 				NMenuBar menu; NDockingToolbar bar;
 				NCommandBarsManager manager = Bars(form, out menu, out bar);
+				NCommand save = new NCommand();
+				bar.Commands.Add(save);
 				form.Show();
 				Application.DoEvents();
 
@@ -203,6 +205,8 @@ namespace Nevron.UI.WinForm.Controls.Tests
 				NListBox list = (NListBox)Get(page, "m_ListBox");
 				Assert.Equal(2, list.Items.Count);
 				Assert.Equal(4, ((ImageList)Get(page, "m_ImageList")).Images.Count);
+				Call(manager, "OnMouseDownOnCommand", save);
+				Assert.Same(save, ((PropertyGrid)Get(Get(editor, "lIll11Il1"), "m_Grid")).SelectedObject);
 
 				NListBoxItem item = list.Items[0].Object == bar ? list.Items[0] : list.Items[1];
 				Call(list, "ToggleChecked", item);
