@@ -25,9 +25,9 @@ namespace Nevron.UI.WinForm.Controls
 	}
 
 	/// <summary>
-	/// Design-time editor of NBand.ImageIndex: the standard editor.
+	/// Design-time editor of NBand.ImageIndex: picks an image of the band's image list.
 	/// </summary>
-	public class BandImageIndexEditor : UITypeEditor
+	public class BandImageIndexEditor : NCommandImageIndexEditor
 	{
 	}
 }

@@ -26,9 +26,9 @@ namespace Nevron.UI.WinForm.Controls
 	}
 
 	/// <summary>
-	/// Design-time editor of NTabPage.ImageIndex: the plain editor of a value.
+	/// Design-time editor of NTabPage.ImageIndex: picks an image of the page's image list.
 	/// </summary>
-	public class l1l1IlIlI : UITypeEditor
+	public class l1l1IlIlI : NCommandImageIndexEditor
 	{
 	}
 }
