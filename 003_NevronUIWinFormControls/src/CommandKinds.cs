@@ -78,5 +78,17 @@ namespace Nevron.UI.WinForm.Controls
 			args.m_Size = new System.Drawing.Size(size, size);
 			base.OnMeasure(args);
 		}
+		/// <summary>
+		/// Draws the close cross in the caption colour, on the hover fill when hovered.
+		/// </summary>
+		protected internal override void OnPaint(System.Drawing.Graphics g)
+		{
+			NCommandRenderer renderer = m_Parent.m_Renderer;
+			System.Drawing.Rectangle rect = m_State.m_Bounds;
+			if (m_State.m_State != CommandState.Default)
+				renderer.DrawCommandBackground(this, g);
+			rect.Inflate(-4, -4);
+			NUIRenderer.DrawX(g, rect, renderer.m_Palette.m_ColorTable.m_CaptionText.Color);
+		}
 	}
 }

@@ -8,7 +8,7 @@ namespace Nevron.UI.WinForm.Controls
 	/// Lays out the commands of a command parent by its CommandLayout: in one row or column, in
 	/// rows or columns that wrap at the parent's size, or in one column as wide as the widest
 	/// command. Commands of a group leave a 6 pixel gap for the separator before them; caption
-	/// commands go to the right end of the caption band.
+	/// commands go to the right end of the caption band and the pendant to the bar's far end.
 	/// </summary>
 	public class NCommandLayoutEngine
 	{
@@ -54,7 +54,7 @@ namespace Nevron.UI.WinForm.Controls
 			if (m_Parent.m_bHasCaption)
 				top += m_Parent.m_CaptionMargin;
 
-			int limit = horizontal ? m_Parent.Width - 2 : m_Parent.Height - 2;
+			int limit = horizontal ? m_Parent.Width : m_Parent.Height;
 			int maxWidth = 0;
 			Row row = new Row(new Point(left, top));
 			int x = left;
@@ -66,6 +66,13 @@ namespace Nevron.UI.WinForm.Controls
 				if (command.m_CommandType == CommandMeaning.Caption)
 				{
 					PlaceCaptionCommand(command);
+					continue;
+				}
+				// The pendant places itself at the bar's far end, outside the flow.
+				if (command.m_CommandType == CommandMeaning.Pendant)
+				{
+					command.SetLocation(Point.Empty);
+					state.m_bDisplayed = state.Visible;
 					continue;
 				}
 				if (!state.Visible || state.m_NoLayout)

@@ -440,6 +440,9 @@ namespace Nevron.UI.WinForm.Controls
 			{				
 				comm = m_Commands[i];
 				e.m_Command = comm;
+				// A command that measures itself without a handler keeps the command size, not the
+				// size of the command measured before it.
+				e.m_Size = m_DefaultCommandSize;
 
 				// Commands outside the Default meaning always measure themselves. A normal command
 				// is measured by the parent at design time or when it has no user measure handler.

@@ -188,6 +188,18 @@ namespace Nevron.UI.WinForm.Controls
 					textRect.Offset(1, 1);
 			}
 
+			if((m_StringFormat.FormatFlags & StringFormatFlags.DirectionVertical) != 0)
+			{
+				// Vertical text is drawn turned by a quarter, as libgdiplus ignores the flag.
+				GraphicsState state = g.Save();
+				g.TranslateTransform(textRect.Right, textRect.Top);
+				g.RotateTransform(90);
+				m_StringFormat.FormatFlags &= ~StringFormatFlags.DirectionVertical;
+				g.DrawString(comm.m_Properties.m_sText, m_Parent.Font, m_Brush, new Rectangle(0, 0, textRect.Height, textRect.Width), m_StringFormat);
+				m_StringFormat.FormatFlags |= StringFormatFlags.DirectionVertical;
+				g.Restore(state);
+				return;
+			}
 			g.DrawString(comm.m_Properties.m_sText, m_Parent.Font, m_Brush, textRect, m_StringFormat);
 		}
 		public virtual void DrawCommandBackground(NCommand comm, Graphics g)
@@ -464,12 +476,12 @@ namespace Nevron.UI.WinForm.Controls
 			try
 			{
 				Font capFont = new Font( "Tahoma", m_Parent.Font.SizeInPoints, FontStyle.Bold);
-				g.DrawString(m_Parent.ToString(), capFont, m_Brush, captBounds, m_StringFormat);
+				g.DrawString(m_Parent.Text, capFont, m_Brush, captBounds, m_StringFormat);
 				capFont.Dispose();
 			}
 			catch
 			{
-				g.DrawString(m_Parent.ToString(), m_Parent.Font, m_Brush, captBounds, m_StringFormat);
+				g.DrawString(m_Parent.Text, m_Parent.Font, m_Brush, captBounds, m_StringFormat);
 			}
 
 			m_StringFormat.Alignment = strAlignmnet;

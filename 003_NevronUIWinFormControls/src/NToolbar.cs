@@ -33,6 +33,13 @@ namespace Nevron.UI.WinForm.Controls
 				m_CommandStyle = CommandStyle.Text;
 		}
 		/// <summary>
+		/// Creates the renderer that places the image, text and arrow of each command.
+		/// </summary>
+		protected override NCommandRenderer CreateRendererCore()
+		{
+			return new NToolbarRenderer(this);
+		}
+		/// <summary>
 		/// Measures a command from its text, image and drop arrow.
 		/// </summary>
 		protected internal override void MeasureCommand(MeasureCommandEventArgs args)

@@ -133,8 +133,9 @@ namespace Nevron.UI.WinForm.Controls
 					{
 						if (Visible && !bar.Visible)
 							continue;
-						// A menu bar spans the whole dock and wraps to it.
-						if (bar is NMenuBar && (horizontal ? bar.Width : bar.Height) != length)
+						// A menu bar spans the whole dock and wraps to it, also when it was arranged at
+						// another length before it got the dock's.
+						if (bar is NMenuBar)
 						{
 							if (horizontal)
 								bar.Width = length;

@@ -772,6 +772,9 @@ namespace Nevron.UI.WinForm.Controls
                 rTriangle.Height = 2 * d;
                 NUIRenderer.DrawArrow(g, rTriangle, Direction.Right, m_Brush.Color, true);
             }
+            else if (m_DefFont.Name != "Marlett")
+                // Without the symbol font (as under Mono) the "6" would show as a digit.
+                NUIRenderer.DrawArrow(g, new Rectangle(rArrow.Left + rArrow.Width / 2 - 3, rArrow.Top + rArrow.Height / 2 - 1, 6, 3), Direction.Bottom, m_Brush.Color, true);
             else
                 g.DrawString("6", m_DefFont, m_Brush, rArrow, m_Format);
 

@@ -79,6 +79,24 @@ namespace Nevron.UI.WinForm.Controls.Tests
 			Application.DoEvents();
 			return manager;
 		}
+		// Each command follows the gripper and the command before it, ends before the pendant and
+		// gives its whole text room along the bar.
+		static void AssertLaidOutBeforeThePendant(NDockingToolbar bar, bool horizontal)
+		{
+			NCommandRenderer renderer = (NCommandRenderer)Get(bar, "m_Renderer");
+			Rectangle pendant = bar.Commands[CommandMeaning.Pendant].VisualState.Bounds;
+			int end = (int)Get(bar, "m_GripperSize");
+			foreach (NCommand c in bar.GetCommands())
+			{
+				Rectangle r = c.VisualState.Bounds;
+				Rectangle text = (Rectangle)Call(renderer, "GetTextRect", c);
+				int width = TextRenderer.MeasureText(c.Properties.Text, bar.Font).Width;
+				Assert.InRange(horizontal ? r.Left - end : r.Top - end, 0, 2);
+				Assert.True(horizontal ? r.Right <= pendant.Left : r.Bottom <= pendant.Top);
+				Assert.True(horizontal ? text.Left >= r.Left && text.Right <= r.Right && text.Width >= width : text.Top >= r.Top && text.Bottom <= r.Bottom && text.Height >= width);
+				end = horizontal ? r.Right : r.Bottom;
+			}
+		}
 		#endregion
 
 		#region Jobs
@@ -101,6 +119,64 @@ namespace Nevron.UI.WinForm.Controls.Tests
 				Assert.Equal(form.ClientSize.Width, menu.Width);
 				Assert.Equal(menu.Bottom, bar.Top);
 				Assert.Equal(bar.Bottom, top.Height);
+				manager.Dispose();
+			}
+		}
+
+		[Fact]
+		public void ToolbarsAreSizedToTheirCommandsDockedTopFloatingOrLeftAndTheMenuBarKeepsOneRow()
+		{
+			using (Form form = new Form())
+			{
+				form.Size = new Size(600, 400);
+				NCommandBarsManager manager = new NCommandBarsManager(form);
+				NMenuBar menu = new NMenuBar(manager);
+				NDockingToolbar bar = new NDockingToolbar(manager);
+				bar.Text = "Standard";
+				foreach (string text in new[] { "&File", "&Edit", "&View" })
+					menu.Commands.Add(Command(text));
+				bar.Commands.Add(Command("&Step"));
+				bar.Commands.Add(Command("Continue"));
+				manager.Toolbars.Add(menu);
+				manager.Toolbars.Add(bar);
+				form.Show();
+				Application.DoEvents();
+
+				Assert.Equal(new[] { 2, 2, 2 }, new[] { menu.Commands[0].VisualState.Bounds.Top, menu.Commands[1].VisualState.Bounds.Top, menu.Commands[2].VisualState.Bounds.Top });
+				Assert.Equal(menu.Bottom, bar.Top);
+				AssertLaidOutBeforeThePendant(bar, true);
+				bar.Dock = DockStyle.None;
+				Application.DoEvents();
+				System.Collections.ArrayList floating = bar.GetCommands();
+				Assert.Equal(((NCommand)floating[0]).VisualState.Bounds.Top, ((NCommand)floating[1]).VisualState.Bounds.Top);
+				bar.Dock = DockStyle.Left;
+				AssertLaidOutBeforeThePendant(bar, false);
+				manager.Dispose();
+			}
+		}
+
+		[Fact]
+		public void MaximizedDocumentButtonsOnTheMenuBarTakeTheCommandSize()
+		{
+			using (Form form = new Form())
+			{
+				NMenuBar menu; NDockingToolbar bar;
+				NCommandBarsManager manager = Host(form, out menu, out bar);
+				menu.MdiEnabled = true;
+				menu.Commands.Add(Command("&File"));
+				NMdiHost host = new NMdiHost();
+				host.Dock = DockStyle.Fill;
+				form.Controls.Add(host);
+				host.AddDocument(new NUIDocument("Doc", -1, new TextBox()));
+				Application.DoEvents();
+
+				Call(host.ActiveChild, "OnMaximized");
+
+				System.Collections.ArrayList buttons = menu.Commands.GetCommands(CommandMeaning.Mdi, false);
+				Assert.Equal(4, buttons.Count);
+				foreach (NCommand button in buttons)
+					Assert.Equal(menu.CommandSize, button.VisualState.Bounds.Size);
+				Assert.Equal(menu.Width, ((NCommand)buttons[3]).VisualState.Bounds.Right);
 				manager.Dispose();
 			}
 		}
