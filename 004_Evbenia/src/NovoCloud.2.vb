@@ -434,7 +434,7 @@ Friend Class NovoCloud
   Get
    ' Width is the distance between ports 2 and 3, the left and right ports from setports.
    Dim line As New NLine(DirectCast(Me.Ports.GetChildAt(2), NPort).Center, DirectCast(Me.Ports.GetChildAt(3), NPort).Center)
-   Return System.Math.Round(CType(line.Length, Double), 2).ToString & mdGlobals.mainFrm.pnlView.drawDocument.CustomWorldMeasurementUnit.Abbreviation
+   Return System.Math.Round(CType(line.Length * mdGlobals._CurrentScaleFactor, Double), 2).ToString & mdGlobals.mainFrm.pnlView.drawDocument.CustomWorldMeasurementUnit.Abbreviation
   End Get
   Set(ByVal Value As String)
    Dim tmpcount As Integer = Value.Length

@@ -217,9 +217,13 @@ Friend Class NovoPolygon
         Get
             Dim mySide As Single = Me.Width / 1000, BasePoly As New NLine(Me.Points(0), Me.Points(1))
             Dim RadiusCircumscribed As Object = (Me.Width / 2) ^ 2, RadiusInscribed As Object = (BasePoly.Length / 2) ^ 2, r As Double = Math.Sqrt(RadiusCircumscribed - RadiusInscribed)
-            ' Point count times side times apothem r over 2, times the squared scale factor. Width
-            ' 100, side 58.78, 5 points and factor 1 give 5944.1.
-            Return System.Math.Round(Me.Points.Length * BasePoly.Length * r / 2 * _CurrentScaleFactor ^ 2, 2)
+            ' The area of the drawn outline (its points as the shape stretches them to its bounds,
+            ' by the shoelace sum) times the squared scale factor.
+            Dim pts() As PointF = Me.Points, sum As Double = 0
+            For i As Integer = 0 To pts.Length - 1
+                sum += pts(i).X * pts((i + 1) Mod pts.Length).Y - pts((i + 1) Mod pts.Length).X * pts(i).Y
+            Next
+            Return System.Math.Round(Math.Abs(sum) / 2 * _CurrentScaleFactor ^ 2, 2)
 
         End Get
     End Property

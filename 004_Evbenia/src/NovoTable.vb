@@ -578,7 +578,7 @@ Imports Nevron.Utility
 
         _colCount = TCols.Count - 1
         _rowCount = TRows.Count - 1
-        If Not Me.Bounds.Height = 0 And Me.Bounds.Width = 0 Then
+        If Not (Me.Bounds.Height = 0 And Me.Bounds.Width = 0) Then
             Me.Bounds = initRect
         End If
 

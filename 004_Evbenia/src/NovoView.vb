@@ -46,12 +46,13 @@ Public Class NovoView
     End Sub
 
     ''' <summary>
-    ''' A double click on the one selected node starts its edit. The diagram view opens no edit
-    ''' window of its own, so isEditWindow stays as it is.
+    ''' A double click on the one selected node starts its edit. isEditWindow tells whether the
+    ''' diagram view opened its edit window (a child text box) over the node.
     ''' </summary>
     Protected Overrides Sub OnDoubleClick(ByVal e As System.EventArgs)
         MyBase.OnDoubleClick(e)
         If Me.Selection.NodesCount = 1 Then
+            _isEditWindow = Me.Controls.Count > 0
             RaiseEvent StartEdit(CType(Me.Selection.Nodes(0), Nevron.Dom.INNode))
         End If
     End Sub

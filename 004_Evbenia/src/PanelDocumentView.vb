@@ -170,10 +170,12 @@ Partial Public Class PanelDocumentView
         Dim stuff As Byte() = System.Text.Encoding.ASCII.GetBytes(Serialize(ObjectList))
         aFile.Write(stuff, 0, stuff.Length)
         aFile.Close()
+        DrawingView.Dirty = False
     End Function
     Friend Function CutSelectedObjects() As String
         drawDocument.HistoryService.StartTransaction("Cutting Objects")
-        Return CopyObjects(DrawingView.Selection.Nodes.ToArray(GetType(Object)), True)
+        CutSelectedObjects = CopyObjects(DrawingView.Selection.Nodes.ToArray(GetType(Object)), True)
+        drawDocument.HistoryService.Commit()
     End Function
 
     Friend Function CopySelectedObjects() As String
@@ -407,7 +409,8 @@ Partial Public Class PanelDocumentView
     Public WriteOnly Property DocumentZoomPanel() As ZoomPanel
         Set(ByVal Value As ZoomPanel)
             ZoomForm = Value
-
+            ' The palette's pan-and-zoom control follows this view.
+            ZoomForm.NPanAndZoomControl1.MasterView = DrawingView
         End Set
     End Property
 

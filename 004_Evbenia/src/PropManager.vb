@@ -102,11 +102,12 @@ Public Class PropManager
     End Function
 
     ''' <summary>
-    ''' The wrapped object is reported as the owner, so editors act on it rather than on this
-    ''' wrapper.
+    ''' This wrapper is reported as the owner: its descriptors read and write the wrapped object,
+    ''' and a grid that shows the owner in place of the selection (Mono's) still lists only the
+    ''' marked properties.
     ''' </summary>
     Public Function GetPropertyOwner(ByVal pd As System.ComponentModel.PropertyDescriptor) As Object Implements System.ComponentModel.ICustomTypeDescriptor.GetPropertyOwner
-        Return _Obj
+        Return Me
     End Function
 
     ''' <summary>

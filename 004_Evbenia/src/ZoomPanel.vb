@@ -15,6 +15,7 @@ Public Class ZoomPanel
         Me.tbarZoom.Value = CInt(mainFrm.pnlView.DrawingView.ScaleX * 16)
         mainFrm.pnlView.DrawingView.Refresh()
         Me.Refresh()
+        mainFrm.StartZoomPanelThumbnail()
 
     End Sub
 

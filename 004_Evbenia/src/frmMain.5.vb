@@ -329,6 +329,8 @@ Partial Public Class frmMain
         Dim newbmp As Bitmap
         ' The marquee bounds must be read before the marquee is removed.
         myRect = pnlView.GetMarquee
+        ' A zero-width marquee means no area is marked, as for Copy Background.
+        If myRect.Width = 0 Then Exit Sub
 
         ' A 10000 by 10000 starting size means any listed paper that fits will replace it.
         Dim myPageSize As New NovoPaperSize("junk", CStr(10000), CStr(10000)) 'its must be pretty big if 100 microns in size

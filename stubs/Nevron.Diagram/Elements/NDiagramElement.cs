@@ -392,7 +392,7 @@ namespace Nevron.Diagram
 		/// <summary>
 		/// Removes all children.
 		/// </summary>
-		public void RemoveAllChildren()
+		public virtual void RemoveAllChildren()
 		{
 			if (m_ChildrenImpl != null)
 				m_ChildrenImpl.RemoveAllChildren();

@@ -52,7 +52,8 @@ namespace Nevron.Diagram
 			}
 		}
 		/// <summary>
-		/// Scales and moves every child from the old union to the given rectangle.
+		/// Scales and moves every child from the old union to the given rectangle (a child does not
+		/// veto this: the composite moves as one).
 		/// </summary>
 		protected override void SetModelBounds(RectangleF bounds)
 		{
@@ -66,11 +67,19 @@ namespace Nevron.Diagram
 				RectangleF child = model.Bounds;
 				PointF topLeft = MapPoint(child.Location, old, bounds);
 				PointF bottomRight = MapPoint(new PointF(child.Right, child.Bottom), old, bounds);
-				model.Bounds = RectangleF.FromLTRB(topLeft.X, topLeft.Y, bottomRight.X, bottomRight.Y);
+				model.ApplyBounds(RectangleF.FromLTRB(topLeft.X, topLeft.Y, bottomRight.X, bottomRight.Y));
 				any = true;
 			}
 			if (!any)
 				m_EmptyBounds = bounds;
+		}
+		/// <summary>
+		/// Removes all children; the empty composite keeps their bounds as its own.
+		/// </summary>
+		public override void RemoveAllChildren()
+		{
+			m_EmptyBounds = ModelBounds;
+			base.RemoveAllChildren();
 		}
 
 		#endregion

@@ -240,28 +240,35 @@ namespace Nevron.Diagram
 				NElementHistoryService history = HistoryService;
 				if (history != null)
 					history.RecordElementPropertyChange("Bounds", this, "Bounds");
-
-				RectangleF oldModel = ModelBounds;
-				RectangleF newModel;
-				NTransform inverse = Transform.GetInverse();
-				if (!Transform.IsRotated)
-				{
-					newModel = BoundsOf(inverse.TransformPoints(Corners(bounds)));
-				}
-				else
-				{
-					RectangleF old = Bounds;
-					float sx = old.Width == 0 ? 1 : bounds.Width / old.Width;
-					float sy = old.Height == 0 ? 1 : bounds.Height / old.Height;
-					PointF center = inverse.TransformPoint(new PointF(bounds.X + bounds.Width / 2, bounds.Y + bounds.Height / 2));
-					float width = oldModel.Width * sx;
-					float height = oldModel.Height * sy;
-					newModel = new RectangleF(center.X - width / 2, center.Y - height / 2, width, height);
-				}
-				SetModelBounds(newModel);
-				OnModelBoundsChanged(oldModel, newModel);
-				OnBoundsChanged();
+				ApplyBounds(bounds);
 			}
+		}
+		/// <summary>
+		/// Moves and scales the model to the given scene bounds and calls OnBoundsChanged, without
+		/// asking OnBoundsChanging (a composite moves its children this way).
+		/// </summary>
+		internal void ApplyBounds(RectangleF bounds)
+		{
+			RectangleF oldModel = ModelBounds;
+			RectangleF newModel;
+			NTransform inverse = Transform.GetInverse();
+			if (!Transform.IsRotated)
+			{
+				newModel = BoundsOf(inverse.TransformPoints(Corners(bounds)));
+			}
+			else
+			{
+				RectangleF old = Bounds;
+				float sx = old.Width == 0 ? 1 : bounds.Width / old.Width;
+				float sy = old.Height == 0 ? 1 : bounds.Height / old.Height;
+				PointF center = inverse.TransformPoint(new PointF(bounds.X + bounds.Width / 2, bounds.Y + bounds.Height / 2));
+				float width = oldModel.Width * sx;
+				float height = oldModel.Height * sy;
+				newModel = new RectangleF(center.X - width / 2, center.Y - height / 2, width, height);
+			}
+			SetModelBounds(newModel);
+			OnModelBoundsChanged(oldModel, newModel);
+			OnBoundsChanged();
 		}
 		/// <summary>
 		/// Called after the model bounds were changed through Bounds (ports follow here).
