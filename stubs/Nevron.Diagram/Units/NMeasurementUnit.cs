@@ -172,6 +172,10 @@ namespace Nevron.GraphicsCore
 		}
 
 		/// <summary>
+		/// The micrometre.
+		/// </summary>
+		public static readonly NMetricUnit Micrometer = new NMetricUnit("Micrometer", "um", 0.001);
+		/// <summary>
 		/// The millimetre.
 		/// </summary>
 		public static readonly NMetricUnit Millimeter = new NMetricUnit("Millimeter", "mm", 1);
@@ -289,7 +293,7 @@ namespace Nevron.GraphicsCore
 		{
 			m_Systems = new NMeasurementSystem[]
 			{
-				new NMeasurementSystem("Metric", new NMeasurementUnit[] { NMetricUnit.Millimeter, NMetricUnit.Centimeter, NMetricUnit.Meter }),
+				new NMeasurementSystem("Metric", new NMeasurementUnit[] { NMetricUnit.Micrometer, NMetricUnit.Millimeter, NMetricUnit.Centimeter, NMetricUnit.Meter }),
 				new NMeasurementSystem("English", new NMeasurementUnit[] { NEnglishUnit.Inch, NEnglishUnit.Foot })
 			};
 			m_DefaultMeasurementUnit = NMetricUnit.Millimeter;
