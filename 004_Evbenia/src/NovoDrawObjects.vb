@@ -90,6 +90,7 @@ Public Class RotateBmp
             ' lower-left) and maps the image onto that parallelogram, so the fourth corner must be
             ' dropped.
             gr_out.DrawImage(bm_in, corners)
+            gr_out.Dispose()
             Return bm_out
         Catch ex As Exception
             ' Any failure shows this message and returns Nothing, not only a lack of memory.

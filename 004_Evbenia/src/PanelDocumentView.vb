@@ -223,6 +223,8 @@ Partial Public Class PanelDocumentView
         i.DrawLine(New Pen(Color.White), 0, 0, 0, i.VisibleClipBounds.Height)
         i.DrawLine(New Pen(Color.White), 0, i.VisibleClipBounds.Height, i.VisibleClipBounds.Width, i.VisibleClipBounds.Height)
         i.DrawLine(New Pen(Color.White), i.VisibleClipBounds.Width, 0, i.VisibleClipBounds.Width, i.VisibleClipBounds.Height)
+        ' Released before the bitmap is handed on: under Mono a Graphics finalized after its disposed bitmap crashes.
+        i.Dispose()
 
         Return bmp
     End Function
