@@ -251,7 +251,7 @@ End Class
     <[Property]("Width", "T"), System.ComponentModel.Category("Size"), _
     System.ComponentModel.Description("Set the Width of this Object")> Public Overloads Property myWidth() As String
         Get
-            Dim l As NLine = New NLine(CType(Ports.Nodes(4), NPort).Center, CType(Ports.Nodes(2), NPort).Center)
+            Dim l As NLine = New NLine(CType(Ports.Nodes(4), NPort).Center, CType(Ports.Nodes(3), NPort).Center)
             _Width = Math.Round(l.Length, 2)
 
             Return (Math.Round(l.Length * _CurrentScaleFactor, 2)).ToString & _

@@ -441,7 +441,7 @@ Imports Evbenia.mdGlobals
                 newSize = SizeObj
                 ' Moves the origin so the circle grows toward the cursor whichever way the drag
                 ' goes.
-                ChangedStartPoint = CheckPoint(PointsQueue.Peek, newSize)
+                ChangedStartPoint = CheckPoint(PointsQueue.Peek, newSize, ClickPoint)
             Else
                 ' Without Shift the size is the signed drag delta from the first queued point.
                 SizeObj = New SizeF(ClickPoint.X - StartPoint.X, ClickPoint.Y - StartPoint.Y)
@@ -471,12 +471,12 @@ Imports Evbenia.mdGlobals
     ''' <summary>
     ''' Make BB follow ClickPoint
     ''' </summary>
-    Function CheckPoint(ByVal StartPoint As PointF, ByVal objSize As SizeF) As PointF
+    Function CheckPoint(ByVal StartPoint As PointF, ByVal objSize As SizeF, ByVal ClickPoint As PointF) As PointF
         Dim chPoint As PointF
-        ' When the start point is not left of EndPoint, the origin moves left by the width. The
+        ' When the start point is not left of the pointer, the origin moves left by the width. The
         ' same rule applies on Y.
-        chPoint.X = CType(IIf((StartPoint.X < Me.EndPoint.X), StartPoint.X, StartPoint.X - objSize.Width), Single)
-        chPoint.Y = CType(IIf((StartPoint.Y < Me.EndPoint.Y), StartPoint.Y, StartPoint.Y - objSize.Height), Single)
+        chPoint.X = CType(IIf((StartPoint.X < ClickPoint.X), StartPoint.X, StartPoint.X - objSize.Width), Single)
+        chPoint.Y = CType(IIf((StartPoint.Y < ClickPoint.Y), StartPoint.Y, StartPoint.Y - objSize.Height), Single)
 
         Return chPoint
     End Function

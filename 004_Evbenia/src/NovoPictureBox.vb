@@ -427,11 +427,11 @@ Class NovoPictureBox
 
     End Function
 
-    Public Function CheckPoint(ByVal StartPoint As PointF, ByVal objSize As SizeF) As PointF
+    Public Function CheckPoint(ByVal StartPoint As PointF, ByVal objSize As SizeF, ByVal ClickPoint As PointF) As PointF
         Dim newPoint As PointF
 
-        newPoint.X = IIf(StartPoint.X < Me.EndPoint.X, StartPoint.X, StartPoint.X - objSize.Width)
-        newPoint.Y = IIf(StartPoint.Y < Me.EndPoint.Y, StartPoint.Y, StartPoint.Y - objSize.Height)
+        newPoint.X = IIf(StartPoint.X < ClickPoint.X, StartPoint.X, StartPoint.X - objSize.Width)
+        newPoint.Y = IIf(StartPoint.Y < ClickPoint.Y, StartPoint.Y, StartPoint.Y - objSize.Height)
 
         Return newPoint
 
@@ -456,8 +456,8 @@ Class NovoPictureBox
                     ' Dragging from (10,10) to (40,25) gives a side of 30.
                     SizeOfObj = New SizeF(IIf(ClickPoint.X - LastPoint.X > ClickPoint.Y - LastPoint.Y, Math.Abs(ClickPoint.X - LastPoint.X), Math.Abs(ClickPoint.Y - LastPoint.Y)), IIf(ClickPoint.X - LastPoint.X > ClickPoint.Y - LastPoint.Y, Math.Abs(ClickPoint.X - LastPoint.X), Math.Abs(ClickPoint.Y - LastPoint.Y)))
                     ' CheckPoint moves the origin back by the size when the start lies right of or
-                    ' below EndPoint.
-                    StatPoint = CheckPoint(PointsQueue.Peek, SizeOfObj)
+                    ' below the pointer.
+                    StatPoint = CheckPoint(PointsQueue.Peek, SizeOfObj, ClickPoint)
                 Else
                     ' Dragging up or left gives a negative size, and the origin stays at the first
                     ' point.

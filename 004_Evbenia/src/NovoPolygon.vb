@@ -370,12 +370,12 @@ Friend Class NovoPolygon
         If mainFrm.pnlView.drawDocument.Height <= ClickPoint.Y Then Return False
         Return Not ((ClickPoint.X - StartPoint.X = 0) Or (ClickPoint.Y - StartPoint.Y = 0))
     End Function
-    Function CheckPoint(ByVal StartPoint As System.Drawing.PointF, ByVal objSize As System.Drawing.SizeF) As System.Drawing.PointF
+    Function CheckPoint(ByVal StartPoint As System.Drawing.PointF, ByVal objSize As System.Drawing.SizeF, ByVal ClickPoint As System.Drawing.PointF) As System.Drawing.PointF
         Dim resultPoint As System.Drawing.PointF
         ' Picks the top-left corner. For a leftward drag from X 100 to X 60 with width 40, the
         ' origin X is 60.
-        resultPoint.X = CType(IIf(StartPoint.X < EndPoint.X, StartPoint.X, StartPoint.X - objSize.Width), Single)
-        resultPoint.Y = CType(IIf(StartPoint.Y < EndPoint.Y, StartPoint.Y, StartPoint.Y - objSize.Height), Single)
+        resultPoint.X = CType(IIf(StartPoint.X < ClickPoint.X, StartPoint.X, StartPoint.X - objSize.Width), Single)
+        resultPoint.Y = CType(IIf(StartPoint.Y < ClickPoint.Y, StartPoint.Y, StartPoint.Y - objSize.Height), Single)
         Return resultPoint
     End Function
 
@@ -390,12 +390,12 @@ Friend Class NovoPolygon
                 ' The side is the larger of the X and Y drag distances. A drag from (10,10) to
                 ' (50,30) gives 40 by 40.
                 Dim objSize As New System.Drawing.SizeF(CType(IIf(ClickPoint.X - firstPoint.X > ClickPoint.Y - firstPoint.Y, Math.Abs(ClickPoint.X - firstPoint.X), Math.Abs(ClickPoint.Y - firstPoint.Y)), Single), CType(IIf(ClickPoint.X - firstPoint.X > ClickPoint.Y - firstPoint.Y, Math.Abs(ClickPoint.X - firstPoint.X), Math.Abs(ClickPoint.Y - firstPoint.Y)), Single))
-                Dim resultPoint As System.Drawing.PointF = CheckPoint(PointsQueue.Peek, objSize), newBounds As New System.Drawing.RectangleF(resultPoint, objSize)
+                Dim resultPoint As System.Drawing.PointF = CheckPoint(PointsQueue.Peek, objSize, ClickPoint), newBounds As New System.Drawing.RectangleF(resultPoint, objSize)
 
                 MyBase.Bounds = newBounds
             Else
                 Dim objSize As New System.Drawing.SizeF(Math.Abs(ClickPoint.X - firstPoint.X), Math.Abs(ClickPoint.Y - firstPoint.Y))
-                Dim resultPoint As System.Drawing.PointF = CheckPoint(PointsQueue.Peek, objSize), newBounds As New System.Drawing.RectangleF(resultPoint, objSize)
+                Dim resultPoint As System.Drawing.PointF = CheckPoint(PointsQueue.Peek, objSize, ClickPoint), newBounds As New System.Drawing.RectangleF(resultPoint, objSize)
 
                 MyBase.Bounds = newBounds
             End If

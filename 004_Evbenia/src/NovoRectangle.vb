@@ -384,10 +384,10 @@ Friend Class NovoRectangle
         ' leaves the start point queued, and an empty queue throws.
         Return Not ((ClickPoint.X - sPoint.X = 0) Or (ClickPoint.Y - sPoint.Y = 0))
     End Function
-    Function CheckPoint(ByVal StartPoint As PointF, ByVal objSize As SizeF) As PointF
+    Function CheckPoint(ByVal StartPoint As PointF, ByVal objSize As SizeF, ByVal ClickPoint As PointF) As PointF
         Dim newPoint As PointF
-        newPoint.X = IIf(StartPoint.X < EndPoint.X, StartPoint.X, StartPoint.X - objSize.Width)
-        newPoint.Y = IIf(StartPoint.Y < EndPoint.Y, StartPoint.Y, StartPoint.Y - objSize.Height)
+        newPoint.X = IIf(StartPoint.X < ClickPoint.X, StartPoint.X, StartPoint.X - objSize.Width)
+        newPoint.Y = IIf(StartPoint.Y < ClickPoint.Y, StartPoint.Y, StartPoint.Y - objSize.Height)
         Return newPoint
     End Function
 
@@ -410,7 +410,7 @@ Friend Class NovoRectangle
                 ' (30,10) gives 30 × 30.
                 Dim templateSize As New SizeF(IIf(ClickPoint.X - StartPoint.X > ClickPoint.Y - StartPoint.Y, Math.Abs(ClickPoint.X - StartPoint.X), Math.Abs(ClickPoint.Y - StartPoint.Y)), IIf(ClickPoint.X - StartPoint.X > ClickPoint.Y - StartPoint.Y, Math.Abs(ClickPoint.X - StartPoint.X), Math.Abs(ClickPoint.Y - StartPoint.Y)))
                 objSize = templateSize
-                objPoint = CheckPoint(PointsQueue.Peek(), objSize)
+                objPoint = CheckPoint(PointsQueue.Peek(), objSize, ClickPoint)
             Else
 
                 ' Dragging left or up gives a negative width or height, which is passed on

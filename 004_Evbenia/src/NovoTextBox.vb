@@ -387,14 +387,14 @@ Imports System.Drawing
 
     End Function
 
-    Public Function CheckPoint(ByVal StartPoint As System.Drawing.PointF, ByVal objSize As SizeF) As System.Drawing.PointF
+    Public Function CheckPoint(ByVal StartPoint As System.Drawing.PointF, ByVal objSize As SizeF, ByVal ClickPoint As System.Drawing.PointF) As System.Drawing.PointF
 
         Dim returnPoint As System.Drawing.PointF
 
         ' The top-left corner moves back by the size on any axis where the start point is not
-        ' less than EndPoint.
-        returnPoint.X = IIf(StartPoint.X < EndPoint.X, StartPoint.X, StartPoint.X - objSize.Width)
-        returnPoint.Y = IIf(StartPoint.Y < EndPoint.Y, StartPoint.Y, StartPoint.Y - objSize.Height)
+        ' less than the pointer.
+        returnPoint.X = IIf(StartPoint.X < ClickPoint.X, StartPoint.X, StartPoint.X - objSize.Width)
+        returnPoint.Y = IIf(StartPoint.Y < ClickPoint.Y, StartPoint.Y, StartPoint.Y - objSize.Height)
 
         Return returnPoint
 
@@ -426,7 +426,7 @@ Imports System.Drawing
                            Math.Abs(ClickPoint.X - StartPoint2.X), Math.Abs(ClickPoint.Y - StartPoint2.Y)))
             SizeToDraw = NewSize
 
-            DrawTopPoint = CheckPoint(PointsQueue.Peek, SizeToDraw)
+            DrawTopPoint = CheckPoint(PointsQueue.Peek, SizeToDraw, ClickPoint)
 
         Else
 

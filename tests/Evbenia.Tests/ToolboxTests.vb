@@ -93,6 +93,7 @@ Public Class ToolboxTests
         Dim sq As NovoRectangle = Markup()(1)
         Assert.Equal(sq.Bounds.Width, sq.Bounds.Height)
         Assert.Equal(Seen(140, 120).X - Seen(100, 100).X, sq.Bounds.Width, 3)
+        Same(Seen(100, 100), sq.Bounds.Location)
     End Sub
 
     <Fact>
@@ -105,6 +106,12 @@ Public Class ToolboxTests
         SameRect(New RectangleF(a.X, a.Y, CSng(w), CSng(h)), e.Bounds)
         Assert.Equal(Math.Round(3.14159 * w / 2 * h / 2, 2).ToString & U() & "²", e.Area)
         Near(2 * Math.PI * Math.Sqrt((w * w / 4 + h * h / 4) / 2), e.Circumference)
+        ' With Shift a circle grows from the press point towards the pointer.
+        PickTool("btnEllipseTool")
+        Shift(True)
+        Drag(100, 100, 140, 120)
+        Shift(False)
+        Same(Seen(100, 100), CType(Markup()(1), NovoEllipse).Bounds.Location)
     End Sub
 
     <Fact>
@@ -129,6 +136,11 @@ Public Class ToolboxTests
         ' A regular pentagon (5/2 · R² · sin 72°) stretched from its own bounds (R (1 + cos 36°) wide,
         ' 2R sin 72° high) to the w × w square.
         Near(2.5 * Math.Sin(72 * Math.PI / 180) * w * w / ((1 + Math.Cos(Math.PI / 5)) * 2 * Math.Sin(72 * Math.PI / 180)), p.Area)
+        ' Dragged up and left, the square ends at the press point.
+        PickTool("btnRegularPolyTool")
+        Drag(100, 100, 60, 80)
+        Dim q As NovoPolygon = Markup()(1)
+        Same(Seen(100, 100), New PointF(q.Bounds.Right, q.Bounds.Bottom))
     End Sub
 
     <Fact>
@@ -146,6 +158,8 @@ Public Class ToolboxTests
         For Each expected In {New PointF(r.X + r.Width / 2, r.Y + r.Height / 2), r.Location, New PointF(r.Right, r.Top), New PointF(r.Left, r.Bottom), New PointF(r.Right, r.Bottom)}
             Assert.Contains(ports, Function(q) Dist(q, expected) < 0.01)
         Next
+        Assert.Equal(Math.Round(r.Width, 2).ToString & U(), GetProp(ar, "Width"))
+        Assert.Equal(Math.Round(r.Height, 2).ToString & U(), GetProp(ar, "Height"))
     End Sub
 
 
@@ -311,6 +325,12 @@ Public Class ToolboxTests
         Assert.Equal("A longer line of typed text", tb.TextLabel.Text)
         Assert.True(Dist(centre, tb.Center) < 0.01)
         Assert.True(tb.Bounds.Width > tb.Bounds.Height)
+        ' With Shift a square grows from the press point.
+        PickTool("btnTextBox")
+        Shift(True)
+        Drag(100, 100, 140, 120)
+        Shift(False)
+        Same(Seen(100, 100), CType(Markup()(1), NovoTextBox).Bounds.Location)
     End Sub
 
     <Fact>
@@ -526,6 +546,13 @@ Public Class ToolboxTests
         fill = CType(pb.Style.FillStyle, Nevron.GraphicsCore.NImageFillStyle).Bitmap
         Assert.InRange(fill.Width, CInt(30 * di) - 2, CInt(30 * di) + 2)
         Assert.InRange(fill.Height, CInt(40 * di) - 2, CInt(40 * di) + 2)
+        ' With Shift a square grows from the press point.
+        PickTool("btnPictureboxTool")
+        AnswerOpenFile(path)
+        Shift(True)
+        Drag(100, 100, 140, 120)
+        Shift(False)
+        Same(Seen(100, 100), CType(Markup()(1), NovoPictureBox).Bounds.Location)
     End Sub
 
 End Class
