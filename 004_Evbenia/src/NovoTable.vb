@@ -688,6 +688,8 @@ Imports Nevron.Utility
         Return TRows.getRow(i).Height
     End Function
     Private Sub SelectCell(ByRef c As Cell, ByVal e As MouseEventArgs)
+        ' The menu's commands act on the selected cell, so it is selected before the menu shows.
+        _SelectedCell = c
         If e.Button = MouseButtons.Right Then
 
             ' RowsCount and ColumnCount are last indexes, so these items turn off when the cell
@@ -698,7 +700,6 @@ Imports Nevron.Utility
             _ctxtMenu.Show(mainFrm.pnlView, New Point(e.X, e.Y))
 
         End If
-        _SelectedCell = c
         Console.WriteLine("start x:" + _SelectedCell.StartX.ToString() + ", start y:" + _SelectedCell.StartY.ToString())
 
     End Sub

@@ -358,6 +358,17 @@ Public Class ToolboxTests
         Assert.Equal(cols + 1, tb.ColumnCount)
         dm.mnuContextDeletecolunm.PerformClick()
         Assert.Equal(cols, tb.ColumnCount)
+        ' A right click on the bottom-left cell opens the menu there; its Merge Right, chosen in the
+        ' menu's own loop as a user's click is, acts on that cell.
+        Dim choose As EventHandler = Sub() TestApp.MainForm().BeginInvoke(New MethodInvoker(Sub()
+                                                                                            TestApp.CallMember(dm.cntxtTable, "Hide")
+                                                                                            dm.mnuContextMergeRight.PerformClick()
+                                                                                        End Sub))
+        AddHandler dm.cntxtTable.Popup, choose
+        ClickAt(a.X + 2, b.Y - 2, MouseButtons.Right)
+        RemoveHandler dm.cntxtTable.Popup, choose
+        Assert.Equal(rows, tb.SelectedCell.StartY)
+        Assert.Equal(2, tb.SelectedCell.EndX)
         Same(a, tb.Bounds.Location)
         ' The select tool moves the whole table.
         PickTool("btnSelectTool")
