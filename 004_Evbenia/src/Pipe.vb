@@ -334,10 +334,9 @@ Public Class PipeGeometry
         TmPointsQ = PointsQ.Clone
 
         If TmPointsQ.Count > 0 Then
-            ' With exactly two points the pipe is a straight run. With three or more, AddLine
-            ' must run before AddBend because it sets quad, and the queue is re-cloned so
-            ' AddBend starts again from the first point. Any points after the third are
-            ' ignored. With a single point the path stays empty.
+            ' With exactly two points the pipe is a straight run. With three or more, the queue
+            ' is re-cloned so AddBend starts again from the first point. Any points after the
+            ' third are ignored. With a single point the path stays empty.
             If PointsQ.Count = 2 Then
                 TmPointsQ = PointsQ.Clone
                 path.AddPath(AddLine(PointsQ), True)
@@ -383,15 +382,10 @@ Public Class PipeGeometry
         sp = PointsQ.Dequeue
         np = PointsQ.Dequeue
 
-        ' A flat or upright segment gets a one-unit offset, so it never has a zero component.
-        If sp.Y = np.Y Then np.Y = np.Y + 1
-        If sp.X = np.X Then np.X = np.X + 1
-
         path.AddLine(sp, np)
 
-        ' Stores the direction of the first segment in the shared quad field, which AddBend
-        ' reads afterwards. Screen Y grows downward, so q1 means the end point lies left of
-        ' and above the start.
+        ' Stores the direction of the first segment in the shared quad field. Screen Y grows
+        ' downward, so q1 means the end point lies left of and above the start.
         If sp.X >= np.X And sp.Y >= np.Y Then
             quad = quadant.q1
         ElseIf sp.X < np.X And sp.Y >= np.Y Then
@@ -409,246 +403,38 @@ Public Class PipeGeometry
     Private Function AddBend(ByVal pointsQ As Queue) As System.Drawing.Drawing2D.GraphicsPath
 
         Dim path As New GraphicsPath
-        Dim sangle As Single
-        Dim End3 As PointF
-        Dim Side1, Opposite, Side2 As Single
-        Dim bend As Boolean
-        Dim tmp, difference, startSlope As Single
         Dim sp, mp, midP, fp As PointF
 
         sp = pointsQ.Dequeue
         mp = pointsQ.Dequeue
         fp = pointsQ.Dequeue
 
-        ' Distance from mp to fp, truncated to Integer. It is taken before the nudges below,
-        ' so it uses the clicked points. For example, mp(0,0) and fp(3,4) give 5.
-        Dim hypot As Integer = CType(Math.Sqrt((Math.Abs(fp.Y - mp.Y) ^ 2) + (Math.Abs(fp.X - mp.X) ^ 2)), Integer)
+        ' The bend leaves mp along the first segment and ends at fp: its centre lies on the
+        ' perpendicular to that segment at mp, on fp's side, and it sweeps twice the turn from
+        ' the segment to the chord mp-fp. For example, sp(0,0), mp(10,0) and fp(20,10) give
+        ' centre (10,10), radius 10 and a sweep of 90.
+        Dim ux As Single = mp.X - sp.X
+        Dim uy As Single = mp.Y - sp.Y
+        Dim dx As Single = fp.X - mp.X
+        Dim dy As Single = fp.Y - mp.Y
+        Dim cross As Single = ux * dy - uy * dx
 
-        ' A zero vertical or horizontal offset between sp and mp would make the slope below
-        ' zero or infinite. A one-unit nudge avoids both.
-        If sp.Y = mp.Y Then
-            mp.Y = mp.Y + 1
+        ' A turn of almost nothing (or straight back) would need a huge circle: the run goes
+        ' straight on to fp instead.
+        If Math.Abs(cross) <= 0.01 * Math.Sqrt((ux ^ 2 + uy ^ 2) * (dx ^ 2 + dy ^ 2)) Then
+            path.AddLine(mp, fp)
+            Return path
         End If
 
-        If sp.X = mp.X Then
-            mp.X = mp.X + 1
-        End If
-
-        ' Angle of mp to fp against the horizontal, between 0 and 90 degrees, multiplied by
-        ' four. For example, 45 degrees sweeps 180. A level run, or a NaN from mp equal to fp,
-        ' falls back to a fixed sweep of 4.
-        Dim SweepAngle As Single = SweepArc(mp, fp)
-
-        If SweepAngle > 0 Then
-            SweepAngle = SweepAngle * 4
-        Else
-            SweepAngle = 4
-        End If
-
-        Side1 = hypot
-        Opposite = Math.Abs(mp.X - sp.X)
-        Side2 = -Math.Abs(mp.Y - sp.Y)
-
-
-        Dim qq As Single = Math.Abs(fp.X - sp.X)
-        Dim pp As Single = -Math.Abs(fp.Y - sp.Y)
-        Dim xx As Single
-        Dim yy As Single
-
-
-        ' Slope of the first segment from sp to mp. Side2 is forced negative and Opposite
-        ' positive, so the value is negative, and the nudge above keeps Opposite from being
-        ' zero. For example, sp(0,10) and mp(10,0) give -10 / 10 = -1.
-        tmp = Side2 / Opposite 'the tangent of the angle
-        startSlope = tmp
-        ' This turns the slope into the perpendicular slope, which is positive. The -1 above
-        ' becomes 1.
-        tmp = (-(1 / tmp))
-        ' Side1 and Side2 are the x and y steps from mp along the perpendicular. Whichever
-        ' step is larger is then limited to hypot. For example, hypot 5 and slope 0.5 give
-        ' Side1 10 and Side2 5, which are clamped to 5 and 2.5.
-        Side1 = Math.Abs(hypot / tmp)
-        Side2 = (tmp * Side1)
-        If Side1 > Side2 And Side1 > hypot Then
-            Side1 = hypot
-            Side2 = tmp * Side1
-        ElseIf Side2 > Side1 And Side2 > hypot Then
-            Side2 = hypot
-            Side1 = Side2 / tmp
-        End If
-
-        '=================================Get the inner line end
-        xx = Math.Abs(mp.X + Side1)
-        yy = Math.Abs(mp.Y + (tmp * Side1))
-
-        sangle = Math.Atan(tmp) / (Math.PI / 180)
-        'End Point line
-        End3 = New PointF
-
-        End3.X = xx
-        End3.Y = yy
-
-        Dim TX, TY As Object
-        TX = Math.Abs(End3.X - mp.X)
-        TY = Math.Abs(End3.Y - mp.Y)
-        Dim LeftX, TopY As Object
-        LeftX = Math.Abs(IIf(mp.X < End3.X, mp.X, End3.X))
-        TopY = Math.Abs(IIf(mp.Y < End3.Y, mp.Y, End3.Y))
-        Dim bounds As New RectangleF(LeftX, TopY, TX, TY)
-
-        ' The bend side depends on whether the first segment is steeper than the line from sp
-        ' to fp. Both slopes use negative rises over positive runs, so they compare directly.
-        difference = pp / qq
-        If startSlope < difference Then
-            bend = True
-        Else
-            bend = False
-        End If
-
-        ' If the first segment is within 10 units of level or upright, the side comes from
-        ' where fp lies relative to mp instead. The upright check runs last, so it wins when
-        ' both apply.
-        If Math.Abs(mp.Y - sp.Y) < 10 Then
-            If fp.Y > mp.Y Then
-                bend = False
-            Else
-                bend = True
-            End If
-        End If
-
-        If Math.Abs(mp.X - sp.X) < 10 Then
-            If fp.X > mp.X Then
-                bend = False
-            Else
-                bend = True
-            End If
-        End If
-
-        ' The arc centre is offset by half of the mp–End3 box from its top-left corner. The
-        ' direction depends on the quadrant set by AddLine and on the bend side.
-        Select Case quad
-            Case quadant.q1
-                If bend Then
-                    midP = New PointF(LeftX - (TX / 2), TopY + (TY / 2))
-                Else
-                    midP = New PointF(LeftX + (TX / 2), TopY - (TY / 2))
-                End If
-            Case quadant.q2
-                If bend Then
-                    midP = New PointF(LeftX + (TX / 2), TopY + (TY / 2))
-                Else
-                    midP = New PointF(LeftX - (TX / 2), TopY - (TY / 2))
-                End If
-            Case quadant.q3
-                If bend = False Then
-                    midP = New PointF(LeftX + (TX / 2), TopY + (TY / 2))
-                Else
-                    midP = New PointF(LeftX - (TX / 2), TopY - (TY / 2))
-                End If
-
-            Case quadant.q4
-                If bend = False Then
-                    midP = New PointF(LeftX - (TX / 2), TopY + (TY / 2))
-                Else
-                    midP = New PointF(LeftX + (TX / 2), TopY - (TY / 2))
-                End If
-        End Select
-
-        ' The radius is never below 1, so the arc rectangle below always has a size.
+        Dim k As Single = CType((dx ^ 2 + dy ^ 2) / (2 * cross), Single)
+        midP = New PointF(mp.X - k * uy, mp.Y + k * ux)
         Dim Radius As Single = Me.Hypot(mp, midP)
-        Dim xc As Single = Radius
-        If xc < 1 Then xc = 1
 
-        Dim yc As Single
-
-        ' GDI+ measures arc angles in degrees clockwise from the x axis. A negative sweep runs
-        ' counter-clockwise. The start angle of each branch is 90 or 270 plus or minus the
-        ' perpendicular angle.
-        Select Case quad
-            Case quadant.q1
-                If bend Then
-                    yc = CType(270 + (Math.Abs(Math.Atan(tmp) * RadToDeg)), Single)
-                    path.AddArc(New RectangleF _
-                            (CType(midP.X - xc, Single), _
-                             CType(midP.Y - xc, Single), _
-                             CType(xc * 2, Single), _
-                             CType(xc * 2, Single)), _
-                             CType(-(yc + 90), Single), _
-                             CType(-(SweepAngle), Single))
-                Else
-                    yc = CType(90 + (Math.Abs(Math.Atan(tmp) * RadToDeg)), Single)
-                    path.AddArc(New RectangleF _
-                            (CType(midP.X - xc, Single), _
-                             CType(midP.Y - xc, Single), _
-                             CType(xc * 2, Single), _
-                             CType(xc * 2, Single)), _
-                             CType(-(yc + 90), Single), _
-                             CType((SweepAngle), Single))
-                End If
-            Case quadant.q2
-                If bend Then
-                    yc = CType(90 - (Math.Abs(Math.Atan(tmp) * RadToDeg)), Single)
-                    path.AddArc(New RectangleF _
-                            (CType(midP.X - xc, Single), _
-                             CType(midP.Y - xc, Single), _
-                             CType(xc * 2, Single), _
-                             CType(xc * 2, Single)), _
-                             CType(-(yc + 90), Single), _
-                             CType((SweepAngle), Single))
-                Else
-                    yc = CType(270 - (Math.Abs(Math.Atan(tmp) * RadToDeg)), Single)
-                    path.AddArc(New RectangleF _
-                            (CType(midP.X - xc, Single), _
-                             CType(midP.Y - xc, Single), _
-                             CType(xc * 2, Single), _
-                             CType(xc * 2, Single)), _
-                             CType(-(yc + 90), Single), _
-                             CType(-(SweepAngle), Single))
-
-                End If
-            Case quadant.q3
-                If bend = False Then
-                    yc = CType(90 - (Math.Abs(Math.Atan(tmp) * RadToDeg)), Single)
-                    path.AddArc(New RectangleF _
-                            (CType(midP.X - xc, Single), _
-                             CType(midP.Y - xc, Single), _
-                             CType(xc * 2, Single), _
-                             CType(xc * 2, Single)), _
-                             CType(-(yc + 90), Single), _
-                             CType(-(SweepAngle), Single))
-                Else
-                    yc = CType(270 - (Math.Abs(Math.Atan(tmp) * RadToDeg)), Single)
-                    path.AddArc(New RectangleF _
-                            (CType(midP.X - xc, Single), _
-                             CType(midP.Y - xc, Single), _
-                             CType(xc * 2, Single), _
-                             CType(xc * 2, Single)), _
-                             CType(-(yc + 90), Single), _
-                             CType((SweepAngle), Single))
-                End If
-
-            Case quadant.q4
-                If bend = False Then
-                    yc = CType(270 + (Math.Abs(Math.Atan(tmp) * RadToDeg)), Single)
-                    path.AddArc(New RectangleF _
-                            (CType(midP.X - xc, Single), _
-                             CType(midP.Y - xc, Single), _
-                             CType(xc * 2, Single), _
-                             CType(xc * 2, Single)), _
-                             CType(-(yc + 90), Single), _
-                             CType((SweepAngle), Single))
-                Else
-                    yc = CType(90 + (Math.Abs(Math.Atan(tmp) * RadToDeg)), Single)
-                    path.AddArc(New RectangleF _
-                            (CType(midP.X - xc, Single), _
-                             CType(midP.Y - xc, Single), _
-                             CType(xc * 2, Single), _
-                             CType(xc * 2, Single)), _
-                             CType(-(yc + 90), Single), _
-                             CType(-(SweepAngle), Single))
-                End If
-        End Select
-
+        ' GDI+ measures arc angles in degrees clockwise from the x axis (screen Y grows
+        ' downward). A negative sweep runs counter-clockwise.
+        Dim SweepAngle As Single = CType(2 * Math.Atan2(cross, ux * dx + uy * dy) * RadToDeg, Single)
+        path.AddArc(New RectangleF(midP.X - Radius, midP.Y - Radius, Radius * 2, Radius * 2), _
+                    CType(Math.Atan2(mp.Y - midP.Y, mp.X - midP.X) * RadToDeg, Single), SweepAngle)
 
         Return path
 

@@ -242,6 +242,31 @@ Public Class ToolboxTests
         Assert.True(pipe.Bounds.Width > 40 AndAlso pipe.Bounds.Height > 50)
         ' Three points end the pipe: the tool is back to select.
         Assert.Equal(ToolboxPanel.Shapes.shpSELECT, TestApp.MainForm().pnlToolBox.DrawingManager.CurrentShape)
+        RunsThrough(pipe, Seen(20, 30), Seen(80, 30), Seen(80, 100))
+        ' On A4 at 1:50: a U-bend, and a nearly straight run.
+        For Each c In {New Single() {150, 60, 170, 90, 200, 70}, New Single() {150, 95, 175, 97, 200, 99}}
+            FreshDrawing("A4", "1:50")
+            PickTool("btnPipe")
+            ClickAt(c(0), c(1)) : ClickAt(c(2), c(3)) : ClickAt(c(4), c(5))
+            RunsThrough(Only(Of NovoPipe)(), Seen(c(0), c(1)), Seen(c(2), c(3)), Seen(c(4), c(5)))
+        Next
+    End Sub
+
+    ''' <summary>The pipe's centre line (flattened) passes within 0.05 mm of each point.</summary>
+    Private Shared Sub RunsThrough(ByVal pipe As NovoPipe, ByVal ParamArray points() As PointF)
+        Using path = pipe.GetScenePath()
+            path.Flatten(Nothing, 0.001F)
+            Dim q = path.PathPoints
+            For Each p In points
+                Dim near As Double = Double.MaxValue
+                For i = 1 To q.Length - 1
+                    Dim dx = q(i).X - q(i - 1).X, dy = q(i).Y - q(i - 1).Y
+                    Dim t = If(dx = 0 AndAlso dy = 0, 0, Math.Max(0, Math.Min(1, ((p.X - q(i - 1).X) * dx + (p.Y - q(i - 1).Y) * dy) / (dx * dx + dy * dy))))
+                    near = Math.Min(near, Dist(p, New PointF(CSng(q(i - 1).X + t * dx), CSng(q(i - 1).Y + t * dy))))
+                Next
+                Assert.True(near < 0.05, p.ToString & " is " & near & " off the pipe")
+            Next
+        End Using
     End Sub
 
     <Fact>
