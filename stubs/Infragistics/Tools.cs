@@ -315,6 +315,9 @@ namespace Infragistics.Win.UltraWinToolbars
 				m_Value = combo.SelectedItem;
 				manager.RaiseToolValueChanged(this);
 			};
+			// For Mono: a disposed ToolStripControlHost disposes its control only while the control's
+			// handle exists, and the closed form has destroyed it; so the combo box goes with its item.
+			combo.Disposed += delegate { combo.ComboBox.Dispose(); };
 			return combo;
 		}
 

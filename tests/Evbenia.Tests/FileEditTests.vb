@@ -356,6 +356,21 @@ Public Class FileEditTests
         End Try
     End Sub
 
+    <Fact>
+    Public Sub ExitReleasesTheFontListOfTheTextToolbar()
+        Dim second As frmMain = StartWith("")
+        Try
+            Dim strip As ToolStrip = CType(second._frmMain_Toolbars_Dock_Area_Top.Controls("Text Toolbar"), ToolStrip)
+            Dim fonts As ComboBox = CType(strip.Items("Typeface"), ToolStripComboBox).ComboBox
+            WithDialogs(Sub() Choose(second.mnExit))
+            Assert.True(second.IsDisposed)
+            Assert.True(fonts.IsDisposed)
+        Finally
+            If Not second.IsDisposed Then second.Dispose()
+            BackToMainWindow()
+        End Try
+    End Sub
+
 #End Region
 
 #Region "Edit"
