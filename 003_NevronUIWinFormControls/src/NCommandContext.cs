@@ -194,9 +194,7 @@ namespace Nevron.UI.WinForm.Controls
 		public virtual bool CanExecute()
 		{
 			CommandContextCancelEventArgs e = new CommandContextCancelEventArgs(this);
-			if(e.Cancel == true)
-				return false;
-			return true;
+			return OnExecuting(e);
 		}
 		public virtual void SetEnabled(bool enable)
 		{

@@ -474,6 +474,26 @@ namespace Nevron.UI.WinForm.Controls.Tests
 		}
 
 		[Fact]
+		public void ExecutingFiresBeforeExecutedAndACancelStopsTheCommand()
+		{
+			using (NCommandBarsManager manager = new NCommandBarsManager())
+			{
+				NCommandContext context = NCommandContext.CreateContext("Print", 2, null, -1, -1, null, false);
+				manager.Contexts.Add(context);
+				NCommand print = NCommand.FromContext(context);
+				string log = "";
+				manager.CommandContextExecuting += delegate { log += "m"; };
+				context.Executed += delegate { log += "x"; };
+
+				print.PerformClick();
+				context.Executing += delegate(object sender, CommandContextCancelEventArgs e) { log += "c"; e.Cancel = true; };
+				print.PerformClick();
+
+				Assert.Equal("mxc", log);
+			}
+		}
+
+		[Fact]
 		public void ComboBoxCommandsKeepTheItemsOfTheirContext()
 		{
 			NComboBoxCommandContext context = new NComboBoxCommandContext();
