@@ -29,14 +29,16 @@ namespace Nevron.UI.WinForm.Controls
 				control.Invalidate(true);
 		}
 		/// <summary>
-		/// Returns the focused control of the active form, or null.
+		/// Returns the active window, or null.
 		/// </summary>
 		public static Control GetActiveControl()
 		{
-			Control active = Form.ActiveForm;
-			while (active is ContainerControl && ((ContainerControl)active).ActiveControl != null)
-				active = ((ContainerControl)active).ActiveControl;
-			return active;
+			// For Mono: ActiveForm stays null without a window manager, so the form holding the
+			// focus is taken first.
+			foreach (Form form in Application.OpenForms)
+				if (form.ContainsFocus)
+					return form;
+			return Form.ActiveForm;
 		}
 	}
 }

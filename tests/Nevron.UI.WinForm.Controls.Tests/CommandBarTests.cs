@@ -61,6 +61,20 @@ namespace Nevron.UI.WinForm.Controls.Tests
 				comm.Commands.Add(child);
 			return comm;
 		}
+		// Control.ModifierKeys reads Mono's X11 key state: a test holds a modifier down there as a
+		// pressed key would, and hands the key message to the application's key filter.
+		static bool Press(Keys modifier, int msg, Keys key)
+		{
+			object keyboard = typeof(Form).Assembly.GetType("System.Windows.Forms.XplatUIX11").GetField("Keyboard", BindingFlags.Static | BindingFlags.NonPublic).GetValue(null);
+			byte[] state = (byte[])Get(keyboard, "key_state_table");
+			state[(int)modifier] = 0x80;
+			try
+			{
+				Message m = Message.Create(IntPtr.Zero, msg, (IntPtr)key, IntPtr.Zero);
+				return NKeyboardManager.Instance.PreFilterMessage(ref m);
+			}
+			finally { state[(int)modifier] = 0; }
+		}
 		static NMenuWindow MenuOf(NCommand comm)
 		{
 			return (NMenuWindow)Get(comm, "m_Menu");
@@ -199,15 +213,19 @@ namespace Nevron.UI.WinForm.Controls.Tests
 				open.Click += delegate { opens++; };
 				bar.CommandClick += delegate { barClicks++; };
 				manager.CommandClicked += delegate { managerClicks++; };
+				TextBox box = new TextBox();
+				form.Controls.Add(box);
+				box.Focus();
 
 				Click(bar, save);
 				Assert.True(manager.Toolbars.ProcessShortcut(new KeyEventArgs(Keys.O | Keys.Control)));
 				Assert.False(manager.Toolbars.ProcessShortcut(new KeyEventArgs(Keys.P | Keys.Control)));
+				Assert.True(Press(Keys.ControlKey, 0x0100, Keys.O));
 
 				Assert.Equal(1, saves);
-				Assert.Equal(1, opens);
+				Assert.Equal(2, opens);
 				Assert.Equal(1, barClicks);
-				Assert.Equal(2, managerClicks);
+				Assert.Equal(3, managerClicks);
 				manager.Dispose();
 			}
 		}
