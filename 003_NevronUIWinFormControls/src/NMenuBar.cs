@@ -131,6 +131,9 @@ namespace Nevron.UI.WinForm.Controls
 			// If the command has an dropdown the dropdown, otherwise process the click
 			if(comm.l11I1Ill1.Count > 0)
 			{
+				// The popup takes its keys from the bar's keyboard loop.
+				l1lIIIl1.SelectCommand(comm);
+				EnterLoop();
 				comm.m_Parent.SetCommandState(comm,CommandState.DroppedDown);
 			}
 			else

@@ -367,6 +367,13 @@ namespace Nevron.UI.WinForm.Controls.Tests
 				menu.EnterLoop();
 				Call(keys, "ProcessKey", Keys.Escape);
 				Assert.False(menu.LoopEntered);
+
+				Assert.True(Press(Keys.Menu, 0x0106, (Keys)'f'));
+				Assert.True(menu.LoopEntered);
+				Call(keys, "ProcessKey", Keys.Down);
+				Call(keys, "ProcessKey", Keys.Down);
+				Call(keys, "ProcessKey", Keys.Return);
+				Assert.Equal(2, closes);
 				manager.Dispose();
 			}
 		}
