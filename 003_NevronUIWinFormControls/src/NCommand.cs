@@ -743,6 +743,9 @@ namespace Nevron.UI.WinForm.Controls
 				return m_Properties.m_Image;
 
 			ImageList list = m_Properties.m_ImageList;
+			// Without a list of its own or of its bar, the command takes the manager's list.
+			if (list == null && m_Parent != null && m_Parent.m_Manager != null)
+				list = m_Parent.m_Manager.m_imageList;
 
 			if (list == null)
 				return null;

@@ -519,6 +519,33 @@ namespace Nevron.UI.WinForm.Controls.Tests
 		}
 
 		[Fact]
+		public void ToolbarCommandsDrawTheirImagesFromTheManagerImageList()
+		{
+			using (Form form = new Form())
+			{
+				NMenuBar menu; NDockingToolbar bar;
+				NCommandBarsManager manager = Host(form, out menu, out bar);
+				manager.ImageList = new ImageList();
+				foreach (Color colour in new[] { Color.Red, Color.Green, Color.Blue })
+				{
+					Bitmap image = new Bitmap(16, 16);
+					using (Graphics g = Graphics.FromImage(image))
+						g.Clear(colour);
+					manager.ImageList.Images.Add(image);
+				}
+				NCommand save = NCommand.FromContext(NCommandContext.CreateContext("Save", 1, null, 2, -1, null, false));
+				bar.Commands.Add(save);
+
+				using (Bitmap shot = new Bitmap(bar.Width, bar.Height))
+				{
+					bar.DrawToBitmap(shot, new Rectangle(Point.Empty, bar.Size));
+					Assert.Equal(Color.Blue.ToArgb(), shot.GetPixel(Center(save).X, Center(save).Y).ToArgb());
+				}
+				manager.Dispose();
+			}
+		}
+
+		[Fact]
 		public void ComboBoxCommandsKeepTheItemsOfTheirContext()
 		{
 			NComboBoxCommandContext context = new NComboBoxCommandContext();
