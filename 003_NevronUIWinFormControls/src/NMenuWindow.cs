@@ -229,6 +229,8 @@ namespace Nevron.UI.WinForm.Controls
 			}
 			Location = pt;
 			Visible = true;
+			// A window without a parent does not create its hosted controls when it is shown.
+			CreateControl();
 			BringToFront();
 			UpdateCommands(false, true);
 			if (m_OwnerCommand == null || !(m_OwnerCommand.m_Parent is NMenuWindow))

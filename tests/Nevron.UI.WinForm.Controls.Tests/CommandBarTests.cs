@@ -430,12 +430,12 @@ namespace Nevron.UI.WinForm.Controls.Tests
 				option.ShowOptions();
 				colour.ShowOptions();
 				NColorPane pane = (NColorPane)colour.GetType().GetMethod("GetColorPane", BindingFlags.Instance | BindingFlags.NonPublic).Invoke(colour, null);
-				Assert.True(pane.Parent.Visible);
+				Assert.True(pane.Parent.Visible && pane.Created);
 				Call(pane, "OnMouseUp", new MouseEventArgs(MouseButtons.Left, 1, 2 + pane.CellSize.Width * 2 + 3, 5, 0));
 				form.BeginInvoke(new MethodInvoker(delegate
 				{
 					MenuWindow window = (MenuWindow)Get(Get(dropDown, "m_ContextMenu"), "m_Menu");
-					boxParent = box.Parent;
+					boxParent = box.Created ? box.Parent : null;
 					Call(Get(window, "m_lifHook"), "ProcessKey", Keys.Return);
 				}));
 				dropDown.ShowOptions();
