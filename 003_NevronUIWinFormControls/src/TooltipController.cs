@@ -96,6 +96,7 @@ namespace Nevron.UI.WinForm.Controls
 			m_Window.Text = m_sText;
 			Size size = TextRenderer.MeasureText(m_sText, m_Window.Font);
 			m_Window.Bounds = new Rectangle(pt.X, pt.Y + 20, size.Width + 6, size.Height + 4);
+			m_Window.CreateHandle();
 			m_Window.Visible = true;
 			m_bVisible = true;
 			s_bActivated = true;

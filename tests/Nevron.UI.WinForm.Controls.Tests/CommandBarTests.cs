@@ -458,7 +458,7 @@ namespace Nevron.UI.WinForm.Controls.Tests
 				tip.ShowDelay = 0;
 				tip.HideDelay = 50;
 				tip.SetTooltip(form, "Saves the drawing");
-				Assert.True(tip.Visible);
+				Assert.True(tip.Visible && ((Control)Get(tip, "m_Window")).IsHandleCreated);
 				Assert.Equal("Saves the drawing", tip.Text);
 
 				tip.RemoveTooltip(true);
