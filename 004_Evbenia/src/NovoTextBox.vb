@@ -248,12 +248,12 @@ Imports System.Drawing
             _textLabel.GetTextPaintInfo(Text, paintInfo)
 
             ' The box is resized around its current Center so it fits the text at the new
-            ' font. For example, a paint size of 40 x 10 gives a 600 x 150 box whose centre
+            ' font. For example, a paint size of 40 x 10 gives a 60 x 15 box whose centre
             ' does not move.
-            Bounds = New RectangleF(Center.X - (paintInfo.Size.Width * 15) / 2, _
-                 Center.Y - (paintInfo.Size.Height * 15) / 2, _
-                  paintInfo.Size.Width * 15, _
-                  paintInfo.Size.Height * 15)
+            Bounds = New RectangleF(Center.X - (paintInfo.Size.Width * 1.5) / 2, _
+                 Center.Y - (paintInfo.Size.Height * 1.5) / 2, _
+                  paintInfo.Size.Width * 1.5, _
+                  paintInfo.Size.Height * 1.5)
 
             Document.HistoryService.Resume()
 
@@ -565,12 +565,12 @@ Imports System.Drawing
         TextColour = TextLabel.Colour
 
         ' The box is re-fitted to the edited text around the unchanged Center, with the same
-        ' scale of 15 that the myFont setter uses. For example, a paint size of 20 x 8 gives a
-        ' 300 x 120 box.
-        Bounds = New RectangleF(Center.X - (PaintInfo.Size.Width * 15) / 2, _
-          Center.Y - (PaintInfo.Size.Height * 15) / 2, _
-           PaintInfo.Size.Width * 15, _
-           PaintInfo.Size.Height * 15)
+        ' scale of 1.5 that the myFont setter uses. For example, a paint size of 20 x 8 gives a
+        ' 30 x 12 box.
+        Bounds = New RectangleF(Center.X - (PaintInfo.Size.Width * 1.5) / 2, _
+          Center.Y - (PaintInfo.Size.Height * 1.5) / 2, _
+           PaintInfo.Size.Width * 1.5, _
+           PaintInfo.Size.Height * 1.5)
 
         Document.HistoryService.Resume()
 

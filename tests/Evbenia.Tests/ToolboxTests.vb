@@ -350,6 +350,16 @@ Public Class ToolboxTests
         Assert.Equal("A longer line of typed text", tb.TextLabel.Text)
         Assert.True(Dist(centre, tb.Center) < 0.01)
         Assert.True(tb.Bounds.Width > tb.Bounds.Height)
+        ' The box is a little larger than its text, after the edit and after a change of font.
+        Dim fits = Sub()
+                       Dim info As New NTextPaintInfo
+                       tb.TextLabel.GetTextPaintInfo(tb.TextLabel.Text, info)
+                       Assert.InRange(tb.Bounds.Width, info.Size.Width, 2 * info.Size.Width)
+                       Assert.InRange(tb.Bounds.Height, info.Size.Height, 2 * info.Size.Height)
+                   End Sub
+        fits()
+        tb.myFont = New Font("Arial", 20, FontStyle.Bold)
+        fits()
         ' With Shift a square grows from the press point.
         PickTool("btnTextBox")
         Shift(True)
