@@ -561,6 +561,9 @@ Partial Public Class frmMain
         ms.Seek(0, IO.SeekOrigin.Begin)
 
         Dim iBMP As New Bitmap(ms)
+        ' For Mono: libgdiplus reads the BMP back with no resolution, so the bitmap gets the one it
+        ' was rendered at.
+        iBMP.SetResolution(newRest, newRest)
 
         img.Dispose()
         ws.Dispose()

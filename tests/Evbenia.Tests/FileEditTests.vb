@@ -197,6 +197,11 @@ Public Class FileEditTests
         Assert.Equal("m", Doc.CustomWorldMeasurementUnit.Abbreviation)
         Assert.False(f.pnlView.DrawingView.Grid.Visible)
         Assert.NotNull(f.FillBitmap)
+        ' Copy Background takes the marked pixels of the imported page.
+        f.pnlView.SetMarqueeLayer().AddChild(New NovoMarquee(New RectangleF(0, 0, 10, 5)))
+        f.mnCopyBackground.Enabled = True
+        Choose(f.mnCopyBackground)
+        Assert.True(f.mnPasteBackground.Enabled)
     End Sub
 
     <Fact>
