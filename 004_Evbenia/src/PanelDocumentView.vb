@@ -106,7 +106,9 @@ Partial Public Class PanelDocumentView
         _Passbitmap = Me.GetDocAsImage
         With _Passbitmap
 
-            pe.Graphics.DrawImage(_Passbitmap, New PointF(0, 0))
+            ' For Mono: DrawImage at a point ignores the bitmap's dpi, so the drawing is given the
+            ' rectangle (in 1/100 inch) that its pixel size and dpi make.
+            pe.Graphics.DrawImage(_Passbitmap, New RectangleF(0, 0, .Width * 100 / .HorizontalResolution, .Height * 100 / .VerticalResolution))
             pe.Graphics.ResetTransform()
             pe.Graphics.TranslateTransform(0, 0)
 

@@ -297,6 +297,25 @@ Public Class FileEditTests
     End Sub
 
     <Fact>
+    Public Sub PrintDrawsTheDrawingAtItsPhysicalSize()
+        TrialLicence()
+        FreshDrawing(dpi:="150")
+        AddRectangle(20, 20, 40, 40).FillColour = Color.Black
+        ' The page handler that Print joins to its print document, printed on the preview controller
+        ' (one sheet pixel for each 1/100 inch).
+        Dim doc As New PrintDocument With {.PrintController = New PreviewPrintController()}
+        AddHandler doc.PrintPage, CType([Delegate].CreateDelegate(GetType(PrintPageEventHandler), f.pnlView, "PrintDoc"), PrintPageEventHandler)
+        doc.Print()
+        Dim sheet As New Bitmap(CType(doc.PrintController, PreviewPrintController).GetPreviewPageInfo()(0).Image)
+        ' The shape's left edge, 20 mm (78.7 hundredths of an inch) in, on its middle row.
+        Dim x As Integer = 0
+        While sheet.GetPixel(x, 157).GetBrightness() >= 0.2
+            x += 1
+        End While
+        Assert.InRange(x, 76, 82)
+    End Sub
+
+    <Fact>
     Public Sub PrintPreviewShowsTheDrawingsPrintDocumentLandscapeForAWidePage()
         FreshDrawing()
         WithDialogs(Sub() Choose(f.mnNew), Fill(Of NewPageSetup)(Sub(d) d.chkLandscapeMode.Checked = True))
