@@ -341,8 +341,12 @@ Public Class FileEditTests
     Public Sub ExitClosesAnUnchangedDrawingWithoutAsking()
         Dim second As frmMain = StartWith("")
         Try
+            Dim strip As ToolStrip = CType(second._frmMain_Toolbars_Dock_Area_Top.Controls("Text Toolbar"), ToolStrip)
+            Dim fonts As ComboBox = CType(strip.Items("Typeface"), ToolStripComboBox).ComboBox
             WithDialogs(Sub() Choose(second.mnExit))
             Assert.True(second.IsDisposed)
+            ' The toolbar's font list goes with the window, not later through its finalizer.
+            Assert.True(fonts.IsDisposed)
         Finally
             If Not second.IsDisposed Then second.Dispose()
             BackToMainWindow()
@@ -374,21 +378,6 @@ Public Class FileEditTests
             Assert.False(second.IsDisposed)
             WithDialogs(Sub() Choose(second.mnExit), Press("No"), Press("No"))
             Assert.True(second.IsDisposed)
-        Finally
-            If Not second.IsDisposed Then second.Dispose()
-            BackToMainWindow()
-        End Try
-    End Sub
-
-    <Fact>
-    Public Sub ExitReleasesTheFontListOfTheTextToolbar()
-        Dim second As frmMain = StartWith("")
-        Try
-            Dim strip As ToolStrip = CType(second._frmMain_Toolbars_Dock_Area_Top.Controls("Text Toolbar"), ToolStrip)
-            Dim fonts As ComboBox = CType(strip.Items("Typeface"), ToolStripComboBox).ComboBox
-            WithDialogs(Sub() Choose(second.mnExit))
-            Assert.True(second.IsDisposed)
-            Assert.True(fonts.IsDisposed)
         Finally
             If Not second.IsDisposed Then second.Dispose()
             BackToMainWindow()
