@@ -49,13 +49,13 @@ Partial Public Class frmMain
 
 #Region "Zoom Palette"
     Public Sub StartZoomPanelThumbnail()
-        Dim myThread As Threading.Thread = New Threading.Thread(AddressOf SetZoomPanelThumbnail)
-        myThread.Start()
+        ' For Mono: libgdiplus is not safe to render on a second thread while the window paints, so
+        ' the thumbnail is rendered on this one.
+        SetZoomPanelThumbnail()
     End Sub
 
     Private Sub SetZoomPanelThumbnail()
-        ' The document is rendered on the worker thread. Only the assignment to the PictureBox is
-        ' marshalled to the UI thread.
+        ' The document is rendered, then assigned to the PictureBox through the UI thread.
         Dim abmp As Bitmap = pnlView.GetDocAsImageZoom()
 
         If Not abmp Is Nothing Then
@@ -106,10 +106,11 @@ Partial Public Class frmMain
         mnCopy.Enabled = True
         mnCut.Enabled = True
 
-        _selectthread = New Threading.Thread(AddressOf SetPropertyUI)
-        _selectthread.Start()
+        ' For Mono: the panels' controls and libgdiplus are not safe from a second thread, so they
+        ' are updated on this one.
+        SetPropertyUI()
 
-        ' The thread is started even for an empty selection. SetPropertyDelegateUI returns at once
+        ' The panels are updated even for an empty selection. SetPropertyDelegateUI returns at once
         ' in that case.
         If SelectedObjects.Length = 0 Then
             mnCopy.Enabled = False

@@ -80,7 +80,6 @@ Partial Public Class ViewPanelTests
     ''' <summary>The select tool's mouse-up: the view reports the selection and the panels follow it.</summary>
     Private Shared Sub Selected(ByVal f As frmMain)
         TestApp.CallMember(f, "ItemsSelected", f.pnlView, f.pnlView.DrawingView.Selection.Nodes.ToArray(GetType(Object)))
-        CType(TestApp.Member(f, "_selectthread"), Threading.Thread).Join()
         Application.DoEvents()
     End Sub
 
