@@ -48,6 +48,15 @@ Public Class ToolboxTests
         Same(New PointF(expected.Right, expected.Bottom), New PointF(actual.Right, actual.Bottom))
     End Sub
 
+    ''' <summary>Holds Shift while a tool drags from (100, 100) to (140, 120); the shape it draws.</summary>
+    Private Function ShiftDrawn(ByVal tool As String) As NShape
+        PickTool(tool)
+        Shift(True)
+        Drag(100, 100, 140, 120)
+        Shift(False)
+        Return CType(Markup()(1), NShape)
+    End Function
+
     Private Shared Function Dist(ByVal a As PointF, ByVal b As PointF) As Double
         Return Math.Sqrt((a.X - b.X) ^ 2 + (a.Y - b.Y) ^ 2)
     End Function
@@ -86,11 +95,7 @@ Public Class ToolboxTests
         Assert.Equal("Kitchen", r.TextLabel.Text)
         Assert.Equal(r.Bounds, r.TextLabel.Rect)
 
-        PickTool("btnRectTool")
-        Shift(True)
-        Drag(100, 100, 140, 120)
-        Shift(False)
-        Dim sq As NovoRectangle = Markup()(1)
+        Dim sq = ShiftDrawn("btnRectTool")
         Assert.Equal(sq.Bounds.Width, sq.Bounds.Height)
         Assert.Equal(Seen(140, 120).X - Seen(100, 100).X, sq.Bounds.Width, 3)
         Same(Seen(100, 100), sq.Bounds.Location)
@@ -107,11 +112,7 @@ Public Class ToolboxTests
         Assert.Equal(Math.Round(3.14159 * w / 2 * h / 2, 2).ToString & U() & "²", e.Area)
         Near(2 * Math.PI * Math.Sqrt((w * w / 4 + h * h / 4) / 2), e.Circumference)
         ' With Shift a circle grows from the press point towards the pointer.
-        PickTool("btnEllipseTool")
-        Shift(True)
-        Drag(100, 100, 140, 120)
-        Shift(False)
-        Same(Seen(100, 100), CType(Markup()(1), NovoEllipse).Bounds.Location)
+        Same(Seen(100, 100), ShiftDrawn("btnEllipseTool").Bounds.Location)
     End Sub
 
     <Fact>
@@ -361,11 +362,7 @@ Public Class ToolboxTests
         tb.myFont = New Font("Arial", 20, FontStyle.Bold)
         fits()
         ' With Shift a square grows from the press point.
-        PickTool("btnTextBox")
-        Shift(True)
-        Drag(100, 100, 140, 120)
-        Shift(False)
-        Same(Seen(100, 100), CType(Markup()(1), NovoTextBox).Bounds.Location)
+        Same(Seen(100, 100), ShiftDrawn("btnTextBox").Bounds.Location)
     End Sub
 
     <Fact>
@@ -593,12 +590,8 @@ Public Class ToolboxTests
         Assert.InRange(fill.Width, CInt(30 * di) - 2, CInt(30 * di) + 2)
         Assert.InRange(fill.Height, CInt(40 * di) - 2, CInt(40 * di) + 2)
         ' With Shift a square grows from the press point.
-        PickTool("btnPictureboxTool")
         AnswerOpenFile(path)
-        Shift(True)
-        Drag(100, 100, 140, 120)
-        Shift(False)
-        Same(Seen(100, 100), CType(Markup()(1), NovoPictureBox).Bounds.Location)
+        Same(Seen(100, 100), ShiftDrawn("btnPictureboxTool").Bounds.Location)
     End Sub
 
 End Class
