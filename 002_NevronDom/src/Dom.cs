@@ -996,7 +996,7 @@ namespace Nevron.Dom
 			if (indexedContainerCache != null)
 			{
 				int iCount = indexedContainerCache.GetAttributesCount();
-				for (int i = 0; i < iCount; i++)
+				for (int i = iCount - 1; i >= 0; i--)
 					AddAttributes(indexedContainerCache.GetAttributesAt(i));
 			}
 
@@ -1020,7 +1020,7 @@ namespace Nevron.Dom
 			if (indexedContainerCache != null)
 			{
 				int iCount = indexedContainerCache.GetAttributesCount();
-				for (int i = 0; i < iCount; i++)
+				for (int i = iCount - 1; i >= 0; i--)
 					AddAttributes(indexedContainerCache.GetAttributesAt(i));
 			}
 		}
@@ -1034,9 +1034,9 @@ namespace Nevron.Dom
 				return;
 
 			int iCount = attributes.Count;
-			// Items are pushed in list order, so a container's attributes are returned
-			// last-to-first.
-			for (int i = 0; i < iCount; i++)
+			// Items are pushed in reverse list order, so a container's attributes are returned
+			// first-to-last.
+			for (int i = iCount - 1; i >= 0; i--)
 			{
 				// Null attributes are never pushed, so a null return from MoveNext always means
 				// the iteration is over.
