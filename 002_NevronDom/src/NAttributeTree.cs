@@ -114,11 +114,14 @@ namespace Nevron.Dom
 		/// <param name="list"></param>
         public static void AccumulateDescendantAttributes(INAttributeContainer container, INFilter filter, int depth, NAttributeList list)
 		{
-			// leaf case
+			// no children requested
 			if (depth == 0)
+				return;
+
+			// leaf case
+			if (depth == 1)
 			{
-				// Depth 0 still adds the immediate attributes. So depth 0 and depth 1 collect the
-				// same level, unlike the parameter description.
+				// Depth 1 adds only the immediate attributes, as the parameter description states.
 				AccumulateChildAttributes(container, filter, list);
 				return;
 			}
