@@ -17,14 +17,14 @@ namespace Nevron.Dom
 		/// <param name="attributeValue">Attribute value.</param>
 		public static void SetAttributeByName( INAttributeContainer attributeContainer, string attributeName, INAttribute attributeValue )
 		{
-			// The value computed here is not used; the lookup and the replacement both use the
-			// full attribute name.
+			// The value computed here is not used; the lookup uses the full attribute name and
+			// the replacement uses its last part.
 			string name = NAttributeContainer.GetAttributeNameWithoutLast( attributeName );
 			INAttribute attribute = attributeContainer.GetAttributeByName( attributeName );
 			if ( attribute != null )
 			{
 				INAttributeContainer container = attribute.AttributeContainer;
-				NReflector.ReplacePropertyValue( container, attributeName, attributeValue );
+				NReflector.ReplacePropertyValue( container, attributeName.Substring( attributeName.LastIndexOf( "." ) + 1 ), attributeValue );
 			}
 		}
 
