@@ -224,6 +224,8 @@ namespace Nevron.UI.WinForm.Controls
 				// text.
 				if(m_cmbComboBox.Text == value)
 					return;
+
+				m_cmbComboBox.Text = value;
 				
 				foreach(NComboBoxCommand comm in m_arrCommands)
 					comm.ControlText = value;
