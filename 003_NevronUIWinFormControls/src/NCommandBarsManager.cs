@@ -380,10 +380,13 @@ namespace Nevron.UI.WinForm.Controls
 			this.Palette.Copy(palette);
 			this.m_Palette.SuspendEvents = false;
 
-			// When a parent control is set, only the manager's own palette is copied and the docks
-			// and floating toolbars are not updated here.
+			// When a parent control is set, the docks and floating toolbars are updated from the
+			// manager's own palette.
 			if(this.m_ParentControl != null)
+			{
+				this.ApplyPaletteInternal();
 				return;
+			}
 
 			for(int i = 0; i < this.m_arrToolbarDocks.Count; i++)
 			{
@@ -1369,6 +1372,7 @@ namespace Nevron.UI.WinForm.Controls
 			if(!this.m_bLoadDocksOnce || this.m_bDisposed)
 				return;
 
+			this.m_arrToolbarDocks.Clear();
             this.SetupDocks();
 		}
 
