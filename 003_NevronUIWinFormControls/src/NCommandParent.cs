@@ -1900,8 +1900,8 @@ namespace Nevron.UI.WinForm.Controls
 		protected virtual bool ShouldSerializeHasBorder()
 		{
 			const bool def = true;
-			// True when HasBorder equals true, so it is serialized only when the border is on.
-			return m_bHasBorder == def;
+			// True when HasBorder differs from true, so it is serialized only when the border is off.
+			return m_bHasBorder != def;
 		}
 		#endregion
 		#endregion
