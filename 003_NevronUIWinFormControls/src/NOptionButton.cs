@@ -386,6 +386,8 @@ namespace Nevron.UI.WinForm.Controls
 			// time.
 			m_bDroppedDown = true;
 			m_ContextMenu.Show(location);
+			if (!m_bDroppedDown)
+				  return;
 			m_bDroppedDown = false;
 
 			m_Info.m_bDropDownVisible = false;
