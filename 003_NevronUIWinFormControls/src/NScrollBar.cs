@@ -683,11 +683,11 @@ namespace Nevron.UI.WinForm.Controls
 				if(m_nMax==value)return;
 				if(m_nMin>value)
 					m_nMin=value;
-				// This goes through the Value setter while m_nMax still holds the old maximum, so
-				// the clamp inside it uses the old range; m_nMax is updated only afterwards.
+				// m_nMax is updated before going through the Value setter, so the clamp inside it
+				// uses the new range.
+				m_nMax = value;
 				if(value<m_nValue)
 					Value = value;
-				m_nMax = value;
 				RefreshControl();
 			}
 		}
