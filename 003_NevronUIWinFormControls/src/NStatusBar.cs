@@ -1444,8 +1444,8 @@ namespace Nevron.UI.WinForm.Controls
 		/// <param name="panel">A NStatusBarPanel that represents the panel to insert.</param>
 		public void Insert(int index, NStatusBarPanel panel)
 		{
-			// delegate to the low-level (just adds the specified control)
-			base.Insert(index, panel);
+			// delegate to the StatusBarPanel overload, which also sets the parent and lays out the panel
+			this.Insert(index, (StatusBarPanel)panel);
 		}
 
 		/// <summary>
