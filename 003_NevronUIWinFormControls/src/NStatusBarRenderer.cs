@@ -213,6 +213,10 @@ namespace Nevron.UI.WinForm.Controls
 			Image img = panel.GetImage();
 
 			if (img == null) return Rectangle.Empty;
+
+			// With an Icon set, GetImage gives a new image on each call, so this one is disposed.
+			if (panel.Icon != null)
+				img.Dispose();
 						
 			Rectangle r		= panel.m_Bounds;
 			Size contSize	= panel.m_TextSize;
