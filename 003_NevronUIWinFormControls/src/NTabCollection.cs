@@ -127,10 +127,13 @@ namespace Nevron.UI.WinForm.Controls
 			int tabIndex = IndexOf(tab);
 			if (tabIndex == -1) return;
 			// Suspended so the remove and insert do not each rebuild the strip.
+			NTab selTab = m_Strip != null ? m_Strip.m_SelectedTab : null;
 			Suspend();
 			Remove(tab);
 			List.Insert(index, tab);
-			Resume(false);
+			if (selTab != null)
+				m_Strip.m_SelectedTab = selTab;
+			Resume(true);
 		}
 		/// <summary>
 		/// Marks a specific tab as hovered and clears the hovered state of the previously hovered tab
