@@ -190,7 +190,8 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			this.m_Info = info;
 
-			this.UpdateTabs();
+			if (this.m_Tabs != null)
+				this.UpdateTabs();
 		}
 
 		/// <summary>
