@@ -252,6 +252,8 @@ namespace Nevron.UI.WinForm.Controls
 		private void OnSelectionChanged(object sender, EventArgs e)
 		{
 			NListBoxItem item = m_ListBox.SelectedItem as NListBoxItem;
+			if(item == null)
+				return;
 			NDockingToolbar toolbar = item.Object as NDockingToolbar;
 			m_DeleteButton.Enabled = toolbar.AllowDelete;
 			m_RenameButton.Enabled = toolbar.AllowRename;
