@@ -394,8 +394,8 @@ namespace Nevron.UI.WinForm.Controls
 					child.OnRestored();
 				}
 				
-				// NMdiHost.NextWindow sends LPARAM 1 for the next child and 0 for the previous one.
-				ActivateNext(m.WParam, m.LParam == IntPtr.Zero);
+				// As with WM_MDINEXT, LPARAM 0 moves to the next child and 1 to the previous one.
+				ActivateNext(m.WParam, m.LParam != IntPtr.Zero);
 				
 				child = m_ActiveChild;
 				if (child != null)

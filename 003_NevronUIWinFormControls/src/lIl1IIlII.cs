@@ -110,8 +110,8 @@ namespace Nevron.UI.WinForm.Controls
 
 			// child is never null here; the check above already returns.
 			IntPtr hChild = (child == null) ? IntPtr.Zero : child.Handle;
-			// LPARAM 1 moves to the next child, 0 to the previous one.
-			IntPtr direction = forward ? (IntPtr) 1 : (IntPtr) 0;
+			// LPARAM 0 moves to the next child, 1 to the previous one.
+			IntPtr direction = forward ? (IntPtr) 0 : (IntPtr) 1;
 
 			NUser32.SendMessage(m_Client.Handle, (int)NUser32.Messages.WM_MDINEXT, hChild, direction);
 		}
