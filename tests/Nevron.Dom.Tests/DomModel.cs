@@ -31,6 +31,41 @@ namespace DomModel
 	}
 	#endregion
 
+	#region TPair
+	/// <summary>
+	/// An attribute that holds two attributes of its own, so attributes nest.
+	/// </summary>
+	public class TPair : NAttribute, INAttributeContainer
+	{
+		public TPair(NAttribute first, NAttribute second)
+		{
+			m_First = first;
+			m_Second = second;
+			UpdateReferences(null);
+		}
+		public NAttribute First { get { return m_First; } set { m_First = value; } }
+		public NAttribute Second { get { return m_Second; } set { m_Second = value; } }
+		public NAttributeList Attributes
+		{
+			get { return new NAttributeList(new object[] { m_First, m_Second }); }
+		}
+		public string GetAttributeName(INAttribute attribute)
+		{
+			return attribute == m_First ? "First" : attribute == m_Second ? "Second" : null;
+		}
+		public INAttribute GetAttributeByName(string attributeName)
+		{
+			return NAttributeContainer.FindAttributeByName(attributeName, Attributes);
+		}
+		public void SetAttributeByName(string attributeName, INAttribute attribute)
+		{
+			NAttributeContainer.SetAttributeByName(this, attributeName, attribute);
+		}
+
+		NAttribute m_First, m_Second;
+	}
+	#endregion
+
 	#region TShape
 	/// <summary>
 	/// A named element with a fill attribute, as a document model joins Dom.

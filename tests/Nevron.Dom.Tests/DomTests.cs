@@ -439,6 +439,30 @@ namespace Nevron.Dom.Tests
 			Assert.Equal(new object[] { m_A, m_B, m_G, m_C, m_Doc }, owners.ToArray());
 		}
 
+		[Fact]
+		public void NestedAttributesAreWalkedForwardToTheirDepthAndSetByPath()
+		{
+			TFill a = new TFill(), b = new TFill(), c = new TFill(), d = new TFill();
+			TPair inner = new TPair(a, b);
+			TPair root = new TPair(inner, c);
+
+			ArrayList walked = new ArrayList();
+			NForwardAttributeIterator iterator = new NForwardAttributeIterator(root);
+			iterator.Reset();
+			for (object attribute = iterator.MoveNext(); attribute != null; attribute = iterator.MoveNext())
+				walked.Add(attribute);
+			Assert.Equal(new object[] { inner, a, b, c }, walked.ToArray());
+
+			NAttributeList list = new NAttributeList();
+			NAttributeTree.AccumulateDescendantAttributes(root, null, 0, list);
+			Assert.Empty(list);
+			NAttributeTree.AccumulateDescendantAttributes(root, null, 1, list);
+			Assert.Equal(new object[] { inner, c }, new ArrayList(list).ToArray());
+
+			NAttributeContainer.SetAttributeByName(root, "First.Second", d);
+			Assert.Same(d, inner.Second);
+		}
+
 		#endregion
 
 		#region Ids
