@@ -133,6 +133,20 @@ namespace Nevron.UI.WinForm.Controls.Tests
 				Assert.Equal(form.ClientSize.Width, menu.Width);
 				Assert.Equal(menu.Bottom, bar.Top);
 				Assert.Equal(bar.Bottom, top.Height);
+
+				NUIPalette palette = new NUIPalette();
+				palette.m_ColorTable.m_Control.CustomColor = Color.Purple;
+				manager.ApplyPalette(palette);
+				Assert.Equal(Color.Purple.ToArgb(), top.Palette.m_ColorTable.m_Control.Color.ToArgb());
+
+				// Once its host is gone, the manager docks on a new one.
+				form.Dispose();
+				using (Form other = new Form())
+				{
+					manager.ParentControl = other;
+					Assert.False(manager.GetDock(DockStyle.Top).IsDisposed);
+					Assert.Same(other, manager.GetDock(DockStyle.Top).Parent);
+				}
 				manager.Dispose();
 			}
 		}
@@ -422,8 +436,9 @@ namespace Nevron.UI.WinForm.Controls.Tests
 				TextBox box = new TextBox();
 				dropDown.DropDownControl = box;
 				form.Controls.AddRange(new Control[] { option, colour, dropDown });
-				int optionClicks = 0;
-				option.CommandClick += delegate { optionClicks++; };
+				int optionClicks = 0, optionCloses = 0;
+				option.CommandClick += delegate { optionClicks++; option.HideOptions(); };
+				option.CloseDropDown += delegate { optionCloses++; };
 				Control boxParent = null;
 
 				form.BeginInvoke(new MethodInvoker(delegate { Click((Control)Get(Get(option, "m_ContextMenu"), "m_Menu"), one); }));
@@ -441,6 +456,7 @@ namespace Nevron.UI.WinForm.Controls.Tests
 				dropDown.ShowOptions();
 
 				Assert.Equal(1, optionClicks);
+				Assert.Equal(1, optionCloses);
 				Assert.Equal(pane.ColorAt(new Point(2 + pane.CellSize.Width * 2 + 3, 5)), colour.Color);
 				Assert.False(pane.Parent.Visible);
 				Assert.IsType<MenuWindow>(boxParent);
@@ -557,6 +573,9 @@ namespace Nevron.UI.WinForm.Controls.Tests
 
 			Assert.Equal(2, combo.HostedControl.Items.Count);
 			Assert.Equal("Courier", combo.ControlText);
+			context.ControlText = "Arial";
+			Assert.Equal("Arial", context.ControlText);
+			Assert.Equal("Arial", combo.ControlText);
 		}
 
 		class UndoContext : NListBoxCommandContext

@@ -106,6 +106,11 @@ namespace Nevron.UI.WinForm.Controls.Tests
 				bar.SizingGrip = false;
 				bar.PerformLayout();
 				Assert.Equal(bar.ClientSize.Width - 1, first.Bounds.Width);
+				NStatusBarPanel inserted = new NStatusBarPanel("c");
+				bar.Panels.Insert(0, inserted);
+				Assert.Equal(inserted.Bounds.Right + 1, first.Bounds.Left);
+				inserted.Visible = false;
+				Assert.Equal(0, first.Bounds.Left);
 			}
 			Assert.Throws<ArgumentException>(() => bar.Panels.Add(new StatusBarPanel()));
 			Assert.Throws<ArgumentException>(() => bar.Dock = DockStyle.Left);
@@ -274,6 +279,9 @@ namespace Nevron.UI.WinForm.Controls.Tests
 			Assert.Equal(90, bar.Value);
 			bar.Value = 95;
 			Assert.Equal(1, events);
+			bar.Maximum = 85;
+			Assert.Equal(75, bar.Value);
+			bar.Maximum = 100;
 			bar.Value = -5;
 			Assert.Equal(0, bar.Value);
 			bar.SmallChange = 50;
