@@ -90,7 +90,7 @@ public class NBand : UserControl, INImageListProvider
 				return null;
 			}
 			// Parent must be an NPanelBar; the cast throws for any other parent.
-			return ((NPanelBar)(object)Parent).l1Illl1II;
+			return ((NPanelBar)(object)Parent).m_BandImageList;
 		}
 		set
 		{

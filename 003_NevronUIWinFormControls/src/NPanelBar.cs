@@ -71,10 +71,10 @@ namespace Nevron.UI.WinForm.Controls
 		[DefaultValue(null), Category("Nevron.PanelBar"), Description("Gets or sets the images the band captions show.")]
 		public ImageList ImageList
 		{
-			get { return l1Illl1II; }
+			get { return m_BandImageList; }
 			set
 			{
-				l1Illl1II = value;
+				m_BandImageList = value;
 				Invalidate(true);
 			}
 		}
@@ -197,7 +197,7 @@ namespace Nevron.UI.WinForm.Controls
 		#region Fields
 		internal NPanelBarRenderer m_Renderer;
 		/// <summary>The images of the band captions.</summary>
-		internal ImageList l1Illl1II;
+		internal ImageList m_BandImageList;
 		/// <summary>The bands.</summary>
 		internal NBandCollection l1IIII1Il;
 		/// <summary>The width of the border around the bands.</summary>
