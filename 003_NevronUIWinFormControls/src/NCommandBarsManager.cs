@@ -193,7 +193,7 @@ namespace Nevron.UI.WinForm.Controls
                 // Only floating toolbars are refreshed here; docked ones are refreshed through
                 // their dock below. A floating toolbar refreshes its parent window when it has
                 // one, so the window frame repaints as well.
-                if (toolBar.l111IIl1l || toolBar.m_DockStyle != DockStyle.None)
+                if (toolBar.m_bDragging || toolBar.m_DockStyle != DockStyle.None)
                     continue;
 
                 if(toolBar.Parent == null)
@@ -221,7 +221,7 @@ namespace Nevron.UI.WinForm.Controls
 			for(int i = 0; i < count; i++ )
 			{
                 toolBar = m_Toolbars[i];
-				if(toolBar.Visible && !toolBar.l111IIl1l)
+				if(toolBar.Visible && !toolBar.m_bDragging)
 				{
 					toolBar.SmartRefresh();
 				}
@@ -883,9 +883,9 @@ namespace Nevron.UI.WinForm.Controls
                 NDockingToolbar toolBar = m_Toolbars[i];
 				// A row index of -1 means no stored row, so the toolbar keeps its current row.
 				if(toolBar.m_DockStyle != DockStyle.None &&
-                    toolBar.lIll1II1l != -1)
+                    toolBar.m_iPrefferedRowIndex != -1)
 				{
-					toolBar.RowIndex = toolBar.lIll1II1l;
+					toolBar.RowIndex = toolBar.m_iPrefferedRowIndex;
 				}
 			}
 
@@ -904,7 +904,7 @@ namespace Nevron.UI.WinForm.Controls
                 NDockingToolbar toolBar = m_Toolbars[i];
                 if (toolBar.m_DockStyle != DockStyle.None)
                 {
-                    toolBar.l1l1111llI(toolBar.m_DockStyle);
+                    toolBar.MoveToDock(toolBar.m_DockStyle);
                 }
 			}
 

@@ -126,7 +126,7 @@ namespace Nevron.UI.WinForm.Controls
 			NMenuBar menu = GetMenu();
 			if (menu == null || !menu.Visible)
 				return false;
-			return menu.l1l1ll111I(ch);
+			return menu.HandleMnemonic(ch);
 		}
 		/// <summary>
 		/// Shows the list of toolbars as a menu at the mouse: a click shows or hides a toolbar.
@@ -168,8 +168,8 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>
 		internal void lI1l11l1l(NToolbarDock dock, NDockingToolbar toolbar, l1llIl11Il row, bool update)
 		{
-			if (toolbar.l1I1IlI1 != null)
-				toolbar.l1I1IlI1.l1lllllIll(toolbar, false);
+			if (toolbar.m_ToolbarRow != null)
+				toolbar.m_ToolbarRow.l1lllllIll(toolbar, false);
 			if (row == null)
 			{
 				row = new l1llIl11Il(dock);
@@ -195,7 +195,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>
 		internal void l1llII1l1l(NDockingToolbar toolbar, bool update)
 		{
-			l1llIl11Il row = toolbar.l1I1IlI1;
+			l1llIl11Il row = toolbar.m_ToolbarRow;
 			NToolbarDock dock = row != null ? row.l1l11111 : toolbar.Parent as NToolbarDock;
 			if (row != null)
 				row.l1lllllIll(toolbar, false);
@@ -223,11 +223,11 @@ namespace Nevron.UI.WinForm.Controls
 			if (m_Bar == null || m_Bar.m_ParentControl == null || toolbar.m_DockStyle == DockStyle.None)
 				return;
 			NToolbarDock dock = m_Bar.GetDock(toolbar.m_DockStyle);
-			if (dock == null || (toolbar.Parent == dock && toolbar.l1I1IlI1 != null))
+			if (dock == null || (toolbar.Parent == dock && toolbar.m_ToolbarRow != null))
 				return;
 			l1llIl11Il row = null;
-			if (toolbar.lIll1II1l >= 0 && toolbar.lIll1II1l < dock.lIII1lIl.Count)
-				row = (l1llIl11Il)dock.lIII1lIl[toolbar.lIll1II1l];
+			if (toolbar.m_iPrefferedRowIndex >= 0 && toolbar.m_iPrefferedRowIndex < dock.lIII1lIl.Count)
+				row = (l1llIl11Il)dock.lIII1lIl[toolbar.m_iPrefferedRowIndex];
 			lI1l11l1l(dock, toolbar, row, true);
 		}
 		private void OnToolbarMenuClick(object sender, CommandEventArgs e)

@@ -306,7 +306,7 @@ namespace Nevron.UI.WinForm.Controls
 					break;
 			}
 			
-			this.l1lIIIlI1 = location;			
+			this.m_DefaultLocation = location;			
 			this.Size = sizeNew;
 
 			// The window buttons are placed again after every resize so they follow the new width.

@@ -107,7 +107,7 @@ namespace Nevron.UI.WinForm.Controls
 		protected override void OnMouseMove(MouseEventArgs e)
 		{
 			NDockingToolbar bar = this as NDockingToolbar;
-			if (bar == null || !bar.l111IIl1l || m_Manager == null)
+			if (bar == null || !bar.m_bDragging || m_Manager == null)
 			{
 				base.OnMouseMove(e);
 				return;
@@ -115,7 +115,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			NToolbarDock dock = m_Manager.GetDockByPoint();
 			Point mouse = MousePosition;
-			Point grab = bar.lIllIIll;
+			Point grab = bar.m_GrabPoint;
 			if (bar.m_DockStyle == DockStyle.None)
 			{
 				if (dock != null && bar.CanDock && dock.CanDock(bar))
@@ -134,21 +134,21 @@ namespace Nevron.UI.WinForm.Controls
 				if (bar.CanFloat && m_Manager.lIIlIllll)
 				{
 					bar.MakeFloating(new Point(mouse.X - grab.X, mouse.Y - grab.Y), true);
-					bar.l111IIl1l = true;
+					bar.m_bDragging = true;
 					Capture = true;
 				}
 				return;
 			}
-			if (dock != bar.l1I1IlI1.l1l11111 || dock.RowAt(dock.PointToClient(mouse)) != bar.l1I1IlI1)
+			if (dock != bar.m_ToolbarRow.l1l11111 || dock.RowAt(dock.PointToClient(mouse)) != bar.m_ToolbarRow)
 			{
 				if (dock.CanDock(bar))
 					bar.DropOnDock(dock);
 				return;
 			}
 			// Along the row: the grab point follows the mouse.
-			Point pt = bar.l1I1IlI1.l1l11111.PointToClient(mouse);
+			Point pt = bar.m_ToolbarRow.l1l11111.PointToClient(mouse);
 			bar.DefaultLocation = dock.Horizontal ? new Point(Math.Max(0, pt.X - grab.X), Top) : new Point(Left, Math.Max(0, pt.Y - grab.Y));
-			bar.l1lIIIlI1 = bar.DefaultLocation;
+			bar.m_DefaultLocation = bar.DefaultLocation;
 			dock.UpdateRows(false);
 		}
 		#endregion

@@ -191,7 +191,7 @@ namespace Nevron.UI.WinForm.Controls
 			foreach (Control c in Controls)
 			{
 				NDockingToolbar bar = c as NDockingToolbar;
-				if (bar == null || (bar.l1I1IlI1 != null && m_Rows.Contains(bar.l1I1IlI1)))
+				if (bar == null || (bar.m_ToolbarRow != null && m_Rows.Contains(bar.m_ToolbarRow)))
 					continue;
 				l1llIl11Il row = new l1llIl11Il(this);
 				AddRow(row);
@@ -309,7 +309,7 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			if (!l1ll1l11II.Contains(bar))
 				l1ll1l11II.Add(bar);
-			bar.l1I1IlI1 = this;
+			bar.m_ToolbarRow = this;
 		}
 		/// <summary>
 		/// Removes the toolbar from the row.
@@ -317,8 +317,8 @@ namespace Nevron.UI.WinForm.Controls
 		internal void l1lllllIll(NDockingToolbar bar, bool update)
 		{
 			l1ll1l11II.Remove(bar);
-			if (bar.l1I1IlI1 == this)
-				bar.l1I1IlI1 = null;
+			if (bar.m_ToolbarRow == this)
+				bar.m_ToolbarRow = null;
 			if (update && l1l11111 != null)
 				l1l11111.UpdateRows(false);
 		}
@@ -344,7 +344,7 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			l1ll1l11II.Remove(bar);
 			l1ll1l11II.Insert(Math.Max(0, Math.Min(index, l1ll1l11II.Count)), bar);
-			bar.l1I1IlI1 = this;
+			bar.m_ToolbarRow = this;
 			if (l1l11111 != null)
 				l1l11111.UpdateRows(true);
 		}

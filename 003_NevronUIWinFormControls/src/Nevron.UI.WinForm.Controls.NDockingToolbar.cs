@@ -19,31 +19,31 @@ namespace Nevron.UI.WinForm.Controls
 		#region Fields
 
 		[NonSerialized]
-		internal l1llIl11Il l1I1IlI1;
+		internal l1llIl11Il m_ToolbarRow;
 		[NonSerialized]
-		internal int lIll1II1l;
+		internal int m_iPrefferedRowIndex;
 		internal NShortcut m_Shortcut;
-		internal Point l1lIll1IIl;
-		internal Size l1l1Illl;
+		internal Point m_FloatLocation;
+		internal Size m_FloatSize;
 		internal bool l1lI1I1Il;
-		internal bool l111IIl1l;
-		internal bool lII1lIlIl;
-		internal bool l1111IIII;
-		internal bool lIII111l1;
-		internal bool lIIlI1I11;
-		internal bool l1l1lI1Il;
-		internal bool l1lll1l;
-		internal bool lIll1lllI;
-		internal bool l1II1lIl;
-		internal bool lI1lII11l;
-		internal bool lII1II1I;
-		internal bool lIll11II;
+		internal bool m_bDragging;
+		internal bool m_bCanFloat;
+		internal bool m_bCanDock;
+		internal bool m_bCanDockLeft;
+		internal bool m_bCanDockRight;
+		internal bool m_bCanDockTop;
+		internal bool m_bCanDockBottom;
+		internal bool m_bCanMove;
+		internal bool m_bAllowHide;
+		internal bool m_bAllowDelete;
+		internal bool m_bAllowRename;
+		internal bool m_bGripperVisible;
 		internal DockStyle m_DockStyle;
-		internal l1ll1lIll1 lIlllIlII;
-		internal l11lIllI l11111I1l;
-		internal Size lIIIIllI1;
-		internal Point l1lIIIlI1;
-		internal Point lIllIIll;
+		internal l1ll1lIll1 m_DockedInfo;
+		internal l11lIllI m_FloatingInfo;
+		internal Size m_ComputedSize;
+		internal Point m_DefaultLocation;
+		internal Point m_GrabPoint;
 
 		#endregion
 
@@ -108,7 +108,7 @@ namespace Nevron.UI.WinForm.Controls
 				if (!l11I1Ill1.Contains(l1l1l1lII))
 				{
 					l11I1Ill1.Add(l1l1l1lII);
-					lI111I1II();
+					UpdatePendantCommand();
 				}
 			}
 			if (m_DockStyle == DockStyle.None)
@@ -124,8 +124,8 @@ namespace Nevron.UI.WinForm.Controls
 			base.InitDefault();
 
 			// A value of -1 means there is no preferred row.
-			lIll1II1l						=	-1;
-			lIll11II						=	true;
+			m_iPrefferedRowIndex						=	-1;
+			m_bGripperVisible						=	true;
 
 			l1l1lIll1l						= BackgroundType.ControlSpecific;
 			l1l1IlII1						= true;	
@@ -134,7 +134,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			l1l1l1lII						= new NToolbarPendantCommand();
 			
-			l1I1IlI1						= null;
+			m_ToolbarRow						= null;
 			
 			#region Pendant
 
@@ -143,25 +143,25 @@ namespace Nevron.UI.WinForm.Controls
 			
 			#region DockingToolbar specific
 
-			l1II1lIl						=	true;
-			lI1lII11l						=	true;
-			lII1II1I						=	true;
+			m_bAllowHide						=	true;
+			m_bAllowDelete						=	true;
+			m_bAllowRename						=	true;
 			lI1I1ll							=	true;
-			lIlllIlII						=	new l1ll1lIll1(this);
-			l11111I1l						=	new l11lIllI(this);
+			m_DockedInfo						=	new l1ll1lIll1(this);
+			m_FloatingInfo						=	new l11lIllI(this);
 			#endregion
 			
 			#region Docking
 
 			m_DockStyle						= DockStyle.Top;
 
-			l1111IIII						= true;
-			lII1lIlIl						= true;
-			lIll1lllI						= true;
-			lIII111l1						= true;
-			lIIlI1I11						= true;
-			l1l1lI1Il						= true;
-			l1lll1l							= true;
+			m_bCanDock						= true;
+			m_bCanFloat						= true;
+			m_bCanMove						= true;
+			m_bCanDockLeft						= true;
+			m_bCanDockRight						= true;
+			m_bCanDockTop						= true;
+			m_bCanDockBottom							= true;
 			#endregion
 
 		}
@@ -203,9 +203,9 @@ namespace Nevron.UI.WinForm.Controls
 			bool update = paletteDependent || l1l1lIll1l == BackgroundType.Transparent;
 			if (!update) return;
 
-			if (l1I1IlI1 == null || l1I1IlI1.l1l11111.lIIIIIlI1 > 0) return;
+			if (m_ToolbarRow == null || m_ToolbarRow.l1l11111.lIIIIIlI1 > 0) return;
 
-			l1I1IlI1.l1l11111.Update(l1I1IlI1.m_Bounds, true);
+			m_ToolbarRow.l1l11111.Update(m_ToolbarRow.m_Bounds, true);
 		}
 
 		#endregion
@@ -259,7 +259,7 @@ namespace Nevron.UI.WinForm.Controls
 			size.Height = Math.Max(l1lIIlIl.Height, size.Height);
 
 			Size oldSize = Size;
-			lIIIIllI1 = size;
+			m_ComputedSize = size;
 			SetBoundsCore( Left, Top, size.Width, size.Height, BoundsSpecified.All);
 						
 			// The row is laid out again only when docked, and UpdateRow does so only when the
@@ -275,11 +275,11 @@ namespace Nevron.UI.WinForm.Controls
 		protected internal override void BeginMove(Point pt)
 		{
 
-			// Dragging is ignored when lIll1lllI is false.
-			if (!lIll1lllI) return;
+			// Dragging is ignored when m_bCanMove is false.
+			if (!m_bCanMove) return;
 
-			lIllIIll	= pt;
-			l111IIl1l	= true;
+			m_GrabPoint	= pt;
+			m_bDragging	= true;
 			Cursor		= Cursors.SizeAll;
 				
 		}		
@@ -326,11 +326,11 @@ namespace Nevron.UI.WinForm.Controls
 				Parent.Invalidate(true);
 			}
 			
-			else if (l1I1IlI1 != null)
+			else if (m_ToolbarRow != null)
 			{				
 				if (measure)
 				{
-					l1I1IlI1.l1l11111.UpdateRows(false);
+					m_ToolbarRow.l1l11111.UpdateRows(false);
 				}
 			}
 
@@ -363,7 +363,7 @@ namespace Nevron.UI.WinForm.Controls
 		{
 
 			UpdateRegion();
-			lI111I1II();
+			UpdatePendantCommand();
 
 		}
 		#endregion
@@ -380,14 +380,14 @@ namespace Nevron.UI.WinForm.Controls
 
 			Cursor = Cursors.Default;
 			
-			if (l111IIl1l)
+			if (m_bDragging)
 			{
 				// At the end of a drag, the last computed location becomes the preferred location
 				// for later layouts.
-				DefaultLocation = l1lIIIlI1;
+				DefaultLocation = m_DefaultLocation;
 			}
 
-			l111IIl1l = false;
+			m_bDragging = false;
 			base.OnMouseUp(e);
 
 		}
@@ -500,13 +500,13 @@ namespace Nevron.UI.WinForm.Controls
 			switch(m_DockStyle)
 			{
 				case DockStyle.None:							
-					if (l1111IIII)
+					if (m_bCanDock)
 					{
 						MakeDocked(true);																			
 					}
 					break;
 				default:					
-					if (lII1lIlIl)
+					if (m_bCanFloat)
 					{
 						MakeFloating(MousePosition , false);
 					}					
@@ -559,11 +559,11 @@ namespace Nevron.UI.WinForm.Controls
 			set
 			{
 				base.HasGripper = value;
-				lIll11II        = value;
+				m_bGripperVisible        = value;
 			}
 			get
 			{
-				return lIll11II;
+				return m_bGripperVisible;
 			}
 		}
 		#endregion
@@ -580,11 +580,11 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			set
 			{
-				lII1lIlIl = value;
+				m_bCanFloat = value;
 			}
 			get
 			{
-				return lII1lIlIl;
+				return m_bCanFloat;
 			}
 
 		}
@@ -599,11 +599,11 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			set
 			{
-				l1111IIII = value;
+				m_bCanDock = value;
 			}
 			get
 			{
-				return l1111IIII;
+				return m_bCanDock;
 			}
 		}
 
@@ -617,11 +617,11 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			set
 			{
-				lIII111l1 = value;
+				m_bCanDockLeft = value;
 			}
 			get
 			{
-				return lIII111l1;
+				return m_bCanDockLeft;
 			}
 		}
 
@@ -635,11 +635,11 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			set
 			{
-				lIIlI1I11 = value;
+				m_bCanDockRight = value;
 			}
 			get
 			{
-				return lIIlI1I11;
+				return m_bCanDockRight;
 			}
 		}
 
@@ -653,11 +653,11 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			set
 			{
-				l1l1lI1Il = value;
+				m_bCanDockTop = value;
 			}
 			get
 			{
-				return l1l1lI1Il;
+				return m_bCanDockTop;
 			}
 		}
 
@@ -671,11 +671,11 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			set
 			{
-				l1lll1l = value;
+				m_bCanDockBottom = value;
 			}
 			get
 			{
-				return l1lll1l;
+				return m_bCanDockBottom;
 			}
 		}		
 		/// <summary>
@@ -759,9 +759,9 @@ namespace Nevron.UI.WinForm.Controls
 					{
 						base.Visible = value;
 						
-						if (l1I1IlI1 == null) return;
+						if (m_ToolbarRow == null) return;
 						
-						l1I1IlI1.l1l11111.UpdateRows(false);							
+						m_ToolbarRow.l1l11111.UpdateRows(false);							
 						break;
 					}
 					
@@ -803,9 +803,9 @@ namespace Nevron.UI.WinForm.Controls
 				}
 
 				// Floating is refused outright while the manager flag is off. All other styles
-				// pass through l1l1111llI and its per-edge checks.
+				// pass through MoveToDock and its per-edge checks.
 				if (value == DockStyle.None && !lI1l1IlII.lIIlIllll) return;
-				l1l1111llI(value);
+				MoveToDock(value);
 			}
 		}
 
@@ -840,7 +840,7 @@ namespace Nevron.UI.WinForm.Controls
 				{
 					l11I1Ill1.Remove(l1l1l1lII);
 				}
-				lI111I1II();
+				UpdatePendantCommand();
 			}
 			get
 			{				
@@ -865,11 +865,11 @@ namespace Nevron.UI.WinForm.Controls
 		{			
 			set
 			{
-				l1lIIIlI1 = value;
+				m_DefaultLocation = value;
 			}
 			get
 			{
-				return l1lIIIlI1;
+				return m_DefaultLocation;
 			}			
 		}
 
@@ -886,16 +886,16 @@ namespace Nevron.UI.WinForm.Controls
 				
 				// The value is always stored as the preferred row index, even when the move below
 				// does not happen. A negative value means there is no preference.
-				lIll1II1l = value;				
+				m_iPrefferedRowIndex = value;				
 
 				if (value < 0) return;
 				if (lI1l1IlII == null || !lI1l1IlII.lIIlIllll) return;
 				// This compares the current actual row with the requested one, so there is no move
 				// when the toolbar is already there.
 				if (RowIndex == value)		return;
-				if (l1I1IlI1 == null || m_DockStyle == DockStyle.None) return;
+				if (m_ToolbarRow == null || m_DockStyle == DockStyle.None) return;
 
-				NToolbarDock dock = l1I1IlI1.l1l11111;
+				NToolbarDock dock = m_ToolbarRow.l1l11111;
 				value = Math.Max(0,value);
 
 				l1llIl11Il row;
@@ -912,21 +912,21 @@ namespace Nevron.UI.WinForm.Controls
 				
 					row = (l1llIl11Il)dock.lIII1lIl[value];
 				
-					if (row == l1I1IlI1) return;
+					if (row == m_ToolbarRow) return;
 
 
 					// When either row carries the flag, the two rows are handled by the dock as a
 					// whole instead of moving this toolbar alone.
-					if (l1I1IlI1.lIIlII11I || row.lIIlII11I)
+					if (m_ToolbarRow.lIIlII11I || row.lIIlII11I)
 					{
-						dock.l1I1I1l1l(l1I1IlI1 , row);
+						dock.l1I1I1l1l(m_ToolbarRow , row);
 						return;
 					}
 				}
 
 				// The toolbar is detached from its old row before being added to the new one, then
 				// all rows are laid out again.
-				l1I1IlI1.l1lllllIll(this, false);
+				m_ToolbarRow.l1lllllIll(this, false);
 				row.lIIl11lII(this);
 			
 				dock.UpdateRows(false);
@@ -936,9 +936,9 @@ namespace Nevron.UI.WinForm.Controls
 			{
 				// The getter returns -1 when the toolbar has no row, for example while it is
 				// floating.
-				if (l1I1IlI1 == null)
+				if (m_ToolbarRow == null)
 					return -1;
-				return l1I1IlI1.l1l11111.lIII1lIl.IndexOf( l1I1IlI1 );
+				return m_ToolbarRow.l1l11111.lIII1lIl.IndexOf( m_ToolbarRow );
 			}			
 		}
 
@@ -954,12 +954,12 @@ namespace Nevron.UI.WinForm.Controls
 		{			
 			set
 			{
-				if (lIll1II1l == value) return;
-				lIll1II1l = value;				
+				if (m_iPrefferedRowIndex == value) return;
+				m_iPrefferedRowIndex = value;				
 			}
 			get
 			{
-				return lIll1II1l;
+				return m_iPrefferedRowIndex;
 			}			
 		}	
 		#endregion
@@ -979,11 +979,11 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			set
 			{
-				l1II1lIl = value;
+				m_bAllowHide = value;
 			}
 			get
 			{
-				return l1II1lIl;
+				return m_bAllowHide;
 			}
 		}
 
@@ -997,11 +997,11 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			set
 			{
-				lI1lII11l = value;
+				m_bAllowDelete = value;
 			}
 			get
 			{
-				return lI1lII11l;
+				return m_bAllowDelete;
 			}
 		}
 
@@ -1015,11 +1015,11 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			set
 			{
-				lII1II1I = value;
+				m_bAllowRename = value;
 			}
 			get
 			{
-				return lII1II1I;
+				return m_bAllowRename;
 			}
 		}
 
@@ -1042,11 +1042,11 @@ namespace Nevron.UI.WinForm.Controls
                 if( m_DockStyle == DockStyle.None && Parent != null )
                     return Parent.Location;
                 
-                return l1lIll1IIl;				
+                return m_FloatLocation;				
 			}
 			set
 			{
-				l1lIll1IIl	= value;
+				m_FloatLocation	= value;
 			}
 		}
 
@@ -1057,7 +1057,7 @@ namespace Nevron.UI.WinForm.Controls
             if( m_DockStyle == DockStyle.None )
                 return true;
 
-            return l1lIll1IIl != Point.Empty;
+            return m_FloatLocation != Point.Empty;
         }        
 
 		/// <summary>
@@ -1074,11 +1074,11 @@ namespace Nevron.UI.WinForm.Controls
 				// While floating, the current size is reported.
 				if (m_DockStyle == DockStyle.None) return Size;
 
-				return l1l1Illl;
+				return m_FloatSize;
 			}
 			set
 			{
-				l1l1Illl	= value;
+				m_FloatSize	= value;
 			}
 			
 		}
@@ -1088,7 +1088,7 @@ namespace Nevron.UI.WinForm.Controls
             if( m_DockStyle == DockStyle.None )
                 return true;
 
-            return l1l1Illl != Size.Empty;
+            return m_FloatSize != Size.Empty;
         }
 		#endregion
 		#endregion
@@ -1148,7 +1148,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			// The docked position is saved before the dock style changes to None, because the save
 			// reads the current docked state.
-			lIlllIlII.Save();
+			m_DockedInfo.Save();
 			
 			m_DockStyle				= DockStyle.None;
 
@@ -1160,7 +1160,7 @@ namespace Nevron.UI.WinForm.Controls
 			l1II11					= true;
 
 			l1ll111111();
-			lI1II1II1(false);
+			UpdateCommandVisibility(false);
 
 			// The manager is told about the change before the floating window exists. A value of
 			// false is passed while undocking.
@@ -1171,21 +1171,21 @@ namespace Nevron.UI.WinForm.Controls
 			// A saved floating position wins over the requested point, except while undocking.
 			// After that comes the FloatingLocation property, and the point passed in is used only
 			// when neither is set.
-			if (l11111I1l.lI11111ll && !undocking)
+			if (m_FloatingInfo.lI11111ll && !undocking)
 			{
-				pt	=	l11111I1l.m_Bounds.Location;
+				pt	=	m_FloatingInfo.m_Bounds.Location;
 				
 			}
-			else if (l1lIll1IIl != Point.Empty)
+			else if (m_FloatLocation != Point.Empty)
 			{
-				pt = l1lIll1IIl;
+				pt = m_FloatLocation;
 			}
 			
 			floatingWindow.Show(pt);
 
 			// The grab point is rescaled after the window is shown, because by then the toolbar
 			// has its floating size.
-			lI1l1l1II(oldSize);
+			ScaleGrabPoint(oldSize);
 			Suspend = false;
 		}
 		/// <summary>
@@ -1199,7 +1199,7 @@ namespace Nevron.UI.WinForm.Controls
 			
 			// The floating bounds are saved before the window is removed, so the next MakeFloating
 			// can reopen the toolbar where it was.
-			l11111I1l.Save();
+			m_FloatingInfo.Save();
 						
 			// The parent is assumed to be an NFloatingWindow. The window is hidden first, then the
 			// toolbar is detached from it, and only then is the window disposed, so the toolbar
@@ -1213,12 +1213,12 @@ namespace Nevron.UI.WinForm.Controls
 
 			// The docked state saved by MakeFloating is restored. With restoreRow set to true, the
 			// toolbar goes back to its original row or column.
-			lIlllIlII.Restore(restoreRow); 
+			m_DockedInfo.Restore(restoreRow); 
 			
 			// Caption commands exist only while floating, so they are removed once the toolbar is
 			// docked.
 			lIl11III1();
-			lI1l1l1II(oldSize);
+			ScaleGrabPoint(oldSize);
 		}
 
 		/// <summary>
@@ -1267,7 +1267,7 @@ namespace Nevron.UI.WinForm.Controls
 			
             m_DockStyle = dock.Dock;
 			lI1l1IlII.l1ll1l11II.lI1l11l1l(dock , this , row , false );
-			l1I1IlI1.l1lIl1I1I(this , index);	
+			m_ToolbarRow.l1lIl1I1I(this , index);	
 		}
 		#endregion
 
@@ -1279,12 +1279,12 @@ namespace Nevron.UI.WinForm.Controls
 		/// <param name="previousSize">previous toolbar size</param>
 		internal void UpdateRow(Size previousSize)
 		{
-			if (l1I1IlI1 == null || m_DockStyle == DockStyle.None)
+			if (m_ToolbarRow == null || m_DockStyle == DockStyle.None)
 				return;
 
 			bool update = false;
 
-			switch(l1I1IlI1.l1l11111.Dock)
+			switch(m_ToolbarRow.l1l11111.Dock)
 			{
 				case DockStyle.Top:
 				case DockStyle.Bottom:
@@ -1299,12 +1299,12 @@ namespace Nevron.UI.WinForm.Controls
 			if (!update)
 				return;
 
-			l1I1IlI1.l1l11111.UpdateRows(false);
+			m_ToolbarRow.l1l11111.UpdateRows(false);
 		}		
-		internal void lI1l1l1II(SizeF previousSize)
+		internal void ScaleGrabPoint(SizeF previousSize)
 		{
-			float fX = lIllIIll.X;
-			float fY = lIllIIll.Y;
+			float fX = m_GrabPoint.X;
+			float fY = m_GrabPoint.Y;
 
 			// Scales the drag grab point from the old size into the new one so the cursor keeps
 			// the same relative position on the toolbar. Example: a grab at X 50 on a 200 wide
@@ -1331,8 +1331,8 @@ namespace Nevron.UI.WinForm.Controls
 			OY = Math.Min(Height , OY);
 			OY = Math.Max(0 , OY);
 
-			lIllIIll.X = OX;
-			lIllIIll.Y = OY;
+			m_GrabPoint.X = OX;
+			m_GrabPoint.Y = OY;
 		}
 		#endregion
 
@@ -1341,7 +1341,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Changes visibility to all consisting toolbar commands when docking/ floating styles change
 		/// </summary>		
-		internal void lI1II1II1(bool docked)
+		internal void UpdateCommandVisibility(bool docked)
 		{
 			ArrayList commands = l11I1Ill1.GetCommands(CommandMeaning.Default,true);
 			
@@ -1380,7 +1380,7 @@ namespace Nevron.UI.WinForm.Controls
 			
 			// The close command is created only when there is a caption and hiding is allowed.
 			// With AllowHide set to false, a floating toolbar has no close button.
-			if (!l1II11 || !l1II1lIl) return;
+			if (!l1II11 || !m_bAllowHide) return;
 
 			l1ll1llI closeCommand = new l1ll1llI();
 			
@@ -1409,7 +1409,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// Sets the toolbar dock.
 		/// </summary>
 		/// <param name="style"></param>
-		internal void lIll1I1(DockStyle style)
+		internal void SetBaseDock(DockStyle style)
 		{
 			base.Dock = style;
 		}
@@ -1420,7 +1420,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// Processes a mnemonic.
 		/// </summary>
 		/// <param name="ch">Mnemonic char.</param>
-		internal bool l1l1ll111I(char ch)
+		internal bool HandleMnemonic(char ch)
 		{
 			return ProcessMnemonic(ch);
 		}		
@@ -1472,7 +1472,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Updates the floating window caption.
 		/// </summary>
-		internal virtual void lI111I1II()
+		internal virtual void UpdatePendantCommand()
 		{
 			// The caption is updated only when the pendant command is present in the toolbar's
 			// commands.
@@ -1487,7 +1487,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// is registered by the Docking Manager.
 		/// </summary>
 		/// <param name="style"><see cref="DockStyle"/> to use when moving the toolbar.</param>
-		internal void l1l1111llI(DockStyle style)
+		internal void MoveToDock(DockStyle style)
 		{
 			// Fill is always rejected. None routes to floating, and only if CanFloat allows it.
 			// Each edge is refused when its CanDockXXX flag is false.
@@ -1497,20 +1497,20 @@ namespace Nevron.UI.WinForm.Controls
 					MessageBox.Show("DockStyle.Fill is not accepted!");
 					return;				
 				case DockStyle.None:
-					if (!lII1lIlIl) return;
+					if (!m_bCanFloat) return;
 					MakeFloating(MousePosition, false);
 					return;								
 				case DockStyle.Top:
-					if (!l1l1lI1Il) return;
+					if (!m_bCanDockTop) return;
 					break;									
 				case DockStyle.Bottom:
-					if (!l1lll1l) return;
+					if (!m_bCanDockBottom) return;
 					break;									
 				case DockStyle.Left:
-					if (!lIII111l1) return;
+					if (!m_bCanDockLeft) return;
 					break;									
 				case DockStyle.Right:
-					if (!lIIlI1I11) return;
+					if (!m_bCanDockRight) return;
 					break;									
 			}
 
