@@ -280,7 +280,7 @@ namespace Nevron.UI.WinForm.Controls
 				NCommand owner = ((NMenuWindow)m_Parent).m_OwnerCommand;
 				if (owner != null && !(owner.m_Parent is NMenuWindow) && owner.m_Parent is NToolbar)
 				{
-					NKeyboardTool barTool = ((NToolbar)owner.m_Parent).l1lIIIl1;
+					NKeyboardTool barTool = ((NToolbar)owner.m_Parent).KeyboardTool;
 					return barTool.HandleKey(Keys.Right, loop);
 				}
 				return true;

@@ -31,16 +31,16 @@ namespace Nevron.UI.WinForm.Controls
 	}
 	#endregion
 
-	#region l1I1III1I (customize editor)
+	#region NCommandBarsEditorForm (customize editor)
 	/// <summary>
 	/// The modeless customize editor of a command bars manager: a toolbars page, a commands page
 	/// whose commands are dragged onto the bars, an options page, and the properties of the command
 	/// clicked on a bar. Closing it ends the customization.
 	/// </summary>
-	internal class l1I1III1I : Form
+	internal class NCommandBarsEditorForm : Form
 	{
 		#region Constructors
-		internal l1I1III1I(NCommandBarsManager manager)
+		internal NCommandBarsEditorForm(NCommandBarsManager manager)
 		{
 			m_Manager = manager;
 			Text = "Customize";

@@ -125,7 +125,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			NCommandBarsManager.m_bCustomizing = true;
 
-			this.m_wndEditorForm = new l1I1III1I(this);
+			this.m_wndEditorForm = new NCommandBarsEditorForm(this);
 
 			// In extender-provider mode the third editor tab is removed, so the tab order of the
 			// editor form must keep that page at index 2.
@@ -342,7 +342,7 @@ namespace Nevron.UI.WinForm.Controls
 				NToolbarDock dock = (NToolbarDock)this.m_arrToolbarDocks[i];
 				// This is a nesting counter, so every call must be matched by exactly one
 				// ResumeDocksLayout; it is not clamped at zero.
-				dock.lIIIIIlI1 ++;
+				dock.SuspendLevel ++;
 			}			
 		}
 		/// <summary>
@@ -355,10 +355,10 @@ namespace Nevron.UI.WinForm.Controls
 			for(int i = 0; i < count; i++)
 			{
 				NToolbarDock dock = (NToolbarDock)this.m_arrToolbarDocks[i];
-				dock.lIIIIIlI1 --;
+				dock.SuspendLevel --;
 				// Toolbars are reassigned to rows on every resume, even when performLayout is
 				// false.
-				dock.l1l1llll();
+				dock.SyncRows();
 				if(performLayout)
 					dock.UpdateRows(false);
 			}
@@ -671,7 +671,7 @@ namespace Nevron.UI.WinForm.Controls
 			this.m_Shortcut             = new NShortcut(Keys.E, Keys.Control | Keys.Shift);
 			//component manager
 			this.m_CommandManager		= new NCommandManager(this);
-			this.m_argMessageFilter     = new l1lIlIl1I1(this);
+			this.m_argMessageFilter     = new NCustomizeMessageFilter(this);
 			this.m_bMnemonicRouted = false;
 			this.m_bAllowCustomize = true;
 			this.m_nMnemonicInCount = 0;
@@ -733,7 +733,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			// Toolbars are rebound after the docks are reparented, so the docks already belong to
 			// the new host.
-			this.m_Toolbars.l111IlI1(false);
+			this.m_Toolbars.BindToolbars(false);
 
 			//update
 			if(this.m_ParentControl != null && NUIManager.lI1I11lI1)
@@ -858,7 +858,7 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			foreach(NToolbarDock dock in this.m_arrToolbarDocks)
 			{
-				dock.l1l1llll();
+				dock.SyncRows();
 			}
 		}
 		internal void RemoveFromManager(NDockingToolbar tb)
@@ -1204,7 +1204,7 @@ namespace Nevron.UI.WinForm.Controls
                             return true;
 
                         // Set up the first focus
-                        mainMenu.l1lIIIl1.SelectCommand(popup[0] as NCommand);
+                        mainMenu.KeyboardTool.SelectCommand(popup[0] as NCommand);
 
                         mainMenu.EnterLoop();
 
@@ -1421,9 +1421,9 @@ namespace Nevron.UI.WinForm.Controls
 
 		//manager for clicks and messages
         [NonSerialized]
-		internal l1lIlIl1I1 m_argMessageFilter;
+		internal NCustomizeMessageFilter m_argMessageFilter;
         [NonSerialized]
-		internal l1I1III1I m_wndEditorForm;
+		internal NCommandBarsEditorForm m_wndEditorForm;
 
 
 		//the command the mouse is down on
@@ -1454,13 +1454,12 @@ namespace Nevron.UI.WinForm.Controls
 		internal Control m_FormOwner { get { return m_ParentControl; } }
 		internal Control lI1lIIIII { get { return m_ParentControl; } }
 		internal NCommandManager ResultsManager { get { return m_CommandManager; } }
-		internal NDockingToolbarCollection l1ll1l11II { get { return m_Toolbars; } }
 		internal bool l1lll1ll11 { get { return m_bAllowCustomize; } }
 		internal bool IsDesignMode { get { return DesignMode; } }
 		/// <summary>
 		/// Removes a disposed toolbar from the manager's toolbars.
 		/// </summary>
-		internal void lI11Ill1l(NDockingToolbar toolbar)
+		internal void RemoveDisposedToolbar(NDockingToolbar toolbar)
 		{
 			if (m_Toolbars != null && !m_Toolbars.m_bDisposed && m_Toolbars.Contains(toolbar))
 				m_Toolbars.Remove(toolbar);
@@ -1470,9 +1469,9 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>When set, bars offer the pendant "Toolbar Options" command and reopen a dropped-down command after a relayout.</summary>
 		internal static bool m_bPendantsSupport = true;
 		/// <summary>When set, a toolbar reopens its dropped-down command after it moved.</summary>
-		internal static bool lIIII11Il = true;
+		internal static bool m_bReopenDroppedDown = true;
 		/// <summary>Whether the toolbars may float.</summary>
-		internal bool lIIlIllll = true;
+		internal bool m_bAllowFloating = true;
 		#endregion
 	}
     #endregion

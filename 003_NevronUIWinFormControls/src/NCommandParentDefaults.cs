@@ -94,7 +94,7 @@ namespace Nevron.UI.WinForm.Controls
 			get { return m_bHasBorder; }
 			set { m_bHasBorder = value; }
 		}
-		internal int lIIIIIlI1
+		internal int SuspendLevel
 		{
 			get { return m_CheckPendantsContextLevel; }
 			set { m_CheckPendantsContextLevel = value; }

@@ -166,13 +166,13 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Puts the toolbar into the row of the dock; a null row means a new row at the end.
 		/// </summary>
-		internal void lI1l11l1l(NToolbarDock dock, NDockingToolbar toolbar, l1llIl11Il row, bool update)
+		internal void DockToolbar(NToolbarDock dock, NDockingToolbar toolbar, NToolbarRow row, bool update)
 		{
 			if (toolbar.m_ToolbarRow != null)
-				toolbar.m_ToolbarRow.l1lllllIll(toolbar, false);
+				toolbar.m_ToolbarRow.RemoveToolbar(toolbar, false);
 			if (row == null)
 			{
-				row = new l1llIl11Il(dock);
+				row = new NToolbarRow(dock);
 				dock.AddRow(row);
 			}
 			toolbar.m_DockStyle = dock.Dock;
@@ -182,23 +182,23 @@ namespace Nevron.UI.WinForm.Controls
 				toolbar.l11l11I1 = dock.Horizontal ? CommandLayout.HorizontalWrapping : CommandLayout.VerticalWrapping;
 			else
 				toolbar.l11l11I1 = dock.Horizontal ? CommandLayout.HorizontalSingleRow : CommandLayout.VerticalSingleColumn;
-			row.lIIl11lII(toolbar);
-			dock.lIIIIIlI1++;
+			row.AppendToolbar(toolbar);
+			dock.SuspendLevel++;
 			if (toolbar.Parent != dock)
 				dock.Controls.Add(toolbar);
 			toolbar.UpdateCommands(true, true);
-			dock.lIIIIIlI1--;
+			dock.SuspendLevel--;
 			dock.UpdateRows(update);
 		}
 		/// <summary>
 		/// Takes a toolbar that starts floating out of its row and dock.
 		/// </summary>
-		internal void l1llII1l1l(NDockingToolbar toolbar, bool update)
+		internal void UndockToolbar(NDockingToolbar toolbar, bool update)
 		{
-			l1llIl11Il row = toolbar.m_ToolbarRow;
-			NToolbarDock dock = row != null ? row.l1l11111 : toolbar.Parent as NToolbarDock;
+			NToolbarRow row = toolbar.m_ToolbarRow;
+			NToolbarDock dock = row != null ? row.m_ToolbarDock : toolbar.Parent as NToolbarDock;
 			if (row != null)
-				row.l1lllllIll(toolbar, false);
+				row.RemoveToolbar(toolbar, false);
 			if (dock != null)
 			{
 				dock.Controls.Remove(toolbar);
@@ -209,7 +209,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Binds every docked toolbar to the dock of its Dock after the host changed.
 		/// </summary>
-		internal void l111IlI1(bool update)
+		internal void BindToolbars(bool update)
 		{
 			if (m_Bar == null || m_Bar.m_ParentControl == null)
 				return;
@@ -225,10 +225,10 @@ namespace Nevron.UI.WinForm.Controls
 			NToolbarDock dock = m_Bar.GetDock(toolbar.m_DockStyle);
 			if (dock == null || (toolbar.Parent == dock && toolbar.m_ToolbarRow != null))
 				return;
-			l1llIl11Il row = null;
+			NToolbarRow row = null;
 			if (toolbar.m_iPrefferedRowIndex >= 0 && toolbar.m_iPrefferedRowIndex < dock.lIII1lIl.Count)
-				row = (l1llIl11Il)dock.lIII1lIl[toolbar.m_iPrefferedRowIndex];
-			lI1l11l1l(dock, toolbar, row, true);
+				row = (NToolbarRow)dock.lIII1lIl[toolbar.m_iPrefferedRowIndex];
+			DockToolbar(dock, toolbar, row, true);
 		}
 		private void OnToolbarMenuClick(object sender, CommandEventArgs e)
 		{
@@ -261,7 +261,7 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			NDockingToolbar toolbar = (NDockingToolbar)value;
 			if (toolbar.m_DockStyle != DockStyle.None)
-				l1llII1l1l(toolbar, true);
+				UndockToolbar(toolbar, true);
 		}
 		/// <summary>
 		/// Takes every toolbar out of its dock before the list is cleared.
@@ -271,7 +271,7 @@ namespace Nevron.UI.WinForm.Controls
 			foreach (NDockingToolbar toolbar in InnerList)
 			{
 				if (toolbar.m_DockStyle != DockStyle.None)
-					l1llII1l1l(toolbar, true);
+					UndockToolbar(toolbar, true);
 			}
 		}
 		#endregion
@@ -378,17 +378,17 @@ namespace Nevron.UI.WinForm.Controls
 	}
 	#endregion
 
-	#region l1lIlIl1I1 (customise-mode message filter)
+	#region NCustomizeMessageFilter (customise-mode message filter)
 	/// <summary>
 	/// While the manager customises, a left click on a command of its bars selects the command
 	/// for editing instead of executing it.
 	/// </summary>
-	public class l1lIlIl1I1 : IMessageFilter
+	public class NCustomizeMessageFilter : IMessageFilter
 	{
 		/// <summary>
 		/// Creates the filter of the manager.
 		/// </summary>
-		public l1lIlIl1I1(NCommandBarsManager manager)
+		public NCustomizeMessageFilter(NCommandBarsManager manager)
 		{
 			m_Manager = manager;
 		}

@@ -132,7 +132,7 @@ namespace Nevron.UI.WinForm.Controls
 			if(comm.l11I1Ill1.Count > 0)
 			{
 				// The popup takes its keys from the bar's keyboard loop.
-				l1lIIIl1.SelectCommand(comm);
+				KeyboardTool.SelectCommand(comm);
 				EnterLoop();
 				comm.m_Parent.SetCommandState(comm,CommandState.DroppedDown);
 			}
@@ -326,31 +326,31 @@ namespace Nevron.UI.WinForm.Controls
 			Point point = dock.PointToClient(Control.MousePosition);
 
 			// Try to find a row under it
-			l1llIl11Il row = null;
+			NToolbarRow row = null;
 
 			// find a row to this
 			switch(dock.Dock)
 			{
 				case DockStyle.Top:
 				case DockStyle.Bottom:
-					row = dock.lIl11llI1(point.Y,true);
+					row = dock.RowAtY(point.Y,true);
 					break;
 
 				case DockStyle.Left:
 				case DockStyle.Right:
-					row = dock.lI11Il1lI(point.X,true);
+					row = dock.RowAtX(point.X,true);
 					break;
 			}
 
 			// No row under mouse create a new
 			if(row == null)
 			{
-				row = new l1llIl11Il(dock);
+				row = new NToolbarRow(dock);
 				
 				// Set the correct position
 				if(dock.lIII1lIl.Count > 0)
 				{
-					l1llIl11Il lastRow = dock.lIII1lIl[dock.lIII1lIl.Count-1] as l1llIl11Il;
+					NToolbarRow lastRow = dock.lIII1lIl[dock.lIII1lIl.Count-1] as NToolbarRow;
 					row.m_Bounds.Location = lastRow.m_Bounds.Location;
 				}
 				
@@ -359,12 +359,12 @@ namespace Nevron.UI.WinForm.Controls
 			}
 
 			this.m_DockStyle = dock.Dock;
-			row.lIIl1I11I.lI111IIIl = point;
+			row.m_DropInfo.m_DropPoint = point;
 					
 			// If the row is empty just add the toolbar to it
-			if(row.l1ll1l11II.Count == 0)
+			if(row.m_Toolbars.Count == 0)
 			{
-				this.lI1l1IlII.l1ll1l11II.lI1l11l1l(dock,this,row,false);
+				this.lI1l1IlII.m_Toolbars.DockToolbar(dock,this,row,false);
 			}
 			else
 			{
@@ -373,10 +373,10 @@ namespace Nevron.UI.WinForm.Controls
 				int index = dock.lIII1lIl.IndexOf(row);
 
 				// insert the new row before the current
-				row = new l1llIl11Il(dock);
+				row = new NToolbarRow(dock);
 				dock.AddRow(row,index);
 				
-				this.lI1l1IlII.l1ll1l11II.lI1l11l1l(dock,this,row,false);
+				this.lI1l1IlII.m_Toolbars.DockToolbar(dock,this,row,false);
 			}
 					
 			// resize to preffered size
@@ -391,21 +391,21 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			// The command is created lazily, and it is added only if it is not already in the
 			// list, so repeated calls add it once.
-			if(this.l1l1l1lII == null)
-				this.l1l1l1lII = new NToolbarPendantCommand();
+			if(this.m_PendantCommand == null)
+				this.m_PendantCommand = new NToolbarPendantCommand();
 
-			if(!this.l11I1Ill1.Contains(this.l1l1l1lII))
-				this.l11I1Ill1.Add(this.l1l1l1lII);
+			if(!this.l11I1Ill1.Contains(this.m_PendantCommand))
+				this.l11I1Ill1.Add(this.m_PendantCommand);
 		}
 
 		internal override void lIl11III1()
 		{
-			if(this.l1l1l1lII == null)
+			if(this.m_PendantCommand == null)
 				return;
 			
-			this.l11I1Ill1.Remove(this.l1l1l1lII);
-			this.l1l1l1lII.Dispose();
-			this.l1l1l1lII = null;
+			this.l11I1Ill1.Remove(this.m_PendantCommand);
+			this.m_PendantCommand.Dispose();
+			this.m_PendantCommand = null;
 		}
 		#endregion
 

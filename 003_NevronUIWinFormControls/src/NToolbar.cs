@@ -131,7 +131,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			if (dock == null)
 			{
-				if (bar.CanFloat && m_Manager.lIIlIllll)
+				if (bar.CanFloat && m_Manager.m_bAllowFloating)
 				{
 					bar.MakeFloating(new Point(mouse.X - grab.X, mouse.Y - grab.Y), true);
 					bar.m_bDragging = true;
@@ -139,14 +139,14 @@ namespace Nevron.UI.WinForm.Controls
 				}
 				return;
 			}
-			if (dock != bar.m_ToolbarRow.l1l11111 || dock.RowAt(dock.PointToClient(mouse)) != bar.m_ToolbarRow)
+			if (dock != bar.m_ToolbarRow.m_ToolbarDock || dock.RowAt(dock.PointToClient(mouse)) != bar.m_ToolbarRow)
 			{
 				if (dock.CanDock(bar))
 					bar.DropOnDock(dock);
 				return;
 			}
 			// Along the row: the grab point follows the mouse.
-			Point pt = bar.m_ToolbarRow.l1l11111.PointToClient(mouse);
+			Point pt = bar.m_ToolbarRow.m_ToolbarDock.PointToClient(mouse);
 			bar.DefaultLocation = dock.Horizontal ? new Point(Math.Max(0, pt.X - grab.X), Top) : new Point(Left, Math.Max(0, pt.Y - grab.Y));
 			bar.m_DefaultLocation = bar.DefaultLocation;
 			dock.UpdateRows(false);
@@ -233,7 +233,7 @@ namespace Nevron.UI.WinForm.Controls
 			get { return m_bInLoop; }
 		}
 		internal bool lI111Il1I { get { return m_bInLoop; } }
-		internal NKeyboardTool l1lIIIl1
+		internal NKeyboardTool KeyboardTool
 		{
 			get
 			{
@@ -252,9 +252,9 @@ namespace Nevron.UI.WinForm.Controls
 		public bool WasLoaded;
 		internal bool m_bInLoop;
 		/// <summary>Whether the pendant "Toolbar Options" command is shown.</summary>
-		internal bool lIIllIII;
+		internal bool m_bHasPendantCommand;
 		/// <summary>The pendant "Toolbar Options" command.</summary>
-		internal NToolbarPendantCommand l1l1l1lII;
+		internal NToolbarPendantCommand m_PendantCommand;
 		#endregion
 	}
 }

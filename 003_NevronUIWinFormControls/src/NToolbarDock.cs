@@ -92,24 +92,24 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Appends a row.
 		/// </summary>
-		public void AddRow(l1llIl11Il row)
+		public void AddRow(NToolbarRow row)
 		{
 			AddRow(row, m_Rows.Count);
 		}
 		/// <summary>
 		/// Inserts a row at the index.
 		/// </summary>
-		public void AddRow(l1llIl11Il row, int index)
+		public void AddRow(NToolbarRow row, int index)
 		{
-			row.l1l11111 = this;
+			row.m_ToolbarDock = this;
 			m_Rows.Insert(Math.Max(0, Math.Min(index, m_Rows.Count)), row);
 		}
 		/// <summary>
 		/// Returns the row under the client point, or null.
 		/// </summary>
-		public l1llIl11Il RowAt(Point pt)
+		public NToolbarRow RowAt(Point pt)
 		{
-			return Horizontal ? lIl11llI1(pt.Y, true) : lI11Il1lI(pt.X, true);
+			return Horizontal ? RowAtY(pt.Y, true) : RowAtX(pt.X, true);
 		}
 		/// <summary>
 		/// Lays out the rows and their toolbars and sizes the dock to them.
@@ -121,15 +121,15 @@ namespace Nevron.UI.WinForm.Controls
 			m_bUpdating = true;
 			try
 			{
-				l1l1llll();
+				SyncRows();
 				bool horizontal = Horizontal;
 				int length = horizontal ? (Parent != null ? Parent.ClientSize.Width : Width) : (Parent != null ? Parent.ClientSize.Height : Height);
 				int offset = 0;
-				foreach (l1llIl11Il row in m_Rows)
+				foreach (NToolbarRow row in m_Rows)
 				{
 					int thickness = 0;
 					int position = 0;
-					foreach (NDockingToolbar bar in row.l1ll1l11II)
+					foreach (NDockingToolbar bar in row.m_Toolbars)
 					{
 						if (Visible && !bar.Visible)
 							continue;
@@ -174,18 +174,18 @@ namespace Nevron.UI.WinForm.Controls
 		/// Drops toolbars that left the dock from their rows and empty rows; toolbars of the dock
 		/// without a row get a new one.
 		/// </summary>
-		internal void l1l1llll()
+		internal void SyncRows()
 		{
 			for (int i = m_Rows.Count - 1; i >= 0; i--)
 			{
-				l1llIl11Il row = (l1llIl11Il)m_Rows[i];
-				for (int j = row.l1ll1l11II.Count - 1; j >= 0; j--)
+				NToolbarRow row = (NToolbarRow)m_Rows[i];
+				for (int j = row.m_Toolbars.Count - 1; j >= 0; j--)
 				{
-					NDockingToolbar bar = (NDockingToolbar)row.l1ll1l11II[j];
+					NDockingToolbar bar = (NDockingToolbar)row.m_Toolbars[j];
 					if (bar.Parent != this || bar.IsDisposed)
-						row.l1lllllIll(bar, false);
+						row.RemoveToolbar(bar, false);
 				}
-				if (row.l1ll1l11II.Count == 0)
+				if (row.m_Toolbars.Count == 0)
 					m_Rows.RemoveAt(i);
 			}
 			foreach (Control c in Controls)
@@ -193,17 +193,17 @@ namespace Nevron.UI.WinForm.Controls
 				NDockingToolbar bar = c as NDockingToolbar;
 				if (bar == null || (bar.m_ToolbarRow != null && m_Rows.Contains(bar.m_ToolbarRow)))
 					continue;
-				l1llIl11Il row = new l1llIl11Il(this);
+				NToolbarRow row = new NToolbarRow(this);
 				AddRow(row);
-				row.lIIl11lII(bar);
+				row.AppendToolbar(bar);
 			}
 		}
 		/// <summary>
 		/// Returns the row whose vertical span holds y, or null.
 		/// </summary>
-		internal l1llIl11Il lIl11llI1(int y, bool inside)
+		internal NToolbarRow RowAtY(int y, bool inside)
 		{
-			foreach (l1llIl11Il row in m_Rows)
+			foreach (NToolbarRow row in m_Rows)
 			{
 				if (y >= row.m_Bounds.Top && y < row.m_Bounds.Bottom)
 					return row;
@@ -213,9 +213,9 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Returns the column whose horizontal span holds x, or null.
 		/// </summary>
-		internal l1llIl11Il lI11Il1lI(int x, bool inside)
+		internal NToolbarRow RowAtX(int x, bool inside)
 		{
-			foreach (l1llIl11Il row in m_Rows)
+			foreach (NToolbarRow row in m_Rows)
 			{
 				if (x >= row.m_Bounds.Left && x < row.m_Bounds.Right)
 					return row;
@@ -225,7 +225,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Swaps two rows as a whole.
 		/// </summary>
-		internal void l1I1I1l1l(l1llIl11Il first, l1llIl11Il second)
+		internal void SwapRows(NToolbarRow first, NToolbarRow second)
 		{
 			int i = m_Rows.IndexOf(first);
 			int j = m_Rows.IndexOf(second);
@@ -247,7 +247,7 @@ namespace Nevron.UI.WinForm.Controls
 
 		#region Second names
 		internal ArrayList lIII1lIl { get { return m_Rows; } }
-		internal int lIIIIIlI1
+		internal int SuspendLevel
 		{
 			get { return m_Suspend; }
 			set { m_Suspend = value; }
@@ -287,75 +287,75 @@ namespace Nevron.UI.WinForm.Controls
 	}
 	#endregion
 
-	#region l1llIl11Il (toolbar row)
+	#region NToolbarRow (toolbar row)
 	/// <summary>
 	/// One row (column) of toolbars in a dock.
 	/// </summary>
-	public class l1llIl11Il
+	public class NToolbarRow
 	{
 		/// <summary>
 		/// Creates an empty row of the dock.
 		/// </summary>
-		public l1llIl11Il(NToolbarDock dock)
+		public NToolbarRow(NToolbarDock dock)
 		{
-			l1l11111 = dock;
-			l1ll1l11II = new ArrayList();
-			lIIl1I11I = new NRowDropInfo();
+			m_ToolbarDock = dock;
+			m_Toolbars = new ArrayList();
+			m_DropInfo = new NRowDropInfo();
 		}
 		/// <summary>
 		/// Adds the toolbar at the end of the row.
 		/// </summary>
-		internal void lIIl11lII(NDockingToolbar bar)
+		internal void AppendToolbar(NDockingToolbar bar)
 		{
-			if (!l1ll1l11II.Contains(bar))
-				l1ll1l11II.Add(bar);
+			if (!m_Toolbars.Contains(bar))
+				m_Toolbars.Add(bar);
 			bar.m_ToolbarRow = this;
 		}
 		/// <summary>
 		/// Removes the toolbar from the row.
 		/// </summary>
-		internal void l1lllllIll(NDockingToolbar bar, bool update)
+		internal void RemoveToolbar(NDockingToolbar bar, bool update)
 		{
-			l1ll1l11II.Remove(bar);
+			m_Toolbars.Remove(bar);
 			if (bar.m_ToolbarRow == this)
 				bar.m_ToolbarRow = null;
-			if (update && l1l11111 != null)
-				l1l11111.UpdateRows(false);
+			if (update && m_ToolbarDock != null)
+				m_ToolbarDock.UpdateRows(false);
 		}
 		/// <summary>
 		/// Returns the index at which a toolbar dropped at the row's drop point goes.
 		/// </summary>
-		internal int l1I1llI1I()
+		internal int GetDropIndex()
 		{
-			Point pt = l1l11111 == null ? Point.Empty : l1l11111.PointToClient(Control.MousePosition);
-			bool horizontal = l1l11111 == null || l1l11111.Horizontal;
-			for (int i = 0; i < l1ll1l11II.Count; i++)
+			Point pt = m_ToolbarDock == null ? Point.Empty : m_ToolbarDock.PointToClient(Control.MousePosition);
+			bool horizontal = m_ToolbarDock == null || m_ToolbarDock.Horizontal;
+			for (int i = 0; i < m_Toolbars.Count; i++)
 			{
-				Rectangle r = ((Control)l1ll1l11II[i]).Bounds;
+				Rectangle r = ((Control)m_Toolbars[i]).Bounds;
 				if (horizontal ? pt.X < r.Left + r.Width / 2 : pt.Y < r.Top + r.Height / 2)
 					return i;
 			}
-			return l1ll1l11II.Count;
+			return m_Toolbars.Count;
 		}
 		/// <summary>
 		/// Moves the toolbar to the index in the row.
 		/// </summary>
-		internal void l1lIl1I1I(NDockingToolbar bar, int index)
+		internal void MoveToolbar(NDockingToolbar bar, int index)
 		{
-			l1ll1l11II.Remove(bar);
-			l1ll1l11II.Insert(Math.Max(0, Math.Min(index, l1ll1l11II.Count)), bar);
+			m_Toolbars.Remove(bar);
+			m_Toolbars.Insert(Math.Max(0, Math.Min(index, m_Toolbars.Count)), bar);
 			bar.m_ToolbarRow = this;
-			if (l1l11111 != null)
-				l1l11111.UpdateRows(true);
+			if (m_ToolbarDock != null)
+				m_ToolbarDock.UpdateRows(true);
 		}
 		/// <summary>
 		/// Gets whether the row holds a menu bar, which takes the whole row.
 		/// </summary>
-		internal bool lIIlII11I
+		internal bool HasMenuBar
 		{
 			get
 			{
-				foreach (object bar in l1ll1l11II)
+				foreach (object bar in m_Toolbars)
 				{
 					if (bar is NMenuBar)
 						return true;
@@ -366,32 +366,32 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>The bounds of the row in its dock.</summary>
 		internal Rectangle m_Bounds;
 		/// <summary>The dock of the row.</summary>
-		internal NToolbarDock l1l11111;
+		internal NToolbarDock m_ToolbarDock;
 		/// <summary>The toolbars of the row, in order.</summary>
-		internal ArrayList l1ll1l11II;
+		internal ArrayList m_Toolbars;
 		/// <summary>Where a toolbar was dropped on the row.</summary>
-		internal NRowDropInfo lIIl1I11I;
+		internal NRowDropInfo m_DropInfo;
 	}
 	/// <summary>
 	/// The point at which a toolbar was dropped on a row.
 	/// </summary>
 	public class NRowDropInfo
 	{
-		internal Point lI111IIIl;
+		internal Point m_DropPoint;
 	}
 	#endregion
 
-	#region l1ll1lIll1 and l11lIllI (docked and floating position memory)
+	#region NDockedState and NFloatingState (docked and floating position memory)
 	/// <summary>
 	/// Remembers the dock, row and location of a toolbar before it floats, and docks it there
 	/// again.
 	/// </summary>
-	public class l1ll1lIll1
+	public class NDockedState
 	{
 		/// <summary>
 		/// Creates the memory of the toolbar.
 		/// </summary>
-		public l1ll1lIll1(NDockingToolbar bar)
+		public NDockedState(NDockingToolbar bar)
 		{
 			m_Bar = bar;
 			m_Dock = DockStyle.Top;
@@ -422,11 +422,11 @@ namespace Nevron.UI.WinForm.Controls
 			if (manager == null)
 				return;
 			NToolbarDock dock = manager.GetDock(m_Dock);
-			l1llIl11Il row = null;
+			NToolbarRow row = null;
 			if (restoreRow && m_Row >= 0 && m_Row < dock.lIII1lIl.Count)
-				row = (l1llIl11Il)dock.lIII1lIl[m_Row];
+				row = (NToolbarRow)dock.lIII1lIl[m_Row];
 			m_Bar.DefaultLocation = m_Location;
-			manager.m_Toolbars.lI1l11l1l(dock, m_Bar, row, true);
+			manager.m_Toolbars.DockToolbar(dock, m_Bar, row, true);
 		}
 		internal NDockingToolbar m_Bar;
 		internal DockStyle m_Dock;
@@ -436,12 +436,12 @@ namespace Nevron.UI.WinForm.Controls
 	/// <summary>
 	/// Remembers the bounds of a toolbar's floating window.
 	/// </summary>
-	public class l11lIllI
+	public class NFloatingState
 	{
 		/// <summary>
 		/// Creates the memory of the toolbar.
 		/// </summary>
-		public l11lIllI(NDockingToolbar bar)
+		public NFloatingState(NDockingToolbar bar)
 		{
 			m_Bar = bar;
 		}
@@ -453,12 +453,12 @@ namespace Nevron.UI.WinForm.Controls
 			if (m_Bar.Parent is NFloatingWindow)
 			{
 				m_Bounds = m_Bar.Parent.Bounds;
-				lI11111ll = true;
+				m_bHasSavedBounds = true;
 			}
 		}
 		internal NDockingToolbar m_Bar;
 		/// <summary>Whether bounds were saved.</summary>
-		internal bool lI11111ll;
+		internal bool m_bHasSavedBounds;
 		internal Rectangle m_Bounds;
 	}
 	#endregion

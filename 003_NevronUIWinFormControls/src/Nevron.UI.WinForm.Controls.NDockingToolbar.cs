@@ -19,7 +19,7 @@ namespace Nevron.UI.WinForm.Controls
 		#region Fields
 
 		[NonSerialized]
-		internal l1llIl11Il m_ToolbarRow;
+		internal NToolbarRow m_ToolbarRow;
 		[NonSerialized]
 		internal int m_iPrefferedRowIndex;
 		internal NShortcut m_Shortcut;
@@ -39,8 +39,8 @@ namespace Nevron.UI.WinForm.Controls
 		internal bool m_bAllowRename;
 		internal bool m_bGripperVisible;
 		internal DockStyle m_DockStyle;
-		internal l1ll1lIll1 m_DockedInfo;
-		internal l11lIllI m_FloatingInfo;
+		internal NDockedState m_DockedInfo;
+		internal NFloatingState m_FloatingInfo;
 		internal Size m_ComputedSize;
 		internal Point m_DefaultLocation;
 		internal Point m_GrabPoint;
@@ -76,7 +76,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			if (lI1l1IlII != null)
 			{
-				lI1l1IlII.lI11Ill1l(this);
+				lI1l1IlII.RemoveDisposedToolbar(this);
 			}
 
 			// A floating toolbar owns its floating window. The toolbar is removed from the window
@@ -103,11 +103,11 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			// After a reset the pendant command is added again if it is enabled but missing. The
 			// close command is recreated when the toolbar is floating.
-			if (lIIllIII)
+			if (m_bHasPendantCommand)
 			{
-				if (!l11I1Ill1.Contains(l1l1l1lII))
+				if (!l11I1Ill1.Contains(m_PendantCommand))
 				{
-					l11I1Ill1.Add(l1l1l1lII);
+					l11I1Ill1.Add(m_PendantCommand);
 					UpdatePendantCommand();
 				}
 			}
@@ -132,7 +132,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			m_Shortcut						= new NShortcut(Keys.None, Keys.None);
 
-			l1l1l1lII						= new NToolbarPendantCommand();
+			m_PendantCommand						= new NToolbarPendantCommand();
 			
 			m_ToolbarRow						= null;
 			
@@ -147,8 +147,8 @@ namespace Nevron.UI.WinForm.Controls
 			m_bAllowDelete						=	true;
 			m_bAllowRename						=	true;
 			lI1I1ll							=	true;
-			m_DockedInfo						=	new l1ll1lIll1(this);
-			m_FloatingInfo						=	new l11lIllI(this);
+			m_DockedInfo						=	new NDockedState(this);
+			m_FloatingInfo						=	new NFloatingState(this);
 			#endregion
 			
 			#region Docking
@@ -203,9 +203,9 @@ namespace Nevron.UI.WinForm.Controls
 			bool update = paletteDependent || l1l1lIll1l == BackgroundType.Transparent;
 			if (!update) return;
 
-			if (m_ToolbarRow == null || m_ToolbarRow.l1l11111.lIIIIIlI1 > 0) return;
+			if (m_ToolbarRow == null || m_ToolbarRow.m_ToolbarDock.SuspendLevel > 0) return;
 
-			m_ToolbarRow.l1l11111.Update(m_ToolbarRow.m_Bounds, true);
+			m_ToolbarRow.m_ToolbarDock.Update(m_ToolbarRow.m_Bounds, true);
 		}
 
 		#endregion
@@ -232,9 +232,9 @@ namespace Nevron.UI.WinForm.Controls
 					if (l1II11) y += lI1I1IlI1;
 					size.Width = Math.Max(l1lIIlIl.Width, size.Width + x + 2);
 					size.Height += y + 3;					
-					if (lIIllIII)
+					if (m_bHasPendantCommand)
 					{
-						size.Width += l1l1l1lII.m_State.m_Bounds.Width;
+						size.Width += m_PendantCommand.m_State.m_Bounds.Width;
 					}
 					break;					
 				case CommandLayout.HorizontalWrapping:			
@@ -248,9 +248,9 @@ namespace Nevron.UI.WinForm.Controls
 					if (l1II11) y += lI1I1IlI1;					
 					size.Width += x + 3;					
 					size.Height = Math.Max(l1lIIlIl.Height, size.Height + y + 2);					
-					if (lIIllIII)
+					if (m_bHasPendantCommand)
 					{
-						size.Height += l1l1l1lII.m_State.m_Bounds.Height;
+						size.Height += m_PendantCommand.m_State.m_Bounds.Height;
 					}							
 					break;					
 			}				
@@ -293,7 +293,7 @@ namespace Nevron.UI.WinForm.Controls
 		public override void UpdateCommands(bool measure , bool refresh)
 		{		
 			// Updates are skipped while the suspend counter is nonzero.
-			if (lIIIIIlI1 != 0) return;
+			if (SuspendLevel != 0) return;
 			
 			if (measure)
 			{
@@ -330,7 +330,7 @@ namespace Nevron.UI.WinForm.Controls
 			{				
 				if (measure)
 				{
-					m_ToolbarRow.l1l11111.UpdateRows(false);
+					m_ToolbarRow.m_ToolbarDock.UpdateRows(false);
 				}
 			}
 
@@ -342,7 +342,7 @@ namespace Nevron.UI.WinForm.Controls
 			#region DroppedDown
 			// An open drop-down is closed and reopened so that it follows the command's new
 			// position. A dropped-down pendant command is left as it is.
-			if (lI1l1IlII == null || !NCommandBarsManager.lIIII11Il) return;
+			if (lI1l1IlII == null || !NCommandBarsManager.m_bReopenDroppedDown) return;
 			
 			
 			command = l11I1Ill1[CommandState.DroppedDown] as NCommand;
@@ -403,7 +403,7 @@ namespace Nevron.UI.WinForm.Controls
 			base.OnDragEnter(e);
 			// Drop-downs open on other toolbars of the manager are closed when a drag enters this
 			// one.
-			foreach(NToolbar toolbar in lI1l1IlII.l1ll1l11II)
+			foreach(NToolbar toolbar in lI1l1IlII.m_Toolbars)
 			{
 				if (toolbar != this)
 				{
@@ -468,7 +468,7 @@ namespace Nevron.UI.WinForm.Controls
 					// The message is consumed here and never reaches the base handler, so the
 					// default right-click processing does not run.
 					if (lI1l1IlII != null && !l1llI1l.lIllII1II())
-						lI1l1IlII.l1ll1l11II.ShowContextMenu();				
+						lI1l1IlII.m_Toolbars.ShowContextMenu();				
 					return;
 				}
 			}			
@@ -761,7 +761,7 @@ namespace Nevron.UI.WinForm.Controls
 						
 						if (m_ToolbarRow == null) return;
 						
-						m_ToolbarRow.l1l11111.UpdateRows(false);							
+						m_ToolbarRow.m_ToolbarDock.UpdateRows(false);							
 						break;
 					}
 					
@@ -795,7 +795,7 @@ namespace Nevron.UI.WinForm.Controls
 				// added.
 				if (m_DockStyle == value) return;
 
-				if (lI1l1IlII == null || lI1l1IlII.l1ll1l11II.IndexOf(this) == -1)
+				if (lI1l1IlII == null || lI1l1IlII.m_Toolbars.IndexOf(this) == -1)
 				{
 					m_DockStyle = value;
 					return;
@@ -804,7 +804,7 @@ namespace Nevron.UI.WinForm.Controls
 
 				// Floating is refused outright while the manager flag is off. All other styles
 				// pass through MoveToDock and its per-edge checks.
-				if (value == DockStyle.None && !lI1l1IlII.lIIlIllll) return;
+				if (value == DockStyle.None && !lI1l1IlII.m_bAllowFloating) return;
 				MoveToDock(value);
 			}
 		}
@@ -830,21 +830,21 @@ namespace Nevron.UI.WinForm.Controls
 					value = CanHavePendant();				
 				}
 
-				lIIllIII = value;
+				m_bHasPendantCommand = value;
 
-				if (lIIllIII)
+				if (m_bHasPendantCommand)
 				{
-					l11I1Ill1.Add(l1l1l1lII);
+					l11I1Ill1.Add(m_PendantCommand);
 				}
 				else
 				{
-					l11I1Ill1.Remove(l1l1l1lII);
+					l11I1Ill1.Remove(m_PendantCommand);
 				}
 				UpdatePendantCommand();
 			}
 			get
 			{				
-				return lIIllIII;
+				return m_bHasPendantCommand;
 			}
 			
 		}		
@@ -889,45 +889,45 @@ namespace Nevron.UI.WinForm.Controls
 				m_iPrefferedRowIndex = value;				
 
 				if (value < 0) return;
-				if (lI1l1IlII == null || !lI1l1IlII.lIIlIllll) return;
+				if (lI1l1IlII == null || !lI1l1IlII.m_bAllowFloating) return;
 				// This compares the current actual row with the requested one, so there is no move
 				// when the toolbar is already there.
 				if (RowIndex == value)		return;
 				if (m_ToolbarRow == null || m_DockStyle == DockStyle.None) return;
 
-				NToolbarDock dock = m_ToolbarRow.l1l11111;
+				NToolbarDock dock = m_ToolbarRow.m_ToolbarDock;
 				value = Math.Max(0,value);
 
-				l1llIl11Il row;
+				NToolbarRow row;
 
 				// An index past the last row appends a single new row, so for example 7 on a dock
 				// with 3 rows lands in row 3, not row 7.
 				if (value > dock.lIII1lIl.Count - 1)
 				{
-					row = new l1llIl11Il(dock);
+					row = new NToolbarRow(dock);
 					dock.AddRow(row);				
 				}
 				else
 				{										
 				
-					row = (l1llIl11Il)dock.lIII1lIl[value];
+					row = (NToolbarRow)dock.lIII1lIl[value];
 				
 					if (row == m_ToolbarRow) return;
 
 
 					// When either row carries the flag, the two rows are handled by the dock as a
 					// whole instead of moving this toolbar alone.
-					if (m_ToolbarRow.lIIlII11I || row.lIIlII11I)
+					if (m_ToolbarRow.HasMenuBar || row.HasMenuBar)
 					{
-						dock.l1I1I1l1l(m_ToolbarRow , row);
+						dock.SwapRows(m_ToolbarRow , row);
 						return;
 					}
 				}
 
 				// The toolbar is detached from its old row before being added to the new one, then
 				// all rows are laid out again.
-				m_ToolbarRow.l1lllllIll(this, false);
-				row.lIIl11lII(this);
+				m_ToolbarRow.RemoveToolbar(this, false);
+				row.AppendToolbar(this);
 			
 				dock.UpdateRows(false);
 
@@ -938,7 +938,7 @@ namespace Nevron.UI.WinForm.Controls
 				// floating.
 				if (m_ToolbarRow == null)
 					return -1;
-				return m_ToolbarRow.l1l11111.lIII1lIl.IndexOf( m_ToolbarRow );
+				return m_ToolbarRow.m_ToolbarDock.lIII1lIl.IndexOf( m_ToolbarRow );
 			}			
 		}
 
@@ -1164,14 +1164,14 @@ namespace Nevron.UI.WinForm.Controls
 
 			// The manager is told about the change before the floating window exists. A value of
 			// false is passed while undocking.
-			lI1l1IlII.l1ll1l11II.l1llII1l1l(this,!undocking);
+			lI1l1IlII.m_Toolbars.UndockToolbar(this,!undocking);
 
 			NFloatingWindow floatingWindow = new NFloatingWindow(lI1l1IlII.lI1lIIIII.FindForm() , this);
 		
 			// A saved floating position wins over the requested point, except while undocking.
 			// After that comes the FloatingLocation property, and the point passed in is used only
 			// when neither is set.
-			if (m_FloatingInfo.lI11111ll && !undocking)
+			if (m_FloatingInfo.m_bHasSavedBounds && !undocking)
 			{
 				pt	=	m_FloatingInfo.m_Bounds.Location;
 				
@@ -1231,17 +1231,17 @@ namespace Nevron.UI.WinForm.Controls
             
             Point pt = dock.PointToClient( MousePosition );
 
-			l1llIl11Il row = null;			
+			NToolbarRow row = null;			
 
 			switch(dock.Dock)
 			{
 				case DockStyle.Top:
 				case DockStyle.Bottom:
-					row = dock.lIl11llI1(pt.Y, true);
+					row = dock.RowAtY(pt.Y, true);
 					break;
 				case DockStyle.Left:
 				case DockStyle.Right:
-					row = dock.lI11Il1lI(pt.X, true);
+					row = dock.RowAtX(pt.X, true);
 					break;
 			}
 
@@ -1249,10 +1249,10 @@ namespace Nevron.UI.WinForm.Controls
 			// of the last row, so it starts out next to the existing rows.
 			if (row == null)
 			{
-				row = new l1llIl11Il(dock);											
+				row = new NToolbarRow(dock);											
 				if (dock.lIII1lIl.Count > 0)
 				{
-					l1llIl11Il lastRow = dock.lIII1lIl[dock.lIII1lIl.Count - 1] as l1llIl11Il;
+					NToolbarRow lastRow = dock.lIII1lIl[dock.lIII1lIl.Count - 1] as NToolbarRow;
 					row.m_Bounds.Location = lastRow.m_Bounds.Location;
 				}
                 
@@ -1263,11 +1263,11 @@ namespace Nevron.UI.WinForm.Controls
 			// The insertion index is read from the row before the toolbar is added to it. The dock
 			// style is set before the manager call so the toolbar arrives with the dock's
 			// orientation.
-			int index = row.l1I1llI1I();		
+			int index = row.GetDropIndex();		
 			
             m_DockStyle = dock.Dock;
-			lI1l1IlII.l1ll1l11II.lI1l11l1l(dock , this , row , false );
-			m_ToolbarRow.l1lIl1I1I(this , index);	
+			lI1l1IlII.m_Toolbars.DockToolbar(dock , this , row , false );
+			m_ToolbarRow.MoveToolbar(this , index);	
 		}
 		#endregion
 
@@ -1284,7 +1284,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			bool update = false;
 
-			switch(m_ToolbarRow.l1l11111.Dock)
+			switch(m_ToolbarRow.m_ToolbarDock.Dock)
 			{
 				case DockStyle.Top:
 				case DockStyle.Bottom:
@@ -1299,7 +1299,7 @@ namespace Nevron.UI.WinForm.Controls
 			if (!update)
 				return;
 
-			m_ToolbarRow.l1l11111.UpdateRows(false);
+			m_ToolbarRow.m_ToolbarDock.UpdateRows(false);
 		}		
 		internal void ScaleGrabPoint(SizeF previousSize)
 		{
@@ -1350,9 +1350,9 @@ namespace Nevron.UI.WinForm.Controls
 				command.SetVisibility(command.l1l1Il1l11.m_bVisible , false);
 			}
 
-			if (lIIllIII)
+			if (m_bHasPendantCommand)
 			{
-				l1l1l1lII.ResetHiddenState();
+				m_PendantCommand.ResetHiddenState();
 			}
 		}
 		/// <summary>
@@ -1476,10 +1476,10 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			// The caption is updated only when the pendant command is present in the toolbar's
 			// commands.
-			if (l1l1l1lII == null || !l11I1Ill1.Contains(l1l1l1lII)) return;
+			if (m_PendantCommand == null || !l11I1Ill1.Contains(m_PendantCommand)) return;
 			
-			l1l1l1lII.SetLocation(Point.Empty);
-			l1l1l1lII.UpdatePath();
+			m_PendantCommand.SetLocation(Point.Empty);
+			m_PendantCommand.UpdatePath();
 		}
 		/// <summary>
 		/// Moves the toolbar to the specified
@@ -1522,12 +1522,12 @@ namespace Nevron.UI.WinForm.Controls
 				MakeDocked(false); 							
 			}
 			m_DockStyle = style;
-			if (lI1l1IlII.l1ll1l11II.IndexOf(this) == -1) return;
+			if (lI1l1IlII.m_Toolbars.IndexOf(this) == -1) return;
 
 			// Removing and then re-adding the toolbar makes the manager place it on the dock that
 			// matches the new style.
-			lI1l1IlII.l1ll1l11II.Remove(this);					
-			lI1l1IlII.l1ll1l11II.Add(this);
+			lI1l1IlII.m_Toolbars.Remove(this);					
+			lI1l1IlII.m_Toolbars.Add(this);
 		}
 
 		#endregion

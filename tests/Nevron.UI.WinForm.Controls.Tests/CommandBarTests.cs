@@ -365,7 +365,7 @@ namespace Nevron.UI.WinForm.Controls.Tests
 				close.Click += delegate { closes++; };
 
 				menu.EnterLoop();
-				object keys = Get(menu, "l1lIIIl1");
+				object keys = Get(menu, "KeyboardTool");
 				Assert.True(menu.LoopEntered);
 				Assert.True((bool)Call(keys, "ProcessChar", 'f'));
 				NMenuWindow popup = MenuOf(menu.Commands[0]);
