@@ -31,10 +31,6 @@ namespace Nevron.UI.WinForm.Controls
 			get { return m_bCancel; }
 			set { m_bCancel = value; }
 		}
-		internal NCommand l1ll1Il1ll
-		{
-			get { return Command; }
-		}
 		internal NCommand m_Command;
 		internal bool m_bCancel;
 	}

@@ -60,12 +60,12 @@ namespace Nevron.UI.WinForm.Controls
 	/// The close button in the caption of a floating toolbar.
 	/// </summary>
 	[ToolboxItem(false)]
-	internal class l1ll1llI : NCommand
+	internal class NCaptionCloseCommand : NCommand
 	{
 		/// <summary>
 		/// Creates the close button.
 		/// </summary>
-		internal l1ll1llI()
+		internal NCaptionCloseCommand()
 		{
 			m_CommandType = CommandMeaning.Caption;
 		}

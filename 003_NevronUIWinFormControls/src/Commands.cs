@@ -1453,7 +1453,6 @@ namespace Nevron.UI.WinForm.Controls
 		}
 		internal Type m_MenuType { get { return m_CommandMenuType; } }
 		internal NMenuOptions m_NMenuProperties { get { return m_MenuOptions; } }
-		internal NMenuOptions l1I1IlIl1 { get { return m_MenuOptions; } }
 		internal int m_idCmd
 		{
 			get { return m_iID; }
@@ -1466,7 +1465,6 @@ namespace Nevron.UI.WinForm.Controls
 			set { m_iID = value; }
 		}
 		internal NCommandEventPermissions m_ControllableEvents { get { return m_CommandEventPermissions; } }
-		internal NCommandEventPermissions l1ll1IlIII { get { return m_CommandEventPermissions; } }
 		internal bool l1l1llI1l
 		{
 			get { return m_bBeginGroup; }
@@ -1503,7 +1501,6 @@ namespace Nevron.UI.WinForm.Controls
 		internal bool m_bEnabled { get { return m_Parent == null || m_Parent.m_bEnabled; } }
 		internal bool m_bHasImages { get { return m_bCommandImageListShouldBeSerialized; } }
 		internal bool m_bIndividualImage { get { return m_bCommandImageListShouldBeSerialized; } }
-		internal bool l1llI1II { get { return m_bCommandImageListShouldBeSerialized; } }
 		internal bool m_Disabled { get { return m_bFadeImage; } }
 		internal bool m_Shadow { get { return m_bImageShadow; } }
 		internal bool lII1lI1II

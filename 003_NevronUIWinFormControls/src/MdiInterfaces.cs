@@ -55,7 +55,7 @@ namespace Nevron.UI.WinForm.Controls
 	/// <summary>
 	/// The MDI caption buttons on the menu bar, in the order the bar creates them.
 	/// </summary>
-	internal enum lI1ll11l1
+	internal enum MdiButtonType
 	{
 		Icon,
 		Minimize,

@@ -1505,11 +1505,9 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			get { return null; }
 		}
-		internal NCommandProperties l1l1Il1l11 { get { return m_Properties; } }
 		internal NCommandProperties m_InnerCommand { get { return m_Properties; } }
 		internal NCommandProperties m_Info { get { return m_Properties; } }
 		internal NCommandProperties m_Props { get { return m_Properties; } }
-		internal NCommandCollection l11I1Ill1 { get { return m_Commands; } }
 		internal NCommandCollection m_arrCommands { get { return m_Commands; } }
 		internal CommandMeaning m_Meaning { get { return m_CommandType; } }
 		internal CommandMeaning l1l1lIlll1

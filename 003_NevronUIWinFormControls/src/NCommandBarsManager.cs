@@ -141,7 +141,7 @@ namespace Nevron.UI.WinForm.Controls
 			foreach(NToolbar tb in this.m_Toolbars)
 			{
 				tb.AllowDrop = true;
-				if(tb.lI111Il1I)
+				if(tb.m_bInLoop)
 					tb.ExitLoop();
 			}
 			// The owner is set before Show so the editor stays above its host form.
@@ -583,7 +583,7 @@ namespace Nevron.UI.WinForm.Controls
 					Rectangle bounds = dock.Parent.RectangleToScreen(dock.Bounds);
 					// The dock bounds are widened by its own margin, so a drag near an empty or
 					// thin dock still hits it.
-					bounds.Inflate(dock.l11IllIl1, dock.l11IllIl1);
+					bounds.Inflate(dock.m_HotAreaInflate, dock.m_HotAreaInflate);
 					if(bounds.Contains(Control.MousePosition))
 						return dock;
 				}
@@ -782,9 +782,9 @@ namespace Nevron.UI.WinForm.Controls
 
 				// The loop stops at the first toolbar whose command-state collection is null, so
 				// toolbars after it are not cleared.
-				if(tb.l11I1Ill1 == null) return;
+				if(tb.m_Commands == null) return;
 
-				NCommand comm = tb.l11I1Ill1[CommandState.DroppedDown];
+				NCommand comm = tb.m_Commands[CommandState.DroppedDown];
 
 				if(comm != null)
 					tb.ClearDropped(comm);
@@ -944,8 +944,8 @@ namespace Nevron.UI.WinForm.Controls
 
 				foreach(NCommandContext context in this.m_CommandManager.m_arrContexts)
 				{
-					if(!context.l1l1Il1l11.l1llI1II)
-						context.l1l1Il1l11.l1Illl1II = value;
+					if(!context.m_Properties.m_bCommandImageListShouldBeSerialized)
+						context.m_Properties.l1Illl1II = value;
 				}
 			}
 		}			
@@ -1152,7 +1152,7 @@ namespace Nevron.UI.WinForm.Controls
                             return false;
 
                         // Some command is in a state
-                        if (mainMenu.lI111Il1I)
+                        if (mainMenu.m_bInLoop)
                         {
                             // If the menu bar is already in its loop, a second Alt closes it
                             // instead of reopening it.
@@ -1186,7 +1186,7 @@ namespace Nevron.UI.WinForm.Controls
                         m_bMnemonicRouted = false;
 
                         // Give up if no menu
-                        if (mainMenu == null || mainMenu.l11I1Ill1.Count == 0 || !mainMenu.Visible)
+                        if (mainMenu == null || mainMenu.m_Commands.Count == 0 || !mainMenu.Visible)
                             return false;
 
                         // A system key-up that does not open the menu is still consumed while a
@@ -1452,9 +1452,7 @@ namespace Nevron.UI.WinForm.Controls
 
 		#region Second names and switches of the command model
 		internal Control m_FormOwner { get { return m_ParentControl; } }
-		internal Control lI1lIIIII { get { return m_ParentControl; } }
 		internal NCommandManager ResultsManager { get { return m_CommandManager; } }
-		internal bool l1lll1ll11 { get { return m_bAllowCustomize; } }
 		internal bool IsDesignMode { get { return DesignMode; } }
 		/// <summary>
 		/// Removes a disposed toolbar from the manager's toolbars.

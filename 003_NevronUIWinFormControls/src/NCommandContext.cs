@@ -716,7 +716,6 @@ namespace Nevron.UI.WinForm.Controls
 		#endregion
 
 		#region Second names
-		internal NCommandProperties l1l1Il1l11 { get { return m_Properties; } }
 		internal NCommandProperties m_Info { get { return m_Properties; } }
 		internal ArrayList m_Commands { get { return m_arrCommands; } }
 		internal int m_RangeID { get { return m_nRangeID; } }

@@ -58,7 +58,6 @@ namespace Nevron.UI.WinForm.Controls
 		#endregion
 
 		#region Second names
-		internal NCommandCollection l11I1Ill1 { get { return m_Commands; } }
 		internal NCommandCollection m_CommandIndex { get { return m_Commands; } }
 		internal CommandLayout l11l11I1
 		{
@@ -76,7 +75,6 @@ namespace Nevron.UI.WinForm.Controls
 			set { m_bShowGrip = value; }
 		}
 		internal bool m_bHasGripper { get { return m_bShowGrip; } }
-		internal int l11I1l1I { get { return m_GripperSize; } }
 		internal bool l1II11
 		{
 			get { return m_bHasCaption; }
@@ -84,7 +82,6 @@ namespace Nevron.UI.WinForm.Controls
 		}
 		internal bool m_bCaption { get { return m_bHasCaption; } }
 		internal bool m_ShowCaption { get { return m_bHasCaption; } }
-		internal int lI1I1IlI1 { get { return m_CaptionMargin; } }
 		internal int m_CaptionHeight { get { return m_CaptionMargin; } }
 		internal Size m_iImageSize { get { return m_DefaultImageSize; } }
 		internal Size m_iCommandSize { get { return m_DefaultCommandSize; } }
@@ -99,7 +96,6 @@ namespace Nevron.UI.WinForm.Controls
 			get { return m_CheckPendantsContextLevel; }
 			set { m_CheckPendantsContextLevel = value; }
 		}
-		internal Size l1lIIlIl { get { return m_MinSize; } }
 		internal NCommandBarsManager lI1l1IlII
 		{
 			get { return m_Manager; }

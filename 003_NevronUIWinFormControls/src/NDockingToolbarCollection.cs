@@ -226,8 +226,8 @@ namespace Nevron.UI.WinForm.Controls
 			if (dock == null || (toolbar.Parent == dock && toolbar.m_ToolbarRow != null))
 				return;
 			NToolbarRow row = null;
-			if (toolbar.m_iPrefferedRowIndex >= 0 && toolbar.m_iPrefferedRowIndex < dock.lIII1lIl.Count)
-				row = (NToolbarRow)dock.lIII1lIl[toolbar.m_iPrefferedRowIndex];
+			if (toolbar.m_iPrefferedRowIndex >= 0 && toolbar.m_iPrefferedRowIndex < dock.m_Rows.Count)
+				row = (NToolbarRow)dock.m_Rows[toolbar.m_iPrefferedRowIndex];
 			DockToolbar(dock, toolbar, row, true);
 		}
 		private void OnToolbarMenuClick(object sender, CommandEventArgs e)

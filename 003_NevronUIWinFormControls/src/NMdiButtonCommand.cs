@@ -19,24 +19,22 @@ namespace Nevron.UI.WinForm.Controls
 
 		[NonSerialized]
 		internal NUIDocument m_Document;
-		/// <summary>Second name of m_Document.</summary>
-		internal NUIDocument l111I1Il1 { get { return m_Document; } set { m_Document = value; } }
-		internal lI1ll11l1 m_ButtonType;
+		internal MdiButtonType m_ButtonType;
 	
-		internal NMdiButtonCommand(lI1ll11l1 command)
+		internal NMdiButtonCommand(MdiButtonType command)
 		{
 			m_ButtonType = command;
 			l1ll1IlI = true;
 			l11II1ll = true;
 			l1l1lIlll1 = CommandMeaning.Mdi;
 		
-			l1l1Il1l11.lII1lI1II = false;
-			l1l1Il1l11.lIIll11I = ((Enum)command).ToString();
-			l1l1Il1l11.l1ll1IlIII.SetAll(false);	
+			m_Properties.lII1lI1II = false;
+			m_Properties.lIIll11I = ((Enum)command).ToString();
+			m_Properties.m_CommandEventPermissions.SetAll(false);	
 		
 			// The Icon button carries no text because it paints the document's small icon instead.
-			if(command == lI1ll11l1.Icon)
-				l1l1Il1l11.lIIll11I = null;
+			if(command == MdiButtonType.Icon)
+				m_Properties.lIIll11I = null;
 		}
 		/// <summary>
 		/// Restore, Minimize and Close are pinned to the far end of an NMenuBar. The Icon button
@@ -44,7 +42,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>
 		protected internal override void SetLocation(Point pt)
 		{
-			if(m_ButtonType == lI1ll11l1.Icon)
+			if(m_ButtonType == MdiButtonType.Icon)
 			{
 				base.SetLocation(pt);
 				return;
@@ -64,7 +62,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			switch(m_ButtonType)
 			{
-				case lI1ll11l1.Close:
+				case MdiButtonType.Close:
 					if(vertical)
 					{
 						pt.Y = double_height.Height - rect.Height;
@@ -76,11 +74,11 @@ namespace Nevron.UI.WinForm.Controls
 				
 					break;
 
-				case lI1ll11l1.Restore:
+				case MdiButtonType.Restore:
 					// Restore reads the parent's command at index 3 as its neighbour on the same
 					// row or column. It moves two button sizes in from the end only if that
 					// command shares its row or column, otherwise one.
-					command = (NMdiButtonCommand)parent.lII11lIII[3];
+					command = (NMdiButtonCommand)parent.m_MdiCommands[3];
 
 					if(vertical)
 					{
@@ -99,7 +97,7 @@ namespace Nevron.UI.WinForm.Controls
 				
 					break;
 
-				case lI1ll11l1.Minimize:
+				case MdiButtonType.Minimize:
 
 					if(vertical)
 					{
@@ -110,7 +108,7 @@ namespace Nevron.UI.WinForm.Controls
 						// bottom.
 						for(int i = 3; i >= 2; i--)
 						{
-							command = (NMdiButtonCommand)parent.lII11lIII[i];
+							command = (NMdiButtonCommand)parent.m_MdiCommands[i];
 
 							if(command.m_State.m_Bounds.Location.X == pt.X)
 								height += rect.Height;
@@ -126,7 +124,7 @@ namespace Nevron.UI.WinForm.Controls
 
 						for(int i = 3; i >= 2; i--)
 						{
-							command = (NMdiButtonCommand)parent.lII11lIII[i];
+							command = (NMdiButtonCommand)parent.m_MdiCommands[i];
 
 							if(command.m_State.m_Bounds.Location.Y == pt.Y)
 								width += rect.Width;
@@ -149,7 +147,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			Rectangle rect = m_State.m_Bounds;
 
-			if(m_ButtonType == lI1ll11l1.Icon)
+			if(m_ButtonType == MdiButtonType.Icon)
 			{
 				// The icon is drawn unstretched one pixel inside the bounds and skips the button
 				// background and border.
@@ -181,16 +179,16 @@ namespace Nevron.UI.WinForm.Controls
 
 			switch(m_ButtonType)
 			{
-				case lI1ll11l1.Restore:
+				case MdiButtonType.Restore:
 					NUIRenderer.DrawRestore(g, rect, clr);
 					break;
 
-				case lI1ll11l1.Close:
+				case MdiButtonType.Close:
 					rect.Inflate(-1, -1);
 					NUIRenderer.DrawX(g, rect, clr);
 					break;
 
-				case lI1ll11l1.Minimize:
+				case MdiButtonType.Minimize:
 					rect.Inflate(-1, -1);
 					rect.Offset(-2, 0);
 					NUIRenderer.DrawMinimize(g, rect, clr);
@@ -238,19 +236,19 @@ namespace Nevron.UI.WinForm.Controls
 
 			switch(m_ButtonType)
 			{
-				case lI1ll11l1.Restore:
+				case MdiButtonType.Restore:
 					child.OnRestored();
 					break;
 
-				case lI1ll11l1.Minimize:
-					child.l1II1I111();
+				case MdiButtonType.Minimize:
+					child.OnMinimized();
 					break;
 
-				case lI1ll11l1.Close:
+				case MdiButtonType.Close:
 					child.OnClosed();
 					break;
 
-				case lI1ll11l1.Icon:
+				case MdiButtonType.Icon:
 					ShowWindowMenu();
 					break;
 			}

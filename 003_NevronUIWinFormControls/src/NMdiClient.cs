@@ -257,7 +257,7 @@ namespace Nevron.UI.WinForm.Controls
 			NMdiChild child = new NMdiChild();
             m_Children.Add(child);
 
-			child.l1IlII11 = this;
+			child.m_MdiClient = this;
 			child.Attach(doc);
             child.Location = this.m_NextLocation;
 
@@ -342,9 +342,9 @@ namespace Nevron.UI.WinForm.Controls
 			if (bMaximized)
 				NControlHelper.BeginUpdate(this);
 				
-			if (child.l111I1Il1 != null)
-				if (child.l111I1Il1.m_Manager != null)
-					child.l111I1Il1.m_Manager.RemoveDocument(child.l111I1Il1);
+			if (child.m_Document != null)
+				if (child.m_Document.m_Manager != null)
+					child.m_Document.m_Manager.RemoveDocument(child.m_Document);
 
 			// Destroys the child, which also picks the next active child read below.
 			DestroyChild(child);
@@ -357,7 +357,7 @@ namespace Nevron.UI.WinForm.Controls
 			{
 				m_ActiveChild.OnMaximized();
 				if (m_MenuTarget != null)
-					m_MenuTarget.SetMenu(m_ActiveChild.l111I1Il1);
+					m_MenuTarget.SetMenu(m_ActiveChild.m_Document);
 			}	
 			else if (m_MenuTarget != null)
 				m_MenuTarget.SetMenu(null);

@@ -109,15 +109,15 @@ namespace Nevron.UI.WinForm.Controls
 			NCommand comm = null;
 
 			// Find the command that has the appropriate mnemonic
-			int cnt = this.l11I1Ill1.Count;
+			int cnt = this.m_Commands.Count;
 			bool bFound = false;
 			for (int i=0;i<cnt;i++)
 			{
-				comm = this.l11I1Ill1[i] as NCommand;
+				comm = this.m_Commands[i] as NCommand;
 
 				// If no command matches, comm still refers to the last command checked, so bFound
 				// is what decides whether a match was found.
-				if(IsMnemonic(ch,comm.l1l1Il1l11.m_sText))
+				if(IsMnemonic(ch,comm.m_Properties.m_sText))
 				{
 					bFound = true;
 					break;
@@ -129,7 +129,7 @@ namespace Nevron.UI.WinForm.Controls
 				return false;
 		
 			// If the command has an dropdown the dropdown, otherwise process the click
-			if(comm.l11I1Ill1.Count > 0)
+			if(comm.m_Commands.Count > 0)
 			{
 				// The popup takes its keys from the bar's keyboard loop.
 				KeyboardTool.SelectCommand(comm);
@@ -159,7 +159,7 @@ namespace Nevron.UI.WinForm.Controls
 			base.ApplyStyle (comm);
 			// Menu bar commands never show an arrow. CanAcceptPropertyChange rejects
 			// ShowArrowStyle, so this setting cannot be overridden.
-			comm.l1l1Il1l11.l11IlIIl = ShowArrowStyle.Never;
+			comm.m_Properties.l11IlIIl = ShowArrowStyle.Never;
 		}
 
 		/// <summary>
@@ -225,8 +225,8 @@ namespace Nevron.UI.WinForm.Controls
 			{
 				// When the nested member is present, the form is taken from it. Otherwise the
 				// owner chain is followed up to the top-level form that owns this bar's form.
-				if(this.lI1l1IlII != null && this.lI1l1IlII.lI1lIIIII != null)
-					return this.lI1l1IlII.lI1lIIIII.FindForm();
+				if(this.lI1l1IlII != null && this.lI1l1IlII.m_ParentControl != null)
+					return this.lI1l1IlII.m_ParentControl.FindForm();
 				
 				Form frm = this.FindForm();
 				if(frm == null)
@@ -271,7 +271,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			if(this.l1II11)
 			{
-				mainLineHeight += this.lI1I1IlI1;
+				mainLineHeight += this.m_CaptionMargin;
 			}
 
 			switch(this.l11l11I1)
@@ -289,8 +289,8 @@ namespace Nevron.UI.WinForm.Controls
 						sizeNew.Width += 2;
 					}
 
-					// The width never drops below the size held in l1lIIlIl.
-					sizeNew.Width = Math.Max(this.l1lIIlIl.Width,sizeNew.Width);
+					// The width never drops below the size held in m_MinSize.
+					sizeNew.Width = Math.Max(this.m_MinSize.Width,sizeNew.Width);
 					sizeNew.Height += (mainLineHeight+2);
 
 					location.X = 0;
@@ -348,9 +348,9 @@ namespace Nevron.UI.WinForm.Controls
 				row = new NToolbarRow(dock);
 				
 				// Set the correct position
-				if(dock.lIII1lIl.Count > 0)
+				if(dock.m_Rows.Count > 0)
 				{
-					NToolbarRow lastRow = dock.lIII1lIl[dock.lIII1lIl.Count-1] as NToolbarRow;
+					NToolbarRow lastRow = dock.m_Rows[dock.m_Rows.Count-1] as NToolbarRow;
 					row.m_Bounds.Location = lastRow.m_Bounds.Location;
 				}
 				
@@ -370,7 +370,7 @@ namespace Nevron.UI.WinForm.Controls
 			{
 				// An occupied row is never shared. A new row is inserted at that row's index, so
 				// the bar goes before it.
-				int index = dock.lIII1lIl.IndexOf(row);
+				int index = dock.m_Rows.IndexOf(row);
 
 				// insert the new row before the current
 				row = new NToolbarRow(dock);
@@ -387,23 +387,23 @@ namespace Nevron.UI.WinForm.Controls
 			return false;
 		}
 
-		internal override void l1ll111111()
+		internal override void CreateCaptionCommands()
 		{
 			// The command is created lazily, and it is added only if it is not already in the
 			// list, so repeated calls add it once.
 			if(this.m_PendantCommand == null)
 				this.m_PendantCommand = new NToolbarPendantCommand();
 
-			if(!this.l11I1Ill1.Contains(this.m_PendantCommand))
-				this.l11I1Ill1.Add(this.m_PendantCommand);
+			if(!this.m_Commands.Contains(this.m_PendantCommand))
+				this.m_Commands.Add(this.m_PendantCommand);
 		}
 
-		internal override void lIl11III1()
+		internal override void RemoveCaptionCommands()
 		{
 			if(this.m_PendantCommand == null)
 				return;
 			
-			this.l11I1Ill1.Remove(this.m_PendantCommand);
+			this.m_Commands.Remove(this.m_PendantCommand);
 			this.m_PendantCommand.Dispose();
 			this.m_PendantCommand = null;
 		}
@@ -477,7 +477,7 @@ namespace Nevron.UI.WinForm.Controls
 		internal NCommand ProcessMnemonic(KeyEventArgs e)
 		{
 			NCommand comm;
-			int cnt = this.l11I1Ill1.Count;
+			int cnt = this.m_Commands.Count;
 			// The key code is cast straight to a character. For letter keys this gives the
 			// uppercase letter.
 			char mnemonic = (char)e.KeyCode;
@@ -485,8 +485,8 @@ namespace Nevron.UI.WinForm.Controls
 			string text;
 			for(int i=0;i<cnt;i++)
 			{
-				comm = this.l11I1Ill1[i] as NCommand;
-				text = comm.l1l1Il1l11.m_sText;
+				comm = this.m_Commands[i] as NCommand;
+				text = comm.m_Properties.m_sText;
 
 				// The search stops at the first command with no text, so commands after it are
 				// never matched.
@@ -501,23 +501,23 @@ namespace Nevron.UI.WinForm.Controls
 		internal void CreateMdiCommands()
 		{
 			this.m_MdiCommands = new ArrayList();
-			NMdiButtonCommand mdiComm = new NMdiButtonCommand(lI1ll11l1.Icon);
+			NMdiButtonCommand mdiComm = new NMdiButtonCommand(MdiButtonType.Icon);
 			this.m_MdiCommands.Add(mdiComm);
-			mdiComm = new NMdiButtonCommand(lI1ll11l1.Minimize);
+			mdiComm = new NMdiButtonCommand(MdiButtonType.Minimize);
 			this.m_MdiCommands.Add(mdiComm);
-			mdiComm = new NMdiButtonCommand(lI1ll11l1.Restore);
+			mdiComm = new NMdiButtonCommand(MdiButtonType.Restore);
 			this.m_MdiCommands.Add(mdiComm);
-			mdiComm = new NMdiButtonCommand(lI1ll11l1.Close);
+			mdiComm = new NMdiButtonCommand(MdiButtonType.Close);
 			this.m_MdiCommands.Add(mdiComm);
 		}
 		internal void AdjustMdiCommands()
 		{
 			// Adjust the window buttons
 			NCommand comm;
-			int cnt = this.l11I1Ill1.Count;
+			int cnt = this.m_Commands.Count;
 			for(int i=0;i<cnt;i++)
 			{
-				comm = (NCommand)this.l11I1Ill1[i];
+				comm = (NCommand)this.m_Commands[i];
 				if(comm.l1l1lIlll1 == CommandMeaning.Mdi)
 				{
 					comm.SetLocation(comm.m_State.m_Bounds.Location);
@@ -532,7 +532,7 @@ namespace Nevron.UI.WinForm.Controls
 			for(int i=0;i<4;i++)
 			{
 				menu = (NMdiButtonCommand)this.m_MdiCommands[i];
-				menu.l111I1Il1 = doc;
+				menu.m_Document = doc;
 			}
 
 			this.SetFormCaption(doc.m_sText );
@@ -555,16 +555,16 @@ namespace Nevron.UI.WinForm.Controls
 			// The first MDI command goes to the front of the list so it sits before every menu
 			// item; the other three are appended so they follow the last one.
 			NMdiButtonCommand menu = (NMdiButtonCommand)this.m_MdiCommands[0];
-			this.l11I1Ill1.Insert(0,menu);			
+			this.m_Commands.Insert(0,menu);			
 
 			menu = (NMdiButtonCommand)this.m_MdiCommands[1];
-			this.l11I1Ill1.Add(menu);
+			this.m_Commands.Add(menu);
 
 			menu = (NMdiButtonCommand)this.m_MdiCommands[2];
-			this.l11I1Ill1.Add(menu);
+			this.m_Commands.Add(menu);
 
 			menu = (NMdiButtonCommand)this.m_MdiCommands[3];
-			this.l11I1Ill1.Add(menu);
+			this.m_Commands.Add(menu);
 			
 			this.UpdateMdiMenu(doc);
 			this.Suspend = false;
@@ -580,15 +580,15 @@ namespace Nevron.UI.WinForm.Controls
 			this.m_MdiForm = null;
 			
 			this.Suspend = true;
-			int cnt = this.l11I1Ill1.Count;
+			int cnt = this.m_Commands.Count;
 			// The loop runs backwards so that removing an item does not shift the commands still
 			// to be checked.
 			for(int i=cnt-1;i>=0;i--)
 			{
-				NCommand comm = (NCommand)this.l11I1Ill1[i];
+				NCommand comm = (NCommand)this.m_Commands[i];
 				if(comm.l1l1lIlll1 == CommandMeaning.Mdi)
 				{
-					this.l11I1Ill1.Remove(comm);
+					this.m_Commands.Remove(comm);
 				}
 			}
 			this.Suspend = false;
@@ -629,7 +629,6 @@ namespace Nevron.UI.WinForm.Controls
 		[NonSerialized]internal bool m_bMdiMenuSet;
 		[NonSerialized]internal INDocumentManager m_DocumentManager;
 		[NonSerialized]internal ArrayList m_MdiCommands;
-		internal ArrayList lII11lIII { get { return m_MdiCommands; } }
 		#endregion
 	}
 }

@@ -412,7 +412,6 @@ namespace Nevron.UI.WinForm.Controls
 			get { return m_Properties; }
 			set { m_Properties = value; }
 		}
-		internal NCommandCollection l11I1Ill1 { get { return m_Commands; } }
 		internal INPaletteProvider l1l1II11l
 		{
 			get { return m_Owner as INPaletteProvider; }

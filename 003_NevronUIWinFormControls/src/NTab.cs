@@ -373,7 +373,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Gets the text shift of the tab: 1 for the pushed (selected) tab of the Buttons style.
 		/// </summary>
-		internal int lIIlIlII { get { return (m_bSelected && m_Info.Style == TabStyle.Buttons) ? 1 : 0; } }
+		internal int TextShift { get { return (m_bSelected && m_Info.Style == TabStyle.Buttons) ? 1 : 0; } }
 		#endregion
 
 		// ------------------------------------------------------------------------------------------

@@ -853,7 +853,7 @@ namespace Nevron.UI.WinForm.Controls
                             x = bounds.Left + padding + imageSize.Width + imageSpacing;
                             // Outside XP theming, the text moves one pixel right when that tab
                             // value is positive.
-                            if (tab.lIIlIlII > 0 && (!xpTheme))
+                            if (tab.TextShift > 0 && (!xpTheme))
                                 x++;
 
                             y = bounds.Top + (bounds.Height - height) / 2;

@@ -232,7 +232,6 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			get { return m_bInLoop; }
 		}
-		internal bool lI111Il1I { get { return m_bInLoop; } }
 		internal NKeyboardTool KeyboardTool
 		{
 			get
@@ -242,7 +241,6 @@ namespace Nevron.UI.WinForm.Controls
 				return m_KeyboardTool;
 			}
 		}
-		internal NDragDropTool l1llI1l { get { return m_DragDropTool; } }
 		#endregion
 
 		#region Fields

@@ -246,13 +246,11 @@ namespace Nevron.UI.WinForm.Controls
 		#endregion
 
 		#region Second names
-		internal ArrayList lIII1lIl { get { return m_Rows; } }
 		internal int SuspendLevel
 		{
 			get { return m_Suspend; }
 			set { m_Suspend = value; }
 		}
-		internal int l11IllIl1 { get { return m_HotAreaInflate; } }
 		#endregion
 
 		#region Fields
@@ -423,8 +421,8 @@ namespace Nevron.UI.WinForm.Controls
 				return;
 			NToolbarDock dock = manager.GetDock(m_Dock);
 			NToolbarRow row = null;
-			if (restoreRow && m_Row >= 0 && m_Row < dock.lIII1lIl.Count)
-				row = (NToolbarRow)dock.lIII1lIl[m_Row];
+			if (restoreRow && m_Row >= 0 && m_Row < dock.m_Rows.Count)
+				row = (NToolbarRow)dock.m_Rows[m_Row];
 			m_Bar.DefaultLocation = m_Location;
 			manager.m_Toolbars.DockToolbar(dock, m_Bar, row, true);
 		}

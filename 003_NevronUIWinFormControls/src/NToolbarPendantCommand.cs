@@ -33,11 +33,11 @@ namespace Nevron.UI.WinForm.Controls
 
 		internal NToolbarPendantCommand()
 		{
-			l1l1Il1l11.l11IlIIl = ShowArrowStyle.Never;
+			m_Properties.l11IlIIl = ShowArrowStyle.Never;
 			l1l1lIlll1 = CommandMeaning.Pendant;
 		
-			l1l1Il1l11.l1ll1IlIII.SetAll(false);
-			l1l1Il1l11.lII1lI1II = false;
+			m_Properties.m_CommandEventPermissions.SetAll(false);
+			m_Properties.lII1lI1II = false;
 
 			l11II1ll = true;
 			l1ll1IlI = true;
@@ -59,7 +59,7 @@ namespace Nevron.UI.WinForm.Controls
 			FillHiddenMenu();
 
 			if(m_Parent.lI1l1IlII != null)
-				m_CustomizeCommand.l1l1lI1lII = m_Parent.lI1l1IlII.l1lll1ll11;
+				m_CustomizeCommand.l1l1lI1lII = m_Parent.lI1l1IlII.m_bAllowCustomize;
 
 			base.ShowMenu(animate);		
 		}
@@ -88,24 +88,24 @@ namespace Nevron.UI.WinForm.Controls
 
 			int i;
 		
-			int count = m_AddRemoveCommand.l11I1Ill1.Count;
+			int count = m_AddRemoveCommand.m_Commands.Count;
 
 			// Items are disposed back to front, and the lists are cleared only after all are
 			// disposed.
 			for(i = count - 1; i >= 0; i--)
 			{
-				m_AddRemoveCommand.l11I1Ill1[i].Dispose();
+				m_AddRemoveCommand.m_Commands[i].Dispose();
 			}
 
-			count = m_HiddenCommand.l11I1Ill1.Count;
+			count = m_HiddenCommand.m_Commands.Count;
 
 			for(i = count - 1; i >= 0; i--)
 			{
-				m_HiddenCommand.l11I1Ill1[i].Dispose();
+				m_HiddenCommand.m_Commands[i].Dispose();
 			}
 
-			m_AddRemoveCommand.l11I1Ill1.Clear();
-			m_HiddenCommand.l11I1Ill1.Clear();
+			m_AddRemoveCommand.m_Commands.Clear();
+			m_HiddenCommand.m_Commands.Clear();
 		}
 		protected internal override void SetLocation(Point pt)
 		{
@@ -123,7 +123,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>
 		internal void ArrangeHorizontally()
 		{
-			ArrayList arrange = m_Parent.l11I1Ill1.GetCommands(CommandMeaning.Default, true);
+			ArrayList arrange = m_Parent.m_Commands.GetCommands(CommandMeaning.Default, true);
 		
 			int count = arrange.Count;
 			m_bHasHidden = false;
@@ -134,17 +134,17 @@ namespace Nevron.UI.WinForm.Controls
 			int width = 1;
 
 			if(m_Parent.lIllI1llI)
-				width += m_Parent.l11I1l1I;
+				width += m_Parent.m_GripperSize;
 
 			for(int i = 0; i < count; i++)
 			{
 				command1 = arrange[i] as NCommand;
 
-				if(command1.m_State.l1lI1I11 && command1.l1l1Il1l11.m_bVisible)
+				if(command1.m_State.l1lI1I11 && command1.m_Properties.m_bVisible)
 				{
 					rect = command1.m_State.m_Bounds;
 
-					if(command1.l1l1Il1l11.l1l1llI1l) 
+					if(command1.m_Properties.l1l1llI1l) 
 						width += 6;
 
 					// The 2-pixel margin keeps the last command off the pendant. With a 200-wide
@@ -158,7 +158,7 @@ namespace Nevron.UI.WinForm.Controls
 					else
 					{
 						command1.m_State.l1l1l1IIl = false;
-						command1.SetVisibility(command1.l1l1Il1l11.m_bVisible, false);
+						command1.SetVisibility(command1.m_Properties.m_bVisible, false);
 
 						// Only commands that have the lIll1l flag set take up width. Others are
 						// shown but do not advance the offset.
@@ -173,7 +173,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>
 		internal void ArrangeVertically()
 		{
-			ArrayList arrange = m_Parent.l11I1Ill1.GetCommands(CommandMeaning.Default, true);
+			ArrayList arrange = m_Parent.m_Commands.GetCommands(CommandMeaning.Default, true);
 		
 			int count = arrange.Count;
 
@@ -185,17 +185,17 @@ namespace Nevron.UI.WinForm.Controls
 			int height = 1;
 
 			if(m_Parent.lIllI1llI)
-				height += m_Parent.l11I1l1I;
+				height += m_Parent.m_GripperSize;
 
 			for(int i = 0; i < count; i++)
 			{
 				command = arrange[i] as NCommand;
 
-				if(command.m_State.l1lI1I11 && command.l1l1Il1l11.m_bVisible)
+				if(command.m_State.l1lI1I11 && command.m_Properties.m_bVisible)
 				{
 					rect = command.m_State.m_Bounds;
 
-					if(command.l1l1Il1l11.l1l1llI1l) 
+					if(command.m_Properties.l1l1llI1l) 
 						height += 6;
 
 					if(height + rect.Height > m_Parent.Height - m_State.m_Bounds.Height - 2)
@@ -207,7 +207,7 @@ namespace Nevron.UI.WinForm.Controls
 					else
 					{
 						command.m_State.l1l1l1IIl = false;
-						command.SetVisibility(command.l1l1Il1l11.m_bVisible, false);
+						command.SetVisibility(command.m_Properties.m_bVisible, false);
 
 						if(command.m_State.lIll1l)
 							height += rect.Height;
@@ -240,25 +240,25 @@ namespace Nevron.UI.WinForm.Controls
 		internal void Init()
 		{	
 			m_AddRemoveCommand = new NCommand();
-			m_AddRemoveCommand.l1l1Il1l11.l1ll1IlIII.SetAll(false);
-			m_AddRemoveCommand.l1l1Il1l11.m_sText = "&Add/Remove Commands";
-			m_AddRemoveCommand.l1l1Il1l11.l1I1IlIl1.l1lIlII1 = true;
-			l11I1Ill1.Add(m_AddRemoveCommand);
+			m_AddRemoveCommand.m_Properties.m_CommandEventPermissions.SetAll(false);
+			m_AddRemoveCommand.m_Properties.m_sText = "&Add/Remove Commands";
+			m_AddRemoveCommand.m_Properties.m_MenuOptions.l1lIlII1 = true;
+			m_Commands.Add(m_AddRemoveCommand);
 	
 			m_HiddenCommand = new NCommand();
-			m_HiddenCommand.l1l1Il1l11.l1ll1IlIII.SetAll(false);
-			m_HiddenCommand.l1l1Il1l11.m_sText = "&Hidden Commands";
-			l11I1Ill1.Add(m_HiddenCommand);
+			m_HiddenCommand.m_Properties.m_CommandEventPermissions.SetAll(false);
+			m_HiddenCommand.m_Properties.m_sText = "&Hidden Commands";
+			m_Commands.Add(m_HiddenCommand);
 
 			m_CustomizeCommand = new NCommand();		
-			m_CustomizeCommand.l1l1Il1l11.m_sText = "&Customize...";
-			m_CustomizeCommand.l1l1Il1l11.l1l1llI1l = true;
+			m_CustomizeCommand.m_Properties.m_sText = "&Customize...";
+			m_CustomizeCommand.m_Properties.l1l1llI1l = true;
 			m_CustomizeCommand.Click += new CommandEventHandler(OnCustomize);
-			l11I1Ill1.Add(m_CustomizeCommand);
+			m_Commands.Add(m_CustomizeCommand);
 		}
 		internal void FillAddRemoveMenu()
 		{		
-			ArrayList arrange = m_Parent.l11I1Ill1.GetCommands(CommandMeaning.Default, true);
+			ArrayList arrange = m_Parent.m_Commands.GetCommands(CommandMeaning.Default, true);
 
 			int count = arrange.Count;
 
@@ -272,24 +272,24 @@ namespace Nevron.UI.WinForm.Controls
 				{
 					// Each menu entry is a copy that links back to its source command. The
 					// ampersands are stripped and the check state follows the source's visibility.
-					command2 = new NCommand(command1.l1l1Il1l11);
+					command2 = new NCommand(command1.m_Properties);
 
-					command2.l1l1Il1l11.m_bVisible = true;
-					command2.l1l1Il1l11.m_sText =
-						command2.l1l1Il1l11.m_sText.Replace("&", "");
-					command2.l1I1lll = command1.l1l1Il1l11.m_bVisible;
-					command2.l1l1Il1l11.l1II1lIIl = command1;
-					command2.l1l1Il1l11.m_Style = CommandStyle.ImageAndText;
-					command2.l1l1Il1l11.l11I1I1ll = DropDownBehaviour.NeverDropDown;
-					command2.l1l1Il1l11.l111IIIll = true;
-					command2.l1l1Il1l11.l1ll1IlIII.SetAll(false);
-					command2.l1l1Il1l11.l1ll1IlIII.l1lllIl11I = true;
-					command2.l1l1Il1l11.l11IlIIl = ShowArrowStyle.Default;
+					command2.m_Properties.m_bVisible = true;
+					command2.m_Properties.m_sText =
+						command2.m_Properties.m_sText.Replace("&", "");
+					command2.l1I1lll = command1.m_Properties.m_bVisible;
+					command2.m_Properties.l1II1lIIl = command1;
+					command2.m_Properties.m_Style = CommandStyle.ImageAndText;
+					command2.m_Properties.l11I1I1ll = DropDownBehaviour.NeverDropDown;
+					command2.m_Properties.l111IIIll = true;
+					command2.m_Properties.m_CommandEventPermissions.SetAll(false);
+					command2.m_Properties.m_CommandEventPermissions.l1lllIl11I = true;
+					command2.m_Properties.l11IlIIl = ShowArrowStyle.Default;
 					command2.m_State.lIII1lII1 = CommandStyle.ImageAndText;
-					command2.l1l1Il1l11.lIl1II11I = false;
+					command2.m_Properties.lIl1II11I = false;
 					
 					command2.Click += new CommandEventHandler(OnCommandVisibilityToggle);
-					m_AddRemoveCommand.l11I1Ill1.Add(command2);
+					m_AddRemoveCommand.m_Commands.Add(command2);
 				}
 			}
 
@@ -298,10 +298,10 @@ namespace Nevron.UI.WinForm.Controls
 				return;
 
 			command2 = new NCommand();
-			command2.l1l1Il1l11.l1l1llI1l = true;
-			command2.l1l1Il1l11.m_sText = "&Reset Toolbar";
+			command2.m_Properties.l1l1llI1l = true;
+			command2.m_Properties.m_sText = "&Reset Toolbar";
 			command2.Click += new CommandEventHandler(OnReset);
-			m_AddRemoveCommand.l11I1Ill1.Add(command2);
+			m_AddRemoveCommand.m_Commands.Add(command2);
 		}
 		internal void FillHiddenMenu()
 		{	
@@ -327,7 +327,7 @@ namespace Nevron.UI.WinForm.Controls
 					break;
 			}
 
-			ArrayList hidden = m_Parent.l11I1Ill1.l1l1l11lII();
+			ArrayList hidden = m_Parent.m_Commands.l1l1l11lII();
 		
 			int count = hidden.Count;
 			NCommand command1;
@@ -338,20 +338,20 @@ namespace Nevron.UI.WinForm.Controls
 				command1 = hidden[i] as NCommand;
 
 				command2 = command1.CloneForPendant(command1);
-				command2.l1l1Il1l11.m_Style = CommandStyle.ImageAndText;
+				command2.m_Properties.m_Style = CommandStyle.ImageAndText;
 			
 				command2.m_State.lIII1lII1 = CommandStyle.ImageAndText;
 				command2.l1lIlIlI1 = false;
 				// Each clone records its index in the Hidden submenu.
-				command2.m_State.l11Il1Il1 = m_HiddenCommand.l11I1Ill1.Add(command2);
+				command2.m_State.l11Il1Il1 = m_HiddenCommand.m_Commands.Add(command2);
 			}
 
 			// The Hidden entry is enabled only when at least one command overflowed.
-			m_HiddenCommand.l1l1lI1lII = m_HiddenCommand.l11I1Ill1.Count > 0;		
+			m_HiddenCommand.l1l1lI1lII = m_HiddenCommand.m_Commands.Count > 0;		
 		}
 		internal void ResetHiddenState()
 		{		
-			ArrayList hidden = m_Parent.l11I1Ill1.l1l1l11lII();
+			ArrayList hidden = m_Parent.m_Commands.l1l1l11lII();
 		
 			int count = hidden.Count;
 			NCommand command;
@@ -363,32 +363,32 @@ namespace Nevron.UI.WinForm.Controls
 				command.m_State.l1l1l1IIl = false;
 			}
 		
-			l1l1Il1l11.m_sText = "6";
+			m_Properties.m_sText = "6";
 		}
 		internal void RefreshHiddenMenu()
 		{
 			NCommand command;
 		
-			for(int i = m_HiddenCommand.l11I1Ill1.Count - 1; i >= 0; i--)
+			for(int i = m_HiddenCommand.m_Commands.Count - 1; i >= 0; i--)
 			{
-				command = m_HiddenCommand.l11I1Ill1[i];
+				command = m_HiddenCommand.m_Commands[i];
 				command.Dispose();
 			}
 
-			m_HiddenCommand.l11I1Ill1.Clear();
+			m_HiddenCommand.m_Commands.Clear();
 		
 			FillHiddenMenu();
 			m_HiddenCommand.m_Parent.Invalidate(m_HiddenCommand.m_State.m_Bounds);
 		}
 		internal void ClearHiddenState()
 		{		
-			int count = m_Parent.l11I1Ill1.Count;
+			int count = m_Parent.m_Commands.Count;
 
 			NCommand command;
 
 			for(int i = 0; i < count; i++)
 			{
-				command = m_Parent.l11I1Ill1[i];
+				command = m_Parent.m_Commands[i];
 
 				command.m_State.l1l1l1IIl = false;
 			}
@@ -413,11 +413,11 @@ namespace Nevron.UI.WinForm.Controls
 				case DockStyle.Right:
 					return new Rectangle(0, rect.Height - 12, rect.Width, 12);
 				case DockStyle.None:
-					// A floating toolbar gets a square one pixel smaller than lI1I1IlI1, placed
+					// A floating toolbar gets a square one pixel smaller than m_CaptionMargin, placed
 					// left of the caption command when there is one, otherwise one more pixel in.
-					int diameter = m_Parent.lI1I1IlI1 - 1;
+					int diameter = m_Parent.m_CaptionMargin - 1;
 					int x = rect.Width - diameter;
-					NCommand command = m_Parent.l11I1Ill1[CommandMeaning.Caption];
+					NCommand command = m_Parent.m_Commands[CommandMeaning.Caption];
 
 					if(command != null)
 						x -= command.m_State.m_Bounds.Width;
@@ -489,7 +489,7 @@ namespace Nevron.UI.WinForm.Controls
 		}
 		private void OnHiddenCommandClick(object sender, CommandEventArgs e)
 		{
-			NCommand command = e.Command.l1l1Il1l11.l1II1lIIl as NCommand;
+			NCommand command = e.Command.m_Properties.l1II1lIIl as NCommand;
 			command.PerformClick();
 		}
 		private void OnCommandVisibilityToggle(object sender, CommandEventArgs e)
@@ -497,7 +497,7 @@ namespace Nevron.UI.WinForm.Controls
 			bool reset = true;
 
 			NCommand pending = e.Command;
-			NCommand command = pending.l1l1Il1l11.l1II1lIIl as NCommand;
+			NCommand command = pending.m_Properties.l1II1lIIl as NCommand;
 
 			if(command == null)
 				return;
@@ -506,15 +506,15 @@ namespace Nevron.UI.WinForm.Controls
 			pending.Checked ^= reset;
 
 			if(pending.l1I1lll)
-				command.l1l1Il1l11.m_bVisible = true;
+				command.m_Properties.m_bVisible = true;
 			else
 			{
-				command.l1l1Il1l11.m_bVisible = false;
+				command.m_Properties.m_bVisible = false;
 				// A command the user hides is no longer flagged as overflow.
 				command.m_State.l1l1l1IIl = false;
 			}
 
-			command.SetVisibility(command.l1l1Il1l11.m_bVisible, true);
+			command.SetVisibility(command.m_Properties.m_bVisible, true);
 		
 			// The parent re-lays out before the Hidden list is rebuilt, so the list matches the
 			// new layout.

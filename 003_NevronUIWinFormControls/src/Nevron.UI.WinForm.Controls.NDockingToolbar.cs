@@ -105,15 +105,15 @@ namespace Nevron.UI.WinForm.Controls
 			// close command is recreated when the toolbar is floating.
 			if (m_bHasPendantCommand)
 			{
-				if (!l11I1Ill1.Contains(m_PendantCommand))
+				if (!m_Commands.Contains(m_PendantCommand))
 				{
-					l11I1Ill1.Add(m_PendantCommand);
+					m_Commands.Add(m_PendantCommand);
 					UpdatePendantCommand();
 				}
 			}
 			if (m_DockStyle == DockStyle.None)
 			{
-				l1ll111111();
+				CreateCaptionCommands();
 			}
 		}
 		/// <summary>
@@ -228,9 +228,9 @@ namespace Nevron.UI.WinForm.Controls
 			switch (l11l11I1)
 			{
 				case CommandLayout.HorizontalSingleRow:
-					if (lIllI1llI) x += l11I1l1I;
-					if (l1II11) y += lI1I1IlI1;
-					size.Width = Math.Max(l1lIIlIl.Width, size.Width + x + 2);
+					if (lIllI1llI) x += m_GripperSize;
+					if (l1II11) y += m_CaptionMargin;
+					size.Width = Math.Max(m_MinSize.Width, size.Width + x + 2);
 					size.Height += y + 3;					
 					if (m_bHasPendantCommand)
 					{
@@ -238,25 +238,25 @@ namespace Nevron.UI.WinForm.Controls
 					}
 					break;					
 				case CommandLayout.HorizontalWrapping:			
-					if (lIllI1llI) x += l11I1l1I;
-					if (l1II11) y += lI1I1IlI1;
-					size.Width = Math.Max(l1lIIlIl.Width, size.Width + x + 1);
+					if (lIllI1llI) x += m_GripperSize;
+					if (l1II11) y += m_CaptionMargin;
+					size.Width = Math.Max(m_MinSize.Width, size.Width + x + 1);
 					size.Height += y + 1;						
 					break;					
 				case CommandLayout.VerticalSingleColumn:
-					if (lIllI1llI) y += l11I1l1I;
-					if (l1II11) y += lI1I1IlI1;					
+					if (lIllI1llI) y += m_GripperSize;
+					if (l1II11) y += m_CaptionMargin;					
 					size.Width += x + 3;					
-					size.Height = Math.Max(l1lIIlIl.Height, size.Height + y + 2);					
+					size.Height = Math.Max(m_MinSize.Height, size.Height + y + 2);					
 					if (m_bHasPendantCommand)
 					{
 						size.Height += m_PendantCommand.m_State.m_Bounds.Height;
 					}							
 					break;					
 			}				
-			// The result is never smaller than the minimum size l1lIIlIl in either direction.
-			size.Width = Math.Max(l1lIIlIl.Width, size.Width);
-			size.Height = Math.Max(l1lIIlIl.Height, size.Height);
+			// The result is never smaller than the minimum size m_MinSize in either direction.
+			size.Width = Math.Max(m_MinSize.Width, size.Width);
+			size.Height = Math.Max(m_MinSize.Height, size.Height);
 
 			Size oldSize = Size;
 			m_ComputedSize = size;
@@ -345,7 +345,7 @@ namespace Nevron.UI.WinForm.Controls
 			if (lI1l1IlII == null || !NCommandBarsManager.m_bReopenDroppedDown) return;
 			
 			
-			command = l11I1Ill1[CommandState.DroppedDown] as NCommand;
+			command = m_Commands[CommandState.DroppedDown] as NCommand;
 			if (command == null || command.l1l1lIlll1 == CommandMeaning.Pendant) return ;
 			
 			ClearDropped(command);
@@ -407,7 +407,7 @@ namespace Nevron.UI.WinForm.Controls
 			{
 				if (toolbar != this)
 				{
-					NCommand menu = (NCommand)toolbar.l11I1Ill1[CommandState.DroppedDown];
+					NCommand menu = (NCommand)toolbar.m_Commands[CommandState.DroppedDown];
 					if (menu != null)					
 						toolbar.ClearDropped(menu);				
 				}								
@@ -451,13 +451,13 @@ namespace Nevron.UI.WinForm.Controls
 						NUser32.BringToFront(Parent.Handle , false);				
 					}
 
-					if (lI111Il1I)
+					if (m_bInLoop)
 					{
 						ExitLoop();
 					}
 					else
 					{
-						NCommand command = l11I1Ill1[CommandState.Hovered] as NCommand;
+						NCommand command = m_Commands[CommandState.Hovered] as NCommand;
 						if (command != null)
 						{
 							ClearHovered(command);
@@ -467,7 +467,7 @@ namespace Nevron.UI.WinForm.Controls
 
 					// The message is consumed here and never reaches the base handler, so the
 					// default right-click processing does not run.
-					if (lI1l1IlII != null && !l1llI1l.lIllII1II())
+					if (lI1l1IlII != null && !m_DragDropTool.lIllII1II())
 						lI1l1IlII.m_Toolbars.ShowContextMenu();				
 					return;
 				}
@@ -493,7 +493,7 @@ namespace Nevron.UI.WinForm.Controls
 			// A double-click on a command is ignored. Only a double-click on empty toolbar space
 			// toggles between docked and floating, and only if the matching CanDock or CanFloat
 			// flag is set.
-			NCommand command = l11I1Ill1[point] as NCommand;
+			NCommand command = m_Commands[point] as NCommand;
 			if (command != null)
 				return;
 
@@ -727,7 +727,7 @@ namespace Nevron.UI.WinForm.Controls
 				// behind.
 				if (!value)
 				{
-					NCommand command = (NCommand)l11I1Ill1[CommandState.DroppedDown];
+					NCommand command = (NCommand)m_Commands[CommandState.DroppedDown];
 					if (command != null)
 						ClearDropped(command);
 				}				
@@ -834,11 +834,11 @@ namespace Nevron.UI.WinForm.Controls
 
 				if (m_bHasPendantCommand)
 				{
-					l11I1Ill1.Add(m_PendantCommand);
+					m_Commands.Add(m_PendantCommand);
 				}
 				else
 				{
-					l11I1Ill1.Remove(m_PendantCommand);
+					m_Commands.Remove(m_PendantCommand);
 				}
 				UpdatePendantCommand();
 			}
@@ -902,7 +902,7 @@ namespace Nevron.UI.WinForm.Controls
 
 				// An index past the last row appends a single new row, so for example 7 on a dock
 				// with 3 rows lands in row 3, not row 7.
-				if (value > dock.lIII1lIl.Count - 1)
+				if (value > dock.m_Rows.Count - 1)
 				{
 					row = new NToolbarRow(dock);
 					dock.AddRow(row);				
@@ -910,7 +910,7 @@ namespace Nevron.UI.WinForm.Controls
 				else
 				{										
 				
-					row = (NToolbarRow)dock.lIII1lIl[value];
+					row = (NToolbarRow)dock.m_Rows[value];
 				
 					if (row == m_ToolbarRow) return;
 
@@ -938,7 +938,7 @@ namespace Nevron.UI.WinForm.Controls
 				// floating.
 				if (m_ToolbarRow == null)
 					return -1;
-				return m_ToolbarRow.m_ToolbarDock.lIII1lIl.IndexOf( m_ToolbarRow );
+				return m_ToolbarRow.m_ToolbarDock.m_Rows.IndexOf( m_ToolbarRow );
 			}			
 		}
 
@@ -1159,14 +1159,14 @@ namespace Nevron.UI.WinForm.Controls
 			lIllI1llI				= false;
 			l1II11					= true;
 
-			l1ll111111();
+			CreateCaptionCommands();
 			UpdateCommandVisibility(false);
 
 			// The manager is told about the change before the floating window exists. A value of
 			// false is passed while undocking.
 			lI1l1IlII.m_Toolbars.UndockToolbar(this,!undocking);
 
-			NFloatingWindow floatingWindow = new NFloatingWindow(lI1l1IlII.lI1lIIIII.FindForm() , this);
+			NFloatingWindow floatingWindow = new NFloatingWindow(lI1l1IlII.m_ParentControl.FindForm() , this);
 		
 			// A saved floating position wins over the requested point, except while undocking.
 			// After that comes the FloatingLocation property, and the point passed in is used only
@@ -1217,7 +1217,7 @@ namespace Nevron.UI.WinForm.Controls
 			
 			// Caption commands exist only while floating, so they are removed once the toolbar is
 			// docked.
-			lIl11III1();
+			RemoveCaptionCommands();
 			ScaleGrabPoint(oldSize);
 		}
 
@@ -1250,9 +1250,9 @@ namespace Nevron.UI.WinForm.Controls
 			if (row == null)
 			{
 				row = new NToolbarRow(dock);											
-				if (dock.lIII1lIl.Count > 0)
+				if (dock.m_Rows.Count > 0)
 				{
-					NToolbarRow lastRow = dock.lIII1lIl[dock.lIII1lIl.Count - 1] as NToolbarRow;
+					NToolbarRow lastRow = dock.m_Rows[dock.m_Rows.Count - 1] as NToolbarRow;
 					row.m_Bounds.Location = lastRow.m_Bounds.Location;
 				}
                 
@@ -1343,11 +1343,11 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>		
 		internal void UpdateCommandVisibility(bool docked)
 		{
-			ArrayList commands = l11I1Ill1.GetCommands(CommandMeaning.Default,true);
+			ArrayList commands = m_Commands.GetCommands(CommandMeaning.Default,true);
 			
 			foreach(NCommand command in commands)
 			{				
-				command.SetVisibility(command.l1l1Il1l11.m_bVisible , false);
+				command.SetVisibility(command.m_Properties.m_bVisible , false);
 			}
 
 			if (m_bHasPendantCommand)
@@ -1358,14 +1358,14 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Deletes the caption commands.
 		/// </summary>
-		internal virtual void lIl11III1()
+		internal virtual void RemoveCaptionCommands()
 		{
 			NCommand command;
 			// The loop runs backwards because disposing a command can remove it from the
 			// collection, which would shift later indices.
-			for(int i=l11I1Ill1.Count - 1;i>=0;i--)
+			for(int i=m_Commands.Count - 1;i>=0;i--)
 			{
-				command = l11I1Ill1[i];
+				command = m_Commands[i];
 				if (command.l1l1lIlll1 == CommandMeaning.Caption)
 				{
 					command.Dispose();
@@ -1375,21 +1375,21 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Creates the pendant command.
 		/// </summary>
-		internal virtual void l1ll111111()
+		internal virtual void CreateCaptionCommands()
 		{
 			
 			// The close command is created only when there is a caption and hiding is allowed.
 			// With AllowHide set to false, a floating toolbar has no close button.
 			if (!l1II11 || !m_bAllowHide) return;
 
-			l1ll1llI closeCommand = new l1ll1llI();
+			NCaptionCloseCommand closeCommand = new NCaptionCloseCommand();
 			
 			#region Pendant Command is Loading
-			closeCommand.l1l1Il1l11.m_sText = "r";
+			closeCommand.m_Properties.m_sText = "r";
 			#endregion
 			
 			closeCommand.Click += new CommandEventHandler(OnCloseCommandClick);
-			l11I1Ill1.Add(closeCommand);
+			m_Commands.Add(closeCommand);
 
 		}
 		/// <summary>
@@ -1476,7 +1476,7 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			// The caption is updated only when the pendant command is present in the toolbar's
 			// commands.
-			if (m_PendantCommand == null || !l11I1Ill1.Contains(m_PendantCommand)) return;
+			if (m_PendantCommand == null || !m_Commands.Contains(m_PendantCommand)) return;
 			
 			m_PendantCommand.SetLocation(Point.Empty);
 			m_PendantCommand.UpdatePath();

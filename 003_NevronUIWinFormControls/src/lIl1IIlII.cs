@@ -228,7 +228,7 @@ namespace Nevron.UI.WinForm.Controls
 
 		protected override void OnCommandClick(object sender, CommandEventArgs e)
 		{
-			ExecuteCommand(e.l1ll1Il1ll);
+			ExecuteCommand(e.Command);
 			base.OnCommandClick (sender, e);
 		}
 		
@@ -252,47 +252,47 @@ namespace Nevron.UI.WinForm.Controls
 			NCommand comm;
 			
 			comm = new NCommand();
-			comm.l1l1Il1l11.m_sText	= "&Restore";
-			comm.l1l1Il1l11.lII11l1ll	= (int)CommandType.Restore;
-			m_Menu.l11I1Ill1.Add(comm);
+			comm.m_Properties.m_sText	= "&Restore";
+			comm.m_Properties.lII11l1ll	= (int)CommandType.Restore;
+			m_Menu.m_Commands.Add(comm);
 			
 			comm = new NCommand();
-			comm.l1l1Il1l11.m_sText	= "&Move";
-			comm.l1l1Il1l11.lII11l1ll	= (int)CommandType.Move;
-			m_Menu.l11I1Ill1.Add(comm);
+			comm.m_Properties.m_sText	= "&Move";
+			comm.m_Properties.lII11l1ll	= (int)CommandType.Move;
+			m_Menu.m_Commands.Add(comm);
 
 			comm = new NCommand();
-			comm.l1l1Il1l11.m_sText	= "&Size";
-			comm.l1l1Il1l11.lII11l1ll	= (int)CommandType.Size;
-			m_Menu.l11I1Ill1.Add(comm);
+			comm.m_Properties.m_sText	= "&Size";
+			comm.m_Properties.lII11l1ll	= (int)CommandType.Size;
+			m_Menu.m_Commands.Add(comm);
 
 			comm = new NCommand();
-			comm.l1l1Il1l11.m_sText	= "Mi&nimize";
-			comm.l1l1Il1l11.lII11l1ll	= (int)CommandType.Minimize;
-			m_Menu.l11I1Ill1.Add(comm);
+			comm.m_Properties.m_sText	= "Mi&nimize";
+			comm.m_Properties.lII11l1ll	= (int)CommandType.Minimize;
+			m_Menu.m_Commands.Add(comm);
 
 			comm = new NCommand();
-			comm.l1l1Il1l11.m_sText	= "Ma&ximize";
-			comm.l1l1Il1l11.lII11l1ll	= (int)CommandType.Maximize;
-			m_Menu.l11I1Ill1.Add(comm);
+			comm.m_Properties.m_sText	= "Ma&ximize";
+			comm.m_Properties.lII11l1ll	= (int)CommandType.Maximize;
+			m_Menu.m_Commands.Add(comm);
 
 			comm = new NCommand();
-			comm.l1l1Il1l11.m_sText	= "Next &Window";
+			comm.m_Properties.m_sText	= "Next &Window";
 			// Marks a group start in the menu before Next Window and before Close.
-			comm.l1l1Il1l11.l1l1llI1l	= true;
-			comm.l1l1Il1l11.lII11l1ll	= (int)CommandType.NextWindow;
-			m_Menu.l11I1Ill1.Add(comm);
+			comm.m_Properties.l1l1llI1l	= true;
+			comm.m_Properties.lII11l1ll	= (int)CommandType.NextWindow;
+			m_Menu.m_Commands.Add(comm);
 
 			comm = new NCommand();
-			comm.l1l1Il1l11.m_sText	= "&Previous Window";
-			comm.l1l1Il1l11.lII11l1ll	= (int)CommandType.PreviousWindow;
-			m_Menu.l11I1Ill1.Add(comm);
+			comm.m_Properties.m_sText	= "&Previous Window";
+			comm.m_Properties.lII11l1ll	= (int)CommandType.PreviousWindow;
+			m_Menu.m_Commands.Add(comm);
 
 			comm = new NCommand();
-			comm.l1l1Il1l11.m_sText	= "&Close";
-			comm.l1l1Il1l11.l1l1llI1l	= true;
-			comm.l1l1Il1l11.lII11l1ll	= (int)CommandType.Close;
-			m_Menu.l11I1Ill1.Add(comm);
+			comm.m_Properties.m_sText	= "&Close";
+			comm.m_Properties.l1l1llI1l	= true;
+			comm.m_Properties.lII11l1ll	= (int)CommandType.Close;
+			m_Menu.m_Commands.Add(comm);
 		}
 
 		/// <summary>
@@ -306,11 +306,11 @@ namespace Nevron.UI.WinForm.Controls
 			if (mdiC == null)
 				return;
 
-			int iCommCount = m_Menu.l11I1Ill1.Count;
+			int iCommCount = m_Menu.m_Commands.Count;
 			for(int i = 0; i < iCommCount; i ++)
 			{
-				NCommand comm = m_Menu.l11I1Ill1[i];
-				int type = comm.l1l1Il1l11.lII11l1ll;
+				NCommand comm = m_Menu.m_Commands[i];
+				int type = comm.m_Properties.lII11l1ll;
 			    switch (type)
 				{
 					case (int)CommandType.Restore:
@@ -343,7 +343,7 @@ namespace Nevron.UI.WinForm.Controls
 			if(mdiC == null)
 				return;
 
-			int type = comm.l1l1Il1l11.lII11l1ll;
+			int type = comm.m_Properties.lII11l1ll;
 			switch (type)
 			{
 				case (int)CommandType.Restore:
@@ -351,7 +351,7 @@ namespace Nevron.UI.WinForm.Controls
 					break;
 
 				case (int)CommandType.Minimize:
-					mdiC.l1II1I111();
+					mdiC.OnMinimized();
 					break;
 
 				case (int)CommandType.Maximize:

@@ -281,8 +281,8 @@ namespace Nevron.UI.WinForm.Controls.Tests
 				NMdiHost host = MdiForm(form, "One", "Two", "Three");
 				NMdiChild three = host.ActiveChild;
 				NMdiChild one = ((NMdiChild[])Get(Get(host, "m_Client"), "MdiChildren"))[0];
-				Call(one, "l1II1I111");
-				Call(three, "l1II1I111");
+				Call(one, "OnMinimized");
+				Call(three, "OnMinimized");
 				host.LayoutMdi(MdiLayout.ArrangeIcons);
 				Assert.Equal(new Point(0, host.ClientSize.Height - one.Height), one.Location);
 				Assert.Equal(new Point(one.Right, one.Top), three.Location);
