@@ -481,7 +481,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Gets whether a command drag is in progress over the parent.
 		/// </summary>
-		internal bool lIllII1II()
+		internal bool IsDragging()
 		{
 			return !m_DragMarkBounds.IsEmpty;
 		}

@@ -1416,22 +1416,12 @@ namespace Nevron.UI.WinForm.Controls
 			get { return m_CommandImageList; }
 			set { m_CommandImageList = value; }
 		}
-		internal ImageList l1Illl1II
-		{
-			get { return m_CommandImageList; }
-			set { m_CommandImageList = value; }
-		}
 		internal ImageList m_ctxImageList
 		{
 			get { return m_CommandImageList; }
 			set { m_CommandImageList = value; }
 		}
 		internal DropDownBehaviour m_DropDownBehaviour
-		{
-			get { return m_CommandDropDownBehaviour; }
-			set { m_CommandDropDownBehaviour = value; }
-		}
-		internal DropDownBehaviour l11I1I1ll
 		{
 			get { return m_CommandDropDownBehaviour; }
 			set { m_CommandDropDownBehaviour = value; }
@@ -1446,11 +1436,6 @@ namespace Nevron.UI.WinForm.Controls
 		internal int m_HoverImageIndex { get { return m_iSelectedImageIndex; } }
 		internal int m_PushedImageIndex { get { return m_iPressedImageIndex; } }
 		internal string m_sTooltip { get { return m_sTooltipText; } }
-		internal string lIIll11I
-		{
-			get { return m_sTooltipText; }
-			set { m_sTooltipText = value; }
-		}
 		internal Type m_MenuType { get { return m_CommandMenuType; } }
 		internal NMenuOptions m_NMenuProperties { get { return m_MenuOptions; } }
 		internal int m_idCmd
@@ -1459,32 +1444,12 @@ namespace Nevron.UI.WinForm.Controls
 			set { m_iID = value; }
 		}
 		internal int m_ID { get { return m_iID; } }
-		internal int lII11l1ll
-		{
-			get { return m_iID; }
-			set { m_iID = value; }
-		}
 		internal NCommandEventPermissions m_ControllableEvents { get { return m_CommandEventPermissions; } }
-		internal bool l1l1llI1l
-		{
-			get { return m_bBeginGroup; }
-			set { m_bBeginGroup = value; }
-		}
 		internal bool m_Separator { get { return m_bBeginGroup; } }
-		internal ShowArrowStyle l11IlIIl
-		{
-			get { return m_ShowArrowStyle; }
-			set { m_ShowArrowStyle = value; }
-		}
 		internal ShowArrowStyle m_btnDropDown
 		{
 			get { return m_ShowArrowStyle; }
 			set { m_ShowArrowStyle = value; }
-		}
-		internal object l1II1lIIl
-		{
-			get { return m_ParamCommand; }
-			set { m_ParamCommand = value; }
 		}
 		internal object m_Source { get { return m_ParamCommand; } }
 		internal object m_From
@@ -1503,16 +1468,6 @@ namespace Nevron.UI.WinForm.Controls
 		internal bool m_bIndividualImage { get { return m_bCommandImageListShouldBeSerialized; } }
 		internal bool m_Disabled { get { return m_bFadeImage; } }
 		internal bool m_Shadow { get { return m_bImageShadow; } }
-		internal bool lII1lI1II
-		{
-			get { return m_bDesignable; }
-			set { m_bDesignable = value; }
-		}
-		internal bool lIl1II11I
-		{
-			get { return m_bCloseMenuOnClick; }
-			set { m_bCloseMenuOnClick = value; }
-		}
 		/// <summary>The command a pendant or list copy stands for.</summary>
 		[NonSerialized] internal object m_ParamCommand;
 		/// <summary>Whether a menu command draws its caption band outside its bounds.</summary>
@@ -1672,11 +1627,6 @@ namespace Nevron.UI.WinForm.Controls
 			get { return m_Style; }
 			set { m_Style = value; }
 		}
-		internal CommandStyle lIII1lII1
-		{
-			get { return m_Style; }
-			set { m_Style = value; }
-		}
 		/// <summary>Whether the command is laid out on its parent now.</summary>
 		internal bool m_bDisplayed;
 		/// <summary>Whether a pendant copy shows when its source is visible.</summary>
@@ -1694,13 +1644,13 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>Whether the command is a copy in a pendant menu.</summary>
 		internal bool m_bIsPendant;
 		/// <summary>Whether the command is shown on its bar.</summary>
-		internal bool l1lI1I11 = true;
+		internal bool m_bShowOnBar = true;
 		/// <summary>Whether the command overflowed into the pendant.</summary>
-		internal bool l1l1l1IIl;
+		internal bool m_bOverflowed;
 		/// <summary>Whether the command takes width on its bar.</summary>
-		internal bool lIll1l = true;
+		internal bool m_bTakesSpace = true;
 		/// <summary>Index of the copy in the Hidden submenu of the pendant.</summary>
-		internal int l11Il1Il1;
+		internal int m_iHiddenIndex;
 		#endregion
 	}
 	#endregion

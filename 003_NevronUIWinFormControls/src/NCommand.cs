@@ -1510,11 +1510,6 @@ namespace Nevron.UI.WinForm.Controls
 		internal NCommandProperties m_Props { get { return m_Properties; } }
 		internal NCommandCollection m_arrCommands { get { return m_Commands; } }
 		internal CommandMeaning m_Meaning { get { return m_CommandType; } }
-		internal CommandMeaning l1l1lIlll1
-		{
-			get { return m_CommandType; }
-			set { m_CommandType = value; }
-		}
 		internal bool m_bUserDraw { get { return m_bOwnPaint; } }
 		internal bool l11II1ll
 		{
@@ -1540,11 +1535,6 @@ namespace Nevron.UI.WinForm.Controls
 			get { return m_bChecked; }
 			set { m_bChecked = value; }
 		}
-		internal bool l1l1lI1lII
-		{
-			get { return m_bEnabled; }
-			set { m_bEnabled = value; }
-		}
 		internal bool m_Designing { get { return DesignMode; } }
 		internal bool PointInDropDownSpan(Point pt, bool bArrow)
 		{
@@ -1562,17 +1552,6 @@ namespace Nevron.UI.WinForm.Controls
 		internal bool l1l1I11I11;
 		/// <summary>Whether the command is measured again each time its menu pops up.</summary>
 		internal bool m_bMeasureOnPopup;
-		/// <summary>The check mark of an Add or Remove entry of a toolbar's options menu.</summary>
-		internal bool l1I1lll
-		{
-			get { return m_bChecked; }
-			set { m_bChecked = value; }
-		}
-		internal bool l1lIlIlI1
-		{
-			get { return m_bOwnState; }
-			set { m_bOwnState = value; }
-		}
 		#endregion
 	}
 }

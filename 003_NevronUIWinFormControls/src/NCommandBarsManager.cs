@@ -372,7 +372,7 @@ namespace Nevron.UI.WinForm.Controls
 			if(palette == null)
 				return;
 
-			this.m_CommandManager.l1llI1IIIl();
+			this.m_CommandManager.ResetCommandStates();
 
 			// Events are suspended during the copy so that OnPaletteChanged does not reapply the
 			// palette to every dock halfway through it.
@@ -523,7 +523,7 @@ namespace Nevron.UI.WinForm.Controls
 			if(this.m_Shortcut == null || this.m_bCustomize) 
                 return false;
 
-			if(this.m_Shortcut.lIIIIII11 != e.KeyCode || this.m_Shortcut.lIIIlIIII != e.Modifiers) 
+			if(this.m_Shortcut.KeyCode != e.KeyCode || this.m_Shortcut.Modifiers != e.Modifiers) 
                 return false;
 
 			this.ShowEditor(); 
@@ -833,7 +833,7 @@ namespace Nevron.UI.WinForm.Controls
 		internal void ApplyPaletteInternal()
 		{
 			//clear the command state arrays
-			this.m_CommandManager.l1llI1IIIl();
+			this.m_CommandManager.ResetCommandStates();
 
 			//Set up the colors for all the docks
 			foreach(NToolbarDock dock in this.m_arrToolbarDocks)
@@ -945,7 +945,7 @@ namespace Nevron.UI.WinForm.Controls
 				foreach(NCommandContext context in this.m_CommandManager.m_arrContexts)
 				{
 					if(!context.m_Properties.m_bCommandImageListShouldBeSerialized)
-						context.m_Properties.l1Illl1II = value;
+						context.m_Properties.m_CommandImageList = value;
 				}
 			}
 		}			
@@ -1017,8 +1017,8 @@ namespace Nevron.UI.WinForm.Controls
 		[NObfuscatorVisible(false)]
 		private bool ShouldSerializeShortcut()
 		{
-			return (this.m_Shortcut.lIIIIII11 != Keys.E 
-				|| this.m_Shortcut.lIIIlIIII != (Keys.Control | Keys.Shift));
+			return (this.m_Shortcut.KeyCode != Keys.E 
+				|| this.m_Shortcut.Modifiers != (Keys.Control | Keys.Shift));
 		}
 
 		#endregion

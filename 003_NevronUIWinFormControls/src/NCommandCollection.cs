@@ -114,12 +114,12 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Returns the commands that did not fit their bar and went into its pendant.
 		/// </summary>
-		internal ArrayList l1l1l11lII()
+		internal ArrayList GetOverflowedCommands()
 		{
 			ArrayList list = new ArrayList();
 			foreach (NCommand command in InnerList)
 			{
-				if (command.m_State.l1l1l1IIl)
+				if (command.m_State.m_bOverflowed)
 					list.Add(command);
 			}
 			return list;

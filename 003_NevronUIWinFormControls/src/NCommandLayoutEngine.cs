@@ -153,7 +153,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Lays a floating bar out again after it was resized.
 		/// </summary>
-		internal void l1l1lI1I()
+		internal void Rearrange()
 		{
 			Arrange();
 			m_Parent.Invalidate();

@@ -174,11 +174,6 @@ namespace Nevron.UI.WinForm.Controls
 		internal bool m_bClick { get { return m_bFireClick; } }
 		internal bool m_bQueryUIState { get { return m_bFireQueryUIState; } }
 		internal bool m_bIndirect { get { return m_bAllowBubbledEvents; } }
-		internal bool l1lllIl11I
-		{
-			get { return m_bFireClick; }
-			set { m_bFireClick = value; }
-		}
 		#endregion
 	};
 	/// <summary>
@@ -420,7 +415,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// Returns every command of the managed toolbars to the Default state before a palette is
 		/// applied, so no command stays drawn hovered or pressed in the old colours.
 		/// </summary>
-		internal void l1llI1IIIl()
+		internal void ResetCommandStates()
 		{
 			foreach (NCommand command in GetAllCommands(false))
 			{

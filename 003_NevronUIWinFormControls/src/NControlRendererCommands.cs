@@ -13,7 +13,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// Draws the pendant "Toolbar Options" command of a toolbar: its background by state and
 		/// a down arrow at its lower end.
 		/// </summary>
-		internal void lI11I111(Graphics g, NCommand command)
+		internal void DrawPendantCommand(Graphics g, NCommand command)
 		{
 			Rectangle bounds = command.m_State.m_Bounds;
 			if (bounds.Width <= 0 || bounds.Height <= 0)

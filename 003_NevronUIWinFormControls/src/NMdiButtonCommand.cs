@@ -26,15 +26,15 @@ namespace Nevron.UI.WinForm.Controls
 			m_ButtonType = command;
 			l1ll1IlI = true;
 			l11II1ll = true;
-			l1l1lIlll1 = CommandMeaning.Mdi;
+			m_CommandType = CommandMeaning.Mdi;
 		
-			m_Properties.lII1lI1II = false;
-			m_Properties.lIIll11I = ((Enum)command).ToString();
+			m_Properties.m_bDesignable = false;
+			m_Properties.m_sTooltipText = ((Enum)command).ToString();
 			m_Properties.m_CommandEventPermissions.SetAll(false);	
 		
 			// The Icon button carries no text because it paints the document's small icon instead.
 			if(command == MdiButtonType.Icon)
-				m_Properties.lIIll11I = null;
+				m_Properties.m_sTooltipText = null;
 		}
 		/// <summary>
 		/// Restore, Minimize and Close are pinned to the far end of an NMenuBar. The Icon button
@@ -199,7 +199,7 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			NMenuWindow menu = base.CreateMenu();
 		
-			menu.l1l1111I1I = false;
+			menu.m_bFromFloatingBar = false;
 		
 			return menu;
 		}

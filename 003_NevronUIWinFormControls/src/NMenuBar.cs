@@ -159,7 +159,7 @@ namespace Nevron.UI.WinForm.Controls
 			base.ApplyStyle (comm);
 			// Menu bar commands never show an arrow. CanAcceptPropertyChange rejects
 			// ShowArrowStyle, so this setting cannot be overridden.
-			comm.m_Properties.l11IlIIl = ShowArrowStyle.Never;
+			comm.m_Properties.m_ShowArrowStyle = ShowArrowStyle.Never;
 		}
 
 		/// <summary>
@@ -518,7 +518,7 @@ namespace Nevron.UI.WinForm.Controls
 			for(int i=0;i<cnt;i++)
 			{
 				comm = (NCommand)this.m_Commands[i];
-				if(comm.l1l1lIlll1 == CommandMeaning.Mdi)
+				if(comm.m_CommandType == CommandMeaning.Mdi)
 				{
 					comm.SetLocation(comm.m_State.m_Bounds.Location);
 				}
@@ -586,7 +586,7 @@ namespace Nevron.UI.WinForm.Controls
 			for(int i=cnt-1;i>=0;i--)
 			{
 				NCommand comm = (NCommand)this.m_Commands[i];
-				if(comm.l1l1lIlll1 == CommandMeaning.Mdi)
+				if(comm.m_CommandType == CommandMeaning.Mdi)
 				{
 					this.m_Commands.Remove(comm);
 				}

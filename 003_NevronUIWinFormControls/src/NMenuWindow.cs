@@ -305,7 +305,7 @@ namespace Nevron.UI.WinForm.Controls
 		#endregion
 
 		#region Second names
-		internal bool l1l1111I1I;
+		internal bool m_bFromFloatingBar;
 		#endregion
 
 		#region Fields
@@ -412,7 +412,7 @@ namespace Nevron.UI.WinForm.Controls
 			get { return m_Properties; }
 			set { m_Properties = value; }
 		}
-		internal INPaletteProvider l1l1II11l
+		internal INPaletteProvider m_OwnerPaletteProvider
 		{
 			get { return m_Owner as INPaletteProvider; }
 			set { m_Owner = value; }

@@ -70,14 +70,6 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			get { return m_Modifiers; }
 		}
-		internal Keys lIIIIII11
-		{
-			get { return KeyCode; }
-		}
-		internal Keys lIIIlIIII
-		{
-			get { return Modifiers; }
-		}
 		#endregion
 
 		#region Fields

@@ -33,11 +33,11 @@ namespace Nevron.UI.WinForm.Controls
 
 		internal NToolbarPendantCommand()
 		{
-			m_Properties.l11IlIIl = ShowArrowStyle.Never;
-			l1l1lIlll1 = CommandMeaning.Pendant;
+			m_Properties.m_ShowArrowStyle = ShowArrowStyle.Never;
+			m_CommandType = CommandMeaning.Pendant;
 		
 			m_Properties.m_CommandEventPermissions.SetAll(false);
-			m_Properties.lII1lI1II = false;
+			m_Properties.m_bDesignable = false;
 
 			l11II1ll = true;
 			l1ll1IlI = true;
@@ -49,7 +49,7 @@ namespace Nevron.UI.WinForm.Controls
 
 		protected internal override void OnPaint(Graphics g)
 		{
-			m_Parent.m_Renderer.lI11I111(g, this);
+			m_Parent.m_Renderer.DrawPendantCommand(g, this);
 		}
 		protected internal override void ShowMenu(bool animate)
 		{
@@ -59,7 +59,7 @@ namespace Nevron.UI.WinForm.Controls
 			FillHiddenMenu();
 
 			if(m_Parent.lI1l1IlII != null)
-				m_CustomizeCommand.l1l1lI1lII = m_Parent.lI1l1IlII.m_bAllowCustomize;
+				m_CustomizeCommand.m_bEnabled = m_Parent.lI1l1IlII.m_bAllowCustomize;
 
 			base.ShowMenu(animate);		
 		}
@@ -70,7 +70,7 @@ namespace Nevron.UI.WinForm.Controls
 			NDockingToolbar toolbar = m_Parent as NDockingToolbar;
 			// The menu is given a different flag when the toolbar floats. The cast assumes
 			// m_Parent is an NDockingToolbar.
-			menu.l1l1111I1I = toolbar.m_DockStyle == DockStyle.None;
+			menu.m_bFromFloatingBar = toolbar.m_DockStyle == DockStyle.None;
 				
 			return menu;
 		}
@@ -140,29 +140,29 @@ namespace Nevron.UI.WinForm.Controls
 			{
 				command1 = arrange[i] as NCommand;
 
-				if(command1.m_State.l1lI1I11 && command1.m_Properties.m_bVisible)
+				if(command1.m_State.m_bShowOnBar && command1.m_Properties.m_bVisible)
 				{
 					rect = command1.m_State.m_Bounds;
 
-					if(command1.m_Properties.l1l1llI1l) 
+					if(command1.m_Properties.m_bBeginGroup) 
 						width += 6;
 
 					// The 2-pixel margin keeps the last command off the pendant. With a 200-wide
 					// bar and 12-wide pendant, anything ending past 186 overflows.
 					if(width + rect.Width > m_Parent.Width - m_State.m_Bounds.Width - 2)
 					{
-						command1.m_State.l1l1l1IIl = true;
+						command1.m_State.m_bOverflowed = true;
 						command1.SetVisibility(false, false);
 						m_bHasHidden = true;
 					}
 					else
 					{
-						command1.m_State.l1l1l1IIl = false;
+						command1.m_State.m_bOverflowed = false;
 						command1.SetVisibility(command1.m_Properties.m_bVisible, false);
 
-						// Only commands that have the lIll1l flag set take up width. Others are
+						// Only commands that have the m_bTakesSpace flag set take up width. Others are
 						// shown but do not advance the offset.
-						if(command1.m_State.lIll1l)
+						if(command1.m_State.m_bTakesSpace)
 							width += rect.Width;
 					}
 				}
@@ -191,25 +191,25 @@ namespace Nevron.UI.WinForm.Controls
 			{
 				command = arrange[i] as NCommand;
 
-				if(command.m_State.l1lI1I11 && command.m_Properties.m_bVisible)
+				if(command.m_State.m_bShowOnBar && command.m_Properties.m_bVisible)
 				{
 					rect = command.m_State.m_Bounds;
 
-					if(command.m_Properties.l1l1llI1l) 
+					if(command.m_Properties.m_bBeginGroup) 
 						height += 6;
 
 					if(height + rect.Height > m_Parent.Height - m_State.m_Bounds.Height - 2)
 					{
-						command.m_State.l1l1l1IIl = true;
+						command.m_State.m_bOverflowed = true;
 						command.SetVisibility(false, false);
 						m_bHasHidden = true;
 					}
 					else
 					{
-						command.m_State.l1l1l1IIl = false;
+						command.m_State.m_bOverflowed = false;
 						command.SetVisibility(command.m_Properties.m_bVisible, false);
 
-						if(command.m_State.lIll1l)
+						if(command.m_State.m_bTakesSpace)
 							height += rect.Height;
 					}
 				}
@@ -252,7 +252,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			m_CustomizeCommand = new NCommand();		
 			m_CustomizeCommand.m_Properties.m_sText = "&Customize...";
-			m_CustomizeCommand.m_Properties.l1l1llI1l = true;
+			m_CustomizeCommand.m_Properties.m_bBeginGroup = true;
 			m_CustomizeCommand.Click += new CommandEventHandler(OnCustomize);
 			m_Commands.Add(m_CustomizeCommand);
 		}
@@ -268,7 +268,7 @@ namespace Nevron.UI.WinForm.Controls
 			{
 				command1 = arrange[i] as NCommand;
 
-				if(command1.m_State.l1lI1I11)
+				if(command1.m_State.m_bShowOnBar)
 				{
 					// Each menu entry is a copy that links back to its source command. The
 					// ampersands are stripped and the check state follows the source's visibility.
@@ -277,16 +277,16 @@ namespace Nevron.UI.WinForm.Controls
 					command2.m_Properties.m_bVisible = true;
 					command2.m_Properties.m_sText =
 						command2.m_Properties.m_sText.Replace("&", "");
-					command2.l1I1lll = command1.m_Properties.m_bVisible;
-					command2.m_Properties.l1II1lIIl = command1;
+					command2.m_bChecked = command1.m_Properties.m_bVisible;
+					command2.m_Properties.m_ParamCommand = command1;
 					command2.m_Properties.m_Style = CommandStyle.ImageAndText;
-					command2.m_Properties.l11I1I1ll = DropDownBehaviour.NeverDropDown;
+					command2.m_Properties.m_CommandDropDownBehaviour = DropDownBehaviour.NeverDropDown;
 					command2.m_Properties.l111IIIll = true;
 					command2.m_Properties.m_CommandEventPermissions.SetAll(false);
-					command2.m_Properties.m_CommandEventPermissions.l1lllIl11I = true;
-					command2.m_Properties.l11IlIIl = ShowArrowStyle.Default;
-					command2.m_State.lIII1lII1 = CommandStyle.ImageAndText;
-					command2.m_Properties.lIl1II11I = false;
+					command2.m_Properties.m_CommandEventPermissions.m_bFireClick = true;
+					command2.m_Properties.m_ShowArrowStyle = ShowArrowStyle.Default;
+					command2.m_State.m_Style = CommandStyle.ImageAndText;
+					command2.m_Properties.m_bCloseMenuOnClick = false;
 					
 					command2.Click += new CommandEventHandler(OnCommandVisibilityToggle);
 					m_AddRemoveCommand.m_Commands.Add(command2);
@@ -298,7 +298,7 @@ namespace Nevron.UI.WinForm.Controls
 				return;
 
 			command2 = new NCommand();
-			command2.m_Properties.l1l1llI1l = true;
+			command2.m_Properties.m_bBeginGroup = true;
 			command2.m_Properties.m_sText = "&Reset Toolbar";
 			command2.Click += new CommandEventHandler(OnReset);
 			m_AddRemoveCommand.m_Commands.Add(command2);
@@ -327,7 +327,7 @@ namespace Nevron.UI.WinForm.Controls
 					break;
 			}
 
-			ArrayList hidden = m_Parent.m_Commands.l1l1l11lII();
+			ArrayList hidden = m_Parent.m_Commands.GetOverflowedCommands();
 		
 			int count = hidden.Count;
 			NCommand command1;
@@ -340,18 +340,18 @@ namespace Nevron.UI.WinForm.Controls
 				command2 = command1.CloneForPendant(command1);
 				command2.m_Properties.m_Style = CommandStyle.ImageAndText;
 			
-				command2.m_State.lIII1lII1 = CommandStyle.ImageAndText;
-				command2.l1lIlIlI1 = false;
+				command2.m_State.m_Style = CommandStyle.ImageAndText;
+				command2.m_bOwnState = false;
 				// Each clone records its index in the Hidden submenu.
-				command2.m_State.l11Il1Il1 = m_HiddenCommand.m_Commands.Add(command2);
+				command2.m_State.m_iHiddenIndex = m_HiddenCommand.m_Commands.Add(command2);
 			}
 
 			// The Hidden entry is enabled only when at least one command overflowed.
-			m_HiddenCommand.l1l1lI1lII = m_HiddenCommand.m_Commands.Count > 0;		
+			m_HiddenCommand.m_bEnabled = m_HiddenCommand.m_Commands.Count > 0;		
 		}
 		internal void ResetHiddenState()
 		{		
-			ArrayList hidden = m_Parent.m_Commands.l1l1l11lII();
+			ArrayList hidden = m_Parent.m_Commands.GetOverflowedCommands();
 		
 			int count = hidden.Count;
 			NCommand command;
@@ -360,7 +360,7 @@ namespace Nevron.UI.WinForm.Controls
 			{
 				command = hidden[i] as NCommand;
 			
-				command.m_State.l1l1l1IIl = false;
+				command.m_State.m_bOverflowed = false;
 			}
 		
 			m_Properties.m_sText = "6";
@@ -390,10 +390,10 @@ namespace Nevron.UI.WinForm.Controls
 			{
 				command = m_Parent.m_Commands[i];
 
-				command.m_State.l1l1l1IIl = false;
+				command.m_State.m_bOverflowed = false;
 			}
 		
-			m_HiddenCommand.l1l1lI1lII = false;
+			m_HiddenCommand.m_bEnabled = false;
 		}
 		protected internal virtual Rectangle GetBounds()
 		{
@@ -489,7 +489,7 @@ namespace Nevron.UI.WinForm.Controls
 		}
 		private void OnHiddenCommandClick(object sender, CommandEventArgs e)
 		{
-			NCommand command = e.Command.m_Properties.l1II1lIIl as NCommand;
+			NCommand command = e.Command.m_Properties.m_ParamCommand as NCommand;
 			command.PerformClick();
 		}
 		private void OnCommandVisibilityToggle(object sender, CommandEventArgs e)
@@ -497,21 +497,21 @@ namespace Nevron.UI.WinForm.Controls
 			bool reset = true;
 
 			NCommand pending = e.Command;
-			NCommand command = pending.m_Properties.l1II1lIIl as NCommand;
+			NCommand command = pending.m_Properties.m_ParamCommand as NCommand;
 
 			if(command == null)
 				return;
 
-			// The checkbox is toggled first, and the new visibility is then read from l1I1lll.
+			// The checkbox is toggled first, and the new visibility is then read from m_bChecked.
 			pending.Checked ^= reset;
 
-			if(pending.l1I1lll)
+			if(pending.m_bChecked)
 				command.m_Properties.m_bVisible = true;
 			else
 			{
 				command.m_Properties.m_bVisible = false;
 				// A command the user hides is no longer flagged as overflow.
-				command.m_State.l1l1l1IIl = false;
+				command.m_State.m_bOverflowed = false;
 			}
 
 			command.SetVisibility(command.m_Properties.m_bVisible, true);

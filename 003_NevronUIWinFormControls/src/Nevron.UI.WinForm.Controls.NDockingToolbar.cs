@@ -184,7 +184,7 @@ namespace Nevron.UI.WinForm.Controls
 			base.OnResize(e);
 			if (m_DockStyle == DockStyle.None)
 			{
-				m_Layout.l1l1lI1I();
+				m_Layout.Rearrange();
 			}		
 		}
 
@@ -346,7 +346,7 @@ namespace Nevron.UI.WinForm.Controls
 			
 			
 			command = m_Commands[CommandState.DroppedDown] as NCommand;
-			if (command == null || command.l1l1lIlll1 == CommandMeaning.Pendant) return ;
+			if (command == null || command.m_CommandType == CommandMeaning.Pendant) return ;
 			
 			ClearDropped(command);
 			SetDropped(command);		
@@ -467,7 +467,7 @@ namespace Nevron.UI.WinForm.Controls
 
 					// The message is consumed here and never reaches the base handler, so the
 					// default right-click processing does not run.
-					if (lI1l1IlII != null && !m_DragDropTool.lIllII1II())
+					if (lI1l1IlII != null && !m_DragDropTool.IsDragging())
 						lI1l1IlII.m_Toolbars.ShowContextMenu();				
 					return;
 				}
@@ -703,7 +703,7 @@ namespace Nevron.UI.WinForm.Controls
 		[NObfuscatorVisibleAttribute(false)]     
 		private bool ShouldSerializeShortcut()
 		{
-			return ( (m_Shortcut.lIIIIII11 != Keys.None) ? true : false );
+			return ( (m_Shortcut.KeyCode != Keys.None) ? true : false );
 		}		
 		#endregion
 
@@ -1366,7 +1366,7 @@ namespace Nevron.UI.WinForm.Controls
 			for(int i=m_Commands.Count - 1;i>=0;i--)
 			{
 				command = m_Commands[i];
-				if (command.l1l1lIlll1 == CommandMeaning.Caption)
+				if (command.m_CommandType == CommandMeaning.Caption)
 				{
 					command.Dispose();
 				}

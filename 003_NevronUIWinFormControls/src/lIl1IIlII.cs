@@ -238,7 +238,7 @@ namespace Nevron.UI.WinForm.Controls
 			
 			// The palette is applied on each show so a provider changed after construction is
 			// used.
-			m_Menu.l1l1II11l = m_Owner.m_PaletteProvider;
+			m_Menu.m_OwnerPaletteProvider = m_Owner.m_PaletteProvider;
 			
 			base.Show(pt);
 		}
@@ -253,45 +253,45 @@ namespace Nevron.UI.WinForm.Controls
 			
 			comm = new NCommand();
 			comm.m_Properties.m_sText	= "&Restore";
-			comm.m_Properties.lII11l1ll	= (int)CommandType.Restore;
+			comm.m_Properties.m_iID	= (int)CommandType.Restore;
 			m_Menu.m_Commands.Add(comm);
 			
 			comm = new NCommand();
 			comm.m_Properties.m_sText	= "&Move";
-			comm.m_Properties.lII11l1ll	= (int)CommandType.Move;
+			comm.m_Properties.m_iID	= (int)CommandType.Move;
 			m_Menu.m_Commands.Add(comm);
 
 			comm = new NCommand();
 			comm.m_Properties.m_sText	= "&Size";
-			comm.m_Properties.lII11l1ll	= (int)CommandType.Size;
+			comm.m_Properties.m_iID	= (int)CommandType.Size;
 			m_Menu.m_Commands.Add(comm);
 
 			comm = new NCommand();
 			comm.m_Properties.m_sText	= "Mi&nimize";
-			comm.m_Properties.lII11l1ll	= (int)CommandType.Minimize;
+			comm.m_Properties.m_iID	= (int)CommandType.Minimize;
 			m_Menu.m_Commands.Add(comm);
 
 			comm = new NCommand();
 			comm.m_Properties.m_sText	= "Ma&ximize";
-			comm.m_Properties.lII11l1ll	= (int)CommandType.Maximize;
+			comm.m_Properties.m_iID	= (int)CommandType.Maximize;
 			m_Menu.m_Commands.Add(comm);
 
 			comm = new NCommand();
 			comm.m_Properties.m_sText	= "Next &Window";
 			// Marks a group start in the menu before Next Window and before Close.
-			comm.m_Properties.l1l1llI1l	= true;
-			comm.m_Properties.lII11l1ll	= (int)CommandType.NextWindow;
+			comm.m_Properties.m_bBeginGroup	= true;
+			comm.m_Properties.m_iID	= (int)CommandType.NextWindow;
 			m_Menu.m_Commands.Add(comm);
 
 			comm = new NCommand();
 			comm.m_Properties.m_sText	= "&Previous Window";
-			comm.m_Properties.lII11l1ll	= (int)CommandType.PreviousWindow;
+			comm.m_Properties.m_iID	= (int)CommandType.PreviousWindow;
 			m_Menu.m_Commands.Add(comm);
 
 			comm = new NCommand();
 			comm.m_Properties.m_sText	= "&Close";
-			comm.m_Properties.l1l1llI1l	= true;
-			comm.m_Properties.lII11l1ll	= (int)CommandType.Close;
+			comm.m_Properties.m_bBeginGroup	= true;
+			comm.m_Properties.m_iID	= (int)CommandType.Close;
 			m_Menu.m_Commands.Add(comm);
 		}
 
@@ -310,24 +310,24 @@ namespace Nevron.UI.WinForm.Controls
 			for(int i = 0; i < iCommCount; i ++)
 			{
 				NCommand comm = m_Menu.m_Commands[i];
-				int type = comm.m_Properties.lII11l1ll;
+				int type = comm.m_Properties.m_iID;
 			    switch (type)
 				{
 					case (int)CommandType.Restore:
-						comm.l1l1lI1lII = mdiC.m_State != FormWindowState.Normal;
+						comm.m_bEnabled = mdiC.m_State != FormWindowState.Normal;
 						break;
 	                
 	                case (int)CommandType.Move:
 					case (int)CommandType.Size:
-						comm.l1l1lI1lII = mdiC.m_State == FormWindowState.Normal;
+						comm.m_bEnabled = mdiC.m_State == FormWindowState.Normal;
 						break;
 	                
 					case (int)CommandType.Minimize:
-						comm.l1l1lI1lII = mdiC.m_State != FormWindowState.Minimized;
+						comm.m_bEnabled = mdiC.m_State != FormWindowState.Minimized;
 						break;
 	                
 					case (int)CommandType.Maximize:
-						comm.l1l1lI1lII = mdiC.m_State != FormWindowState.Maximized;
+						comm.m_bEnabled = mdiC.m_State != FormWindowState.Maximized;
 						break;
 				}
 			}
@@ -343,7 +343,7 @@ namespace Nevron.UI.WinForm.Controls
 			if(mdiC == null)
 				return;
 
-			int type = comm.m_Properties.lII11l1ll;
+			int type = comm.m_Properties.m_iID;
 			switch (type)
 			{
 				case (int)CommandType.Restore:
