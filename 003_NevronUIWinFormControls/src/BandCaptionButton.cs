@@ -15,14 +15,14 @@ internal class BandCaptionButton : NButton
 	{
 		base.Height = 20;
 		Dock = DockStyle.Top;
-		m_Info.l1I11l1I = false;
-		m_Info.l1lIl1l1II = false;
+		m_Info.m_bFocusOnClick = false;
+		m_Info.m_bAllowFocusCue = false;
 	}
 
 	public override void NotifyDefault(bool value)
 	{
 		base.NotifyDefault(value);
-		m_Info.l11lllll = false;
+		m_Info.m_bIsDefault = false;
 	}
 
 	protected override NButtonBaseInfo CreateButtonInfo()

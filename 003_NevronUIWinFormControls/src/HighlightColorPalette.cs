@@ -16,9 +16,9 @@ internal class HighlightColorPalette : NUIPalette
 	protected internal override void Init()
 	{
 		base.Init();
-		// When l1llll1I is zero, the colors come from SystemColors. 180 and 150 are the blend
+		// When m_ColorScheme is zero, the colors come from SystemColors. 180 and 150 are the blend
 		// arguments passed to NColorHelper.CalculateColor for two shades.
-		if (l1llll1I == 0)
+		if (m_ColorScheme == 0)
 		{
 			m_ColorTable.l1llIlIl1.DefaultColor = (m_ColorTable.l1IlIl1l1.DefaultColor = SystemColors.Highlight);
 			m_ColorTable.l11IIIll1.DefaultColor = SystemColors.HighlightText;

@@ -110,8 +110,8 @@ public class NBand : UserControl, INImageListProvider
 		}
 		NBandCancelEventArgs nBandCancelEventArgs = new NBandCancelEventArgs(this);
 		nPanelBar.OnBandExpanding(nBandCancelEventArgs);
-		// Nothing changes when a handler of OnBandExpanding sets l111II1l on the args.
-		if (!nBandCancelEventArgs.l111II1l)
+		// Nothing changes when a handler of OnBandExpanding sets m_bCanceled on the args.
+		if (!nBandCancelEventArgs.m_bCanceled)
 		{
 			NControlHelper.BeginUpdate(nPanelBar);
 			NBand expandedBand = nPanelBar.GetExpandedBand();
@@ -136,7 +136,7 @@ public class NBand : UserControl, INImageListProvider
 	}
 
 	/// <summary>
-	/// The result is the bar height minus every caption, plus this caption, minus twice l11IlIl11,
+	/// The result is the bar height minus every caption, plus this caption, minus twice m_iBorderWidth,
 	/// and never below captionHeight. Every bar child must be an NBand. Example: 300 - 3*22 + 22 -
 	/// 2*2 = 252.
 	/// </summary>
@@ -153,7 +153,7 @@ public class NBand : UserControl, INImageListProvider
 			NBand nBand = (NBand)(object)nPanelBar.Controls[i];
 			num += nBand.captionHeight;
 		}
-		int num2 = nPanelBar.l11IlIl11 * 2;
+		int num2 = nPanelBar.m_iBorderWidth * 2;
 		int num3 = nPanelBar.Height - num + captionHeight - num2;
 		return Math.Max(captionHeight, num3);
 	}
@@ -291,14 +291,14 @@ public class NBand : UserControl, INImageListProvider
 				// one if it is last. Example: with 3 bands, collapsing index 2 expands index 1.
 				// With fewer than 2 bands, nothing changes.
 				NPanelBar nPanelBar = Parent as NPanelBar;
-				if (nPanelBar.l1IIII1Il.Count >= 2)
+				if (nPanelBar.m_Bands.Count >= 2)
 				{
-					int num = nPanelBar.l1IIII1Il.IndexOf(this);
-					if (++num == nPanelBar.l1IIII1Il.Count)
+					int num = nPanelBar.m_Bands.IndexOf(this);
+					if (++num == nPanelBar.m_Bands.Count)
 					{
 						num -= 2;
 					}
-					nPanelBar.l1IIII1Il[num].Expand();
+					nPanelBar.m_Bands[num].Expand();
 				}
 				break;
 			}
@@ -401,14 +401,14 @@ public class NBand : UserControl, INImageListProvider
 	{
 		get
 		{
-			return captionButton.m_Info.l1I1l11l;
+			return captionButton.m_Info.m_ImageDrawSize;
 		}
 		set
 		{
 			// Each dimension is clamped to at least 10, e.g. 4x20 becomes 10x20.
 			value.Width = Math.Max(10, value.Width);
 			value.Height = Math.Max(10, value.Height);
-			captionButton.m_Info.l1I1l11l = value;
+			captionButton.m_Info.m_ImageDrawSize = value;
 			captionButton.Refresh();
 		}
 	}
@@ -418,6 +418,6 @@ public class NBand : UserControl, INImageListProvider
 	{
 		// A 16x16 size is treated as the default and is not serialized.
 		Size defaultSize = new Size(16, 16);
-		return captionButton.m_Info.l1I1l11l != defaultSize;
+		return captionButton.m_Info.m_ImageDrawSize != defaultSize;
 	}
 }

@@ -50,9 +50,9 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>
 		public bool Cancel
 		{
-			get { return l111II1l; }
-			set { l111II1l = value; }
+			get { return m_bCanceled; }
+			set { m_bCanceled = value; }
 		}
-		internal bool l111II1l;
+		internal bool m_bCanceled;
 	}
 }

@@ -19,9 +19,9 @@ namespace Nevron.UI.WinForm.Controls
 			m_State = InteractiveState.Default;
 			m_bNeedFocus = true;
 			m_bShowBorderWhenInactive = true;
-			l1I11l1I = true;
-			l1lIl1l1II = true;
-			l1I1l11l = new Size(16, 16);
+			m_bFocusOnClick = true;
+			m_bAllowFocusCue = true;
+			m_ImageDrawSize = new Size(16, 16);
 		}
 		#endregion
 
@@ -70,13 +70,13 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>Whether a flat border is drawn while the button is neither hovered nor pressed.</summary>
 		protected internal bool m_bShowBorderWhenInactive;
 		/// <summary>Size the image is drawn at.</summary>
-		internal Size l1I1l11l;
+		internal Size m_ImageDrawSize;
 		/// <summary>Whether a press focuses the button.</summary>
-		internal bool l1I11l1I;
+		internal bool m_bFocusOnClick;
 		/// <summary>Whether the focus cue may be drawn at all.</summary>
-		internal bool l1lIl1l1II;
+		internal bool m_bAllowFocusCue;
 		/// <summary>Whether the button is the default button of its form.</summary>
-		internal bool l11lllll;
+		internal bool m_bIsDefault;
 		/// <summary>Size of the text, set by Measure.</summary>
 		internal Size m_TextSize;
 		private bool m_bNotify;

@@ -67,7 +67,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			if (m_Palette.m_Style3D == Style3D.Light3D)
 			{
-				if (info.l11lllll && enabled)
+				if (info.m_bIsDefault && enabled)
 				{
 					NUIRenderer.DrawBorder3D(g, rect, BorderStyle3D.Flat, table.m_Control.Color, table.m_DarkShadow.Color);
 					rect.Inflate(-1, -1);
@@ -84,7 +84,7 @@ namespace Nevron.UI.WinForm.Controls
 			Color color = !enabled ? table.m_ButtonDisabledDark.Color : (active ? table.m_HoverBorder.Color : table.m_Border.Color);
 			NUIRenderer.DrawBorder3D(g, rect, BorderStyle3D.Flat, table.m_Control.Color, color);
 
-			if (info.l11lllll && enabled)
+			if (info.m_bIsDefault && enabled)
 			{
 				rect.Inflate(-1, -1);
 				NUIRenderer.DrawBorder3D(g, rect, BorderStyle3D.Flat, table.m_Control.Color, table.m_HoverBorder.Color);
@@ -173,7 +173,7 @@ namespace Nevron.UI.WinForm.Controls
 		private static Rectangle GetImageRect(NButtonBaseInfo info)
 		{
 			Rectangle rect = GetPaintRect(info);
-			Size size = info.l1I1l11l;
+			Size size = info.m_ImageDrawSize;
 			ContentAlignment align = info.m_Parent.ImageAlign;
 
 			int x;

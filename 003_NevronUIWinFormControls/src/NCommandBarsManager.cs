@@ -969,7 +969,7 @@ namespace Nevron.UI.WinForm.Controls
 				}
 				// The new palette inherits the current inheritance mode, so a palette assigned
 				// later keeps the setting chosen earlier.
-				value.l1lllI11 = m_Palette.l1lllI11;
+				value.PaletteInheritance = m_Palette.PaletteInheritance;
 				m_Palette = value;
 				this.Refresh();
 			}
@@ -984,11 +984,11 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			get
 			{
-				return this.Palette.l1lllI11;
+				return this.Palette.PaletteInheritance;
 			}
 			set
 			{
-				this.Palette.l1lllI11 = value;
+				this.Palette.PaletteInheritance = value;
 			}
 		}
 		/// <summary>

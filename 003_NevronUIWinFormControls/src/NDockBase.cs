@@ -90,11 +90,11 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			get
 			{	
-				return Palette.l1lllI11;
+				return Palette.PaletteInheritance;
 			}
 			set
 			{	
-				Palette.l1lllI11 = value;
+				Palette.PaletteInheritance = value;
 			}		
 		}
 		[
@@ -118,7 +118,7 @@ namespace Nevron.UI.WinForm.Controls
 					throw new ArgumentException("You may assign a only valid NToolbarDockRenderer to a NToolbarDock!");
 
 				value.m_Palette.Copy(m_Renderer.m_Palette);
-				value.m_Palette.l1lllI11 = m_Renderer.m_Palette.l1lllI11;
+				value.m_Palette.PaletteInheritance = m_Renderer.m_Palette.PaletteInheritance;
 				m_Renderer = value as NToolbarDockRenderer;
 				m_Renderer.m_Parent = this;
 
@@ -142,7 +142,7 @@ namespace Nevron.UI.WinForm.Controls
 				
 				// The new palette inherits the old inheritance setting, and the renderer keeps a
 				// reference to it without copying.
-				value.l1lllI11 = m_Renderer.m_Palette.l1lllI11;
+				value.PaletteInheritance = m_Renderer.m_Palette.PaletteInheritance;
 				m_Renderer.m_Palette = value;
 			
 				Invalidate(true);

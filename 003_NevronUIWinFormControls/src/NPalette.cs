@@ -236,11 +236,6 @@ namespace Nevron.UI.WinForm.Controls
 			get { return PaletteInheritance; }
 			set { PaletteInheritance = value; }
 		}
-		internal PaletteInheritance l1lllI11
-		{
-			get { return PaletteInheritance; }
-			set { PaletteInheritance = value; }
-		}
 		internal Style3D m_Style
 		{
 			get { return m_Style3D; }
@@ -252,14 +247,6 @@ namespace Nevron.UI.WinForm.Controls
 		internal bool m_IsThemed
 		{
 			get { return IsXPThemeEnabled; }
-		}
-		internal bool l1IIIII1l
-		{
-			get { return IsXPThemeEnabled; }
-		}
-		internal ColorScheme l1llll1I
-		{
-			get { return m_ColorScheme; }
 		}
 		#endregion
 

@@ -24,8 +24,8 @@ namespace Nevron.UI.WinForm.Controls
 			SetStyle(ControlStyles.DoubleBuffer, true);
 			SetStyle(ControlStyles.ResizeRedraw, true);
 			m_Renderer = new NPanelBarRenderer(this);
-			l1IIII1Il = new NBandCollection(this);
-			l11IlIl11 = 1;
+			m_Bands = new NBandCollection(this);
+			m_iBorderWidth = 1;
 		}
 		#endregion
 
@@ -63,7 +63,7 @@ namespace Nevron.UI.WinForm.Controls
 		[Browsable(false), DesignerSerializationVisibility(DesignerSerializationVisibility.Hidden)]
 		public NBandCollection Bands
 		{
-			get { return l1IIII1Il; }
+			get { return m_Bands; }
 		}
 		/// <summary>
 		/// Gets or sets the images the band captions show.
@@ -126,14 +126,14 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>
 		public void ArrangeBands()
 		{
-			int y = l11IlIl11;
+			int y = m_iBorderWidth;
 			foreach (Control control in Controls)
 			{
 				NBand band = control as NBand;
 				if (band == null)
 					continue;
 				int height = band.m_State == BandState.Expanded ? band.GetExpandHeight() : band.captionHeight;
-				band.SetBounds(l11IlIl11, y, Width - 2 * l11IlIl11, height);
+				band.SetBounds(m_iBorderWidth, y, Width - 2 * m_iBorderWidth, height);
 				y += height;
 			}
 			Invalidate(true);
@@ -148,7 +148,7 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			base.OnControlAdded(e);
 			if (e.Control is NBand)
-				l1IIII1Il.Add((NBand)e.Control);
+				m_Bands.Add((NBand)e.Control);
 			ArrangeBands();
 		}
 		/// <summary>
@@ -158,7 +158,7 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			base.OnControlRemoved(e);
 			if (e.Control is NBand)
-				l1IIII1Il.Remove((NBand)e.Control);
+				m_Bands.Remove((NBand)e.Control);
 			ArrangeBands();
 		}
 		/// <summary>
@@ -199,9 +199,9 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>The images of the band captions.</summary>
 		internal ImageList m_BandImageList;
 		/// <summary>The bands.</summary>
-		internal NBandCollection l1IIII1Il;
+		internal NBandCollection m_Bands;
 		/// <summary>The width of the border around the bands.</summary>
-		internal int l11IlIl11;
+		internal int m_iBorderWidth;
 		#endregion
 	}
 }

@@ -30,7 +30,7 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			NPanelBar bar = m_Parent as NPanelBar;
 			m_Pen.Color = m_Palette.m_ColorTable.m_Border.Color;
-			for (int i = 0; i < bar.l11IlIl11; i++)
+			for (int i = 0; i < bar.m_iBorderWidth; i++)
 				g.DrawRectangle(m_Pen, i, i, bar.Width - 1 - 2 * i, bar.Height - 1 - 2 * i);
 		}
 		/// <summary>

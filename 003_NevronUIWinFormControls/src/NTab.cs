@@ -66,13 +66,13 @@ namespace Nevron.UI.WinForm.Controls
 		internal object						m_Param;
 		/// <summary>Whether this is the first tab of the strip (set on every layout).</summary>
 		[NonSerialized]
-		internal bool l1l1I111l;
+		internal bool m_bFirst;
 		/// <summary>Whether this is the last tab of the strip (set on every layout).</summary>
 		[NonSerialized]
-		internal bool lI1II11lI;
+		internal bool m_bLast;
 		/// <summary>The measured bounds, before any shrinking.</summary>
 		[NonSerialized]
-		internal Rectangle l111IIIIl;
+		internal Rectangle m_PreferredBounds;
 		/// <summary>Whether the tab paints itself through OnPaint instead of the renderer.</summary>
 		[NonSerialized]
 		internal bool l1ll1IlI;
@@ -81,7 +81,7 @@ namespace Nevron.UI.WinForm.Controls
 		internal bool l11II1ll;
 		/// <summary>Whether the mouse can select and hover the tab.</summary>
 		[NonSerialized]
-		internal bool lIIl1lIl1 = true;
+		internal bool m_bCanSelect = true;
 
 		#endregion
 
@@ -365,7 +365,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Gets whether the mouse can select and hover the tab.
 		/// </summary>
-		internal bool Visible { get { return lIIl1lIl1; } }
+		internal bool Visible { get { return m_bCanSelect; } }
 		/// <summary>
 		/// Gets whether the tab paints itself through OnPaint.
 		/// </summary>

@@ -12,9 +12,9 @@ public class NTabControlPalette : NUIPalette
 	protected internal override void Init()
 	{
 		base.Init();
-		// Theme colors are read only when l1llll1I is zero and l1IIIII1l is set. Otherwise the
+		// Theme colors are read only when m_ColorScheme is zero and IsXPThemeEnabled is set. Otherwise the
 		// base defaults stay.
-		if (l1llll1I != 0 || !l1IIIII1l)
+		if (m_ColorScheme != 0 || !IsXPThemeEnabled)
 		{
 			return;
 		}

@@ -104,7 +104,7 @@ namespace Nevron.UI.WinForm.Controls
 					tab.m_TextSize = text;
 
 					Size image = tab.GetImage() != null ? m_Info.ImageSize : Size.Empty;
-					int spacing = image.IsEmpty ? 0 : NTabStrip.l11Il1II1;
+					int spacing = image.IsEmpty ? 0 : NTabStrip.c_Image_Spacing;
 					int along = 2 * widthPadding + spacing + text.Width + (verticalText ? image.Height : image.Width);
 					int across = 2 * heightPadding + Math.Max(text.Height, verticalText ? image.Width : image.Height);
 
@@ -115,7 +115,7 @@ namespace Nevron.UI.WinForm.Controls
 				}
 
 				tab.OnMeasure(info);
-				tab.l111IIIIl = new Rectangle(Point.Empty, tab.m_Bounds.Size);
+				tab.m_PreferredBounds = new Rectangle(Point.Empty, tab.m_Bounds.Size);
 
 				m_iMaxTabWidth = Math.Max(m_iMaxTabWidth, tab.m_Bounds.Width);
 				m_iMaxTabHeight = Math.Max(m_iMaxTabHeight, tab.m_Bounds.Height);

@@ -239,7 +239,7 @@ namespace Nevron.UI.WinForm.Controls
 			int tabCount = this.m_Tabs.Count;
 			for (int i = 0; i < tabCount; i++)
 			{
-				System.Drawing.Rectangle r = this.m_Tabs[i].l111IIIIl;
+				System.Drawing.Rectangle r = this.m_Tabs[i].m_PreferredBounds;
 				
 				switch (this.m_Info.Align)
 					{
@@ -617,7 +617,7 @@ namespace Nevron.UI.WinForm.Controls
 				size += change;
 
 				// Maximum is the width of a tab header with font
-				size = System.Math.Min(size, tab.l111IIIIl.Width);
+				size = System.Math.Min(size, tab.m_PreferredBounds.Width);
 
 				// Minimum is 3 pixels
 				size = System.Math.Max(3, size);
@@ -651,7 +651,7 @@ namespace Nevron.UI.WinForm.Controls
 				size += change;
 
 				// Maximum is the height of a tab header with font
-				size = System.Math.Min(size, tab.l111IIIIl.Height);
+				size = System.Math.Min(size, tab.m_PreferredBounds.Height);
 				
 				// Minimum is 3 pixels
 				size = System.Math.Max(3, size);
@@ -675,8 +675,8 @@ namespace Nevron.UI.WinForm.Controls
 				// Indices and first/last flags are rewritten from collection order on each call,
 				// so reordering tabs requires calling this again.
 				tab.m_TabIndex = i;
-				tab.l1l1I111l = (i == 0);
-				tab.lI1II11lI = (i == tabCount - 1);
+				tab.m_bFirst = (i == 0);
+				tab.m_bLast = (i == tabCount - 1);
 
 				tab.Update(this.m_Info);
 			}
@@ -831,7 +831,7 @@ namespace Nevron.UI.WinForm.Controls
             bool hasImage = tab.m_ImageRect != System.Drawing.Rectangle.Empty;
             bool shiftSelected = (this.m_Info.Style == TabStyle.Standard) && tab.m_bSelected;
 			System.Drawing.Size imageSize = hasImage ? this.m_Info.ImageSize : System.Drawing.Size.Empty;
-            int imageSpacing = hasImage ? NTabStrip.l11Il1II1 : 0;
+            int imageSpacing = hasImage ? NTabStrip.c_Image_Spacing : 0;
 
             switch (this.m_Info.Align)
             {

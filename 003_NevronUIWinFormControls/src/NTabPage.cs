@@ -14,7 +14,7 @@ namespace Nevron.UI.WinForm.Controls
 	// Represents tab page used in a NTabControl class 
     // ---------------------------------------------------------------------------
     [ToolboxItem(false)]
-    [DesignerAttribute(typeof(l1IIIlII1))]
+    [DesignerAttribute(typeof(NTabPageDesigner))]
     public class NTabPage : Panel, INRendererProvider, INPaletteProvider, INImageListProvider, INUpdateable
 	{
         // The tooltip text
@@ -285,7 +285,7 @@ namespace Nevron.UI.WinForm.Controls
 
 	    // Occultate ImageIndex and update the collection on change
 	    // ---------------------------------------------------------------------------
-	    [Editor(typeof(l1l1IlIlI), typeof(UITypeEditor))]
+	    [Editor(typeof(NTabPageImageIndexEditor), typeof(UITypeEditor))]
         [Category("Nevron.TabPage")]
 	    [Description("Gets or sets the image index for the tabpage.")]
 	    [DefaultValue(-1)]

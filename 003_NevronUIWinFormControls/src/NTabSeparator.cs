@@ -16,7 +16,7 @@ public class NTabSeparator : NTab
         // These inherited flags are fixed here for every separator.
         this.l1ll1IlI = true;
         this.l11II1ll = true;
-        this.lIIl1lIl1 = false;
+        this.m_bCanSelect = false;
         this.m_Style = SeparatorStyle.Space;
     }
     #endregion

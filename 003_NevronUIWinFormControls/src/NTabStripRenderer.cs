@@ -59,7 +59,7 @@ namespace Nevron.UI.WinForm.Controls
 					{
 						textColor = tab.Hovered ? colors.m_HoverText.Color : colors.m_Dark.Color;
 						// a short line between two unselected tabs
-						if (!tab.lI1II11lI)
+						if (!tab.m_bLast)
 						{
 							m_Pen.Color = colors.m_Dark.Color;
 							if (info.Align == TabAlign.Top || info.Align == TabAlign.Bottom)
@@ -128,7 +128,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Paints the panel of the strip buttons: the strip background and its outline.
 		/// </summary>
-		internal void l1lllllll1(Graphics g, Rectangle r, NTabInfo info)
+		internal void DrawButtonPanel(Graphics g, Rectangle r, NTabInfo info)
 		{
 			NTabStrip strip = info != null ? info.Parent : null;
 			if (strip == null)

@@ -121,7 +121,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// The space between a tab image and its text.
 		/// </summary>
-		internal static int l11Il1II1 = 3;
+		internal static int c_Image_Spacing = 3;
 		internal bool m_bShowToolTips;
 		#endregion
 	}

@@ -199,7 +199,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			// The dock area behind the toolbar is repainted only when the background depends on
 			// it. It is also skipped while that dock is suspended.
-			bool paletteDependent = (int)m_Renderer.m_Palette.l1llll1I == 0 && m_Renderer.m_Palette.l1IIIII1l;
+			bool paletteDependent = (int)m_Renderer.m_Palette.m_ColorScheme == 0 && m_Renderer.m_Palette.IsXPThemeEnabled;
 			bool update = paletteDependent || l1l1lIll1l == BackgroundType.Transparent;
 			if (!update) return;
 

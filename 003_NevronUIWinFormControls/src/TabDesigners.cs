@@ -21,14 +21,14 @@ namespace Nevron.UI.WinForm.Controls
 	/// <summary>
 	/// Design-time support of NTabPage: a parent designer, since a page hosts controls.
 	/// </summary>
-	public class l1IIIlII1 : ParentControlDesigner
+	public class NTabPageDesigner : ParentControlDesigner
 	{
 	}
 
 	/// <summary>
 	/// Design-time editor of NTabPage.ImageIndex: picks an image of the page's image list.
 	/// </summary>
-	public class l1l1IlIlI : NCommandImageIndexEditor
+	public class NTabPageImageIndexEditor : NCommandImageIndexEditor
 	{
 	}
 }

@@ -43,7 +43,7 @@ internal class TabStripButtonPanel : Control
 		{
 			Rectangle clientRectangle = base.ClientRectangle;
 			Graphics graphics = e.Graphics;
-			renderer.l1lllllll1(graphics, clientRectangle, m_Parent.m_Layout.OutlineInfo);
+			renderer.DrawButtonPanel(graphics, clientRectangle, m_Parent.m_Layout.OutlineInfo);
 		}
 	}
 
