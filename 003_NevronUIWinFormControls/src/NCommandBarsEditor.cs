@@ -18,16 +18,16 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>
 		public NCommandBarsEditorConfig()
 		{
-			lIl11lIII = true;
-			l1llI1lI = true;
-			l1l1I1IIII = true;
+			m_bShowMenuOptions = true;
+			m_bShowCommandSettings = true;
+			m_bShowTooltips = true;
 		}
 		/// <summary>Whether the menu options button shows.</summary>
-		internal bool lIl11lIII;
+		internal bool m_bShowMenuOptions;
 		/// <summary>Whether the command settings button shows.</summary>
-		internal bool l1llI1lI;
+		internal bool m_bShowCommandSettings;
 		/// <summary>Whether the tooltips check box shows.</summary>
-		internal bool l1l1I1IIII;
+		internal bool m_bShowTooltips;
 	}
 	#endregion
 
@@ -49,14 +49,14 @@ namespace Nevron.UI.WinForm.Controls
 			StartPosition = FormStartPosition.CenterScreen;
 			ClientSize = new Size(620, 400);
 
-			l11IlIl1l = new TabControl();
-			l11IlIl1l.Dock = DockStyle.Fill;
+			m_EditorTabs = new TabControl();
+			m_EditorTabs.Dock = DockStyle.Fill;
 
 			TabPage page = new TabPage("Toolbars");
 			m_ToolbarsPage = new NToolbarCollectionPropertyPage(manager.m_Toolbars);
 			m_ToolbarsPage.Dock = DockStyle.Fill;
 			page.Controls.Add(m_ToolbarsPage);
-			l11IlIl1l.TabPages.Add(page);
+			m_EditorTabs.TabPages.Add(page);
 
 			page = new TabPage("Commands");
 			m_Commands = new ListBox();
@@ -65,25 +65,25 @@ namespace Nevron.UI.WinForm.Controls
 				m_Commands.Items.Add(context);
 			m_Commands.MouseDown += new MouseEventHandler(OnCommandMouseDown);
 			page.Controls.Add(m_Commands);
-			l11IlIl1l.TabPages.Add(page);
+			m_EditorTabs.TabPages.Add(page);
 
 			page = new TabPage("Options");
-			lIl1I111l = CreateButton("&Menu options...", 10, new EventHandler(OnMenuOptions));
-			lI11ll1I1 = CreateButton("&Command settings...", 45, new EventHandler(OnCommandSettings));
-			l11l1IIII = new CheckBox();
-			l11l1IIII.Text = "Show &tooltips on toolbars";
-			l11l1IIII.Bounds = new Rectangle(10, 82, 250, 24);
-			l11l1IIII.Checked = manager.m_Toolbars.Count == 0 || manager.m_Toolbars[0].ShowTooltips;
-			l11l1IIII.CheckedChanged += new EventHandler(OnShowTooltips);
-			page.Controls.Add(lIl1I111l);
-			page.Controls.Add(lI11ll1I1);
-			page.Controls.Add(l11l1IIII);
-			l11IlIl1l.TabPages.Add(page);
+			m_MenuOptionsButton = CreateButton("&Menu options...", 10, new EventHandler(OnMenuOptions));
+			m_CommandSettingsButton = CreateButton("&Command settings...", 45, new EventHandler(OnCommandSettings));
+			m_ShowTooltipsCheck = new CheckBox();
+			m_ShowTooltipsCheck.Text = "Show &tooltips on toolbars";
+			m_ShowTooltipsCheck.Bounds = new Rectangle(10, 82, 250, 24);
+			m_ShowTooltipsCheck.Checked = manager.m_Toolbars.Count == 0 || manager.m_Toolbars[0].ShowTooltips;
+			m_ShowTooltipsCheck.CheckedChanged += new EventHandler(OnShowTooltips);
+			page.Controls.Add(m_MenuOptionsButton);
+			page.Controls.Add(m_CommandSettingsButton);
+			page.Controls.Add(m_ShowTooltipsCheck);
+			m_EditorTabs.TabPages.Add(page);
 
-			lIll11Il1 = new NPropertyPage();
-			lIll11Il1.Dock = DockStyle.Right;
-			lIll11Il1.Width = 230;
-			lIll11Il1.EditObject(null);
+			m_PropertyPage = new NPropertyPage();
+			m_PropertyPage.Dock = DockStyle.Right;
+			m_PropertyPage.Width = 230;
+			m_PropertyPage.EditObject(null);
 
 			NButton close = new NButton();
 			close.Text = "Close";
@@ -96,8 +96,8 @@ namespace Nevron.UI.WinForm.Controls
 			buttons.Size = new Size(ClientSize.Width, 37);
 			buttons.Controls.Add(close);
 
-			Controls.Add(l11IlIl1l);
-			Controls.Add(lIll11Il1);
+			Controls.Add(m_EditorTabs);
+			Controls.Add(m_PropertyPage);
 			Controls.Add(buttons);
 			NUIManager.ApplyPalette(this, manager.m_Palette);
 		}
@@ -157,21 +157,21 @@ namespace Nevron.UI.WinForm.Controls
 		private void OnShowTooltips(object sender, EventArgs e)
 		{
 			for (int i = 0; i < m_Manager.m_Toolbars.Count; i++)
-				m_Manager.m_Toolbars[i].ShowTooltips = l11l1IIII.Checked;
+				m_Manager.m_Toolbars[i].ShowTooltips = m_ShowTooltipsCheck.Checked;
 		}
 		#endregion
 
 		#region Fields
 		internal NCommandBarsManager m_Manager;
 		/// <summary>The pages of the editor: toolbars, commands, options.</summary>
-		internal TabControl l11IlIl1l;
+		internal TabControl m_EditorTabs;
 		internal NToolbarCollectionPropertyPage m_ToolbarsPage;
 		internal ListBox m_Commands;
 		/// <summary>The properties of the command clicked on a bar.</summary>
-		internal NPropertyPage lIll11Il1;
-		internal NButton lIl1I111l;
-		internal NButton lI11ll1I1;
-		internal CheckBox l11l1IIII;
+		internal NPropertyPage m_PropertyPage;
+		internal NButton m_MenuOptionsButton;
+		internal NButton m_CommandSettingsButton;
+		internal CheckBox m_ShowTooltipsCheck;
 		#endregion
 	}
 	#endregion

@@ -16,7 +16,7 @@ namespace Nevron.UI.WinForm.Controls
     [DefaultProperty("ImageList")]
     [ToolboxBitmap(typeof(NCommandBarsManager), "Resources.ToolboxBitmaps.NCommandBarsManager.bmp")]
     [LicenseProvider(typeof(l11IIIII))]
-    [Designer(typeof(lI11III1I))]
+    [Designer(typeof(NCommandBarsManagerDesigner))]
 	public class NCommandBarsManager : Component, 
         INImageListProvider, 
 		INPaletteProvider, 
@@ -130,12 +130,12 @@ namespace Nevron.UI.WinForm.Controls
 			// In extender-provider mode the third editor tab is removed, so the tab order of the
 			// editor form must keep that page at index 2.
 			if(m_bExtenderProvider) 
-				this.m_wndEditorForm.l11IlIl1l.TabPages.RemoveAt(2);
+				this.m_wndEditorForm.m_EditorTabs.TabPages.RemoveAt(2);
 			else
 			{
-				this.m_wndEditorForm.lIl1I111l.Visible = m_EditorConfig.lIl11lIII;
-				this.m_wndEditorForm.lI11ll1I1.Visible = m_EditorConfig.l1llI1lI;
-				this.m_wndEditorForm.l11l1IIII.Visible = m_EditorConfig.l1l1I1IIII;
+				this.m_wndEditorForm.m_MenuOptionsButton.Visible = m_EditorConfig.m_bShowMenuOptions;
+				this.m_wndEditorForm.m_CommandSettingsButton.Visible = m_EditorConfig.m_bShowCommandSettings;
+				this.m_wndEditorForm.m_ShowTooltipsCheck.Visible = m_EditorConfig.m_bShowTooltips;
 			}
 			//allow dropping on the toolbars and leave any active toolbar loop
 			foreach(NToolbar tb in this.m_Toolbars)
@@ -253,7 +253,7 @@ namespace Nevron.UI.WinForm.Controls
 			if (this.m_ParentControl == null) 
 				return;
 
-			if(NUIManager.lI1I11lI1)
+			if(NUIManager.m_bSuspendHostLayout)
 			{
 				NControlHelper.BeginUpdate(this.m_ParentControl);
 			}
@@ -265,7 +265,7 @@ namespace Nevron.UI.WinForm.Controls
 				dock.UpdateRows(false);
 			}
 
-			if(NUIManager.lI1I11lI1)
+			if(NUIManager.m_bSuspendHostLayout)
 			{
 				NControlHelper.EndUpdate(this.m_ParentControl, true);
 			}
@@ -413,9 +413,9 @@ namespace Nevron.UI.WinForm.Controls
 			this.m_bDisposed = true;
 			if(disposing)
 			{
-				// NUIManager.lIIIl1I1l skips unregistering and skips disposing toolbars and docks;
+				// NUIManager.m_bSkipDisposeCleanup skips unregistering and skips disposing toolbars and docks;
 				// the keyboard listener is always removed.
-				if(!NUIManager.lIIIl1I1l)
+				if(!NUIManager.m_bSkipDisposeCleanup)
 					NUIManager.UnregisterComponent(this);
 
 				NKeyboardManager.Instance.RemoveListener(this);
@@ -428,7 +428,7 @@ namespace Nevron.UI.WinForm.Controls
 					this.m_arrImageLists.Clear();
 
 				//free the toolbars and the docks
-				if(!NUIManager.lIIIl1I1l)
+				if(!NUIManager.m_bSkipDisposeCleanup)
 				{
 					this.m_Toolbars.Dispose();
 					this.DisposeDocks();
@@ -720,7 +720,7 @@ namespace Nevron.UI.WinForm.Controls
 		internal void SetParent()
 		{
 			//update
-			if(this.m_ParentControl != null && NUIManager.lI1I11lI1)
+			if(this.m_ParentControl != null && NUIManager.m_bSuspendHostLayout)
 				NControlHelper.BeginUpdate(this.m_ParentControl);
 
 			//always reassign parent
@@ -736,7 +736,7 @@ namespace Nevron.UI.WinForm.Controls
 			this.m_Toolbars.BindToolbars(false);
 
 			//update
-			if(this.m_ParentControl != null && NUIManager.lI1I11lI1)
+			if(this.m_ParentControl != null && NUIManager.m_bSuspendHostLayout)
 				NControlHelper.EndUpdate(this.m_ParentControl, true);
 		}
 		
@@ -771,7 +771,7 @@ namespace Nevron.UI.WinForm.Controls
 			if(this.m_wndEditorForm == null) 
                 return;
 
-			this.m_wndEditorForm.lIll11Il1.EditObject(comm);
+			this.m_wndEditorForm.m_PropertyPage.EditObject(comm);
 		}
 		internal void HideDroppedItems(bool bFocus)
 		{
@@ -799,7 +799,7 @@ namespace Nevron.UI.WinForm.Controls
 
             m_MouseDownCommand.l1l1I11I11 = false;
 			if(this.m_wndEditorForm != null && !m_bExtenderProvider)
-				this.m_wndEditorForm.lIll11Il1.EditObject(null);
+				this.m_wndEditorForm.m_PropertyPage.EditObject(null);
 			NCommandParent parent = this.m_MouseDownCommand.m_Parent;
 
 			if(parent == null)

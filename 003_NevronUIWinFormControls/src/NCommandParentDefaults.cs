@@ -59,52 +59,17 @@ namespace Nevron.UI.WinForm.Controls
 
 		#region Second names
 		internal NCommandCollection m_CommandIndex { get { return m_Commands; } }
-		internal CommandLayout l11l11I1
-		{
-			get { return m_CommandLayout; }
-			set { m_CommandLayout = value; }
-		}
-		internal BackgroundType l1l1lIll1l
-		{
-			get { return m_BackgroundType; }
-			set { m_BackgroundType = value; }
-		}
-		internal bool lIllI1llI
-		{
-			get { return m_bShowGrip; }
-			set { m_bShowGrip = value; }
-		}
 		internal bool m_bHasGripper { get { return m_bShowGrip; } }
-		internal bool l1II11
-		{
-			get { return m_bHasCaption; }
-			set { m_bHasCaption = value; }
-		}
 		internal bool m_bCaption { get { return m_bHasCaption; } }
 		internal bool m_ShowCaption { get { return m_bHasCaption; } }
 		internal int m_CaptionHeight { get { return m_CaptionMargin; } }
 		internal Size m_iImageSize { get { return m_DefaultImageSize; } }
 		internal Size m_iCommandSize { get { return m_DefaultCommandSize; } }
 		internal CommandStyle m_ChildCommandStyle { get { return m_CommandStyle; } }
-		internal bool l1l1IlII1
-		{
-			get { return m_bHasBorder; }
-			set { m_bHasBorder = value; }
-		}
 		internal int SuspendLevel
 		{
 			get { return m_CheckPendantsContextLevel; }
 			set { m_CheckPendantsContextLevel = value; }
-		}
-		internal NCommandBarsManager lI1l1IlII
-		{
-			get { return m_Manager; }
-			set { m_Manager = value; }
-		}
-		internal bool lI1I1ll
-		{
-			get { return m_bAllowReset; }
-			set { m_bAllowReset = value; }
 		}
 		/// <summary>
 		/// Thickness of the gripper.
@@ -117,7 +82,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Whether the layout of the commands is frozen.
 		/// </summary>
-		internal bool lI1II11I1;
+		internal bool m_bLayoutFrozen;
 		#endregion
 	}
 }

@@ -20,14 +20,14 @@ namespace Nevron.UI.WinForm.Controls
 	/// <summary>
 	/// Design-time support of NDockingToolbar: a plain control designer.
 	/// </summary>
-	public class lIIl1I11 : ControlDesigner
+	public class NDockingToolbarDesigner : ControlDesigner
 	{
 	}
 
 	/// <summary>
 	/// Design-time support of NCommandBarsManager: a plain component designer.
 	/// </summary>
-	public class lI11III1I : ComponentDesigner
+	public class NCommandBarsManagerDesigner : ComponentDesigner
 	{
 	}
 

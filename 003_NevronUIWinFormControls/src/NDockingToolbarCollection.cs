@@ -176,12 +176,12 @@ namespace Nevron.UI.WinForm.Controls
 				dock.AddRow(row);
 			}
 			toolbar.m_DockStyle = dock.Dock;
-			toolbar.lIllI1llI = toolbar.HasGripper;
-			toolbar.l1II11 = false;
+			toolbar.m_bShowGrip = toolbar.HasGripper;
+			toolbar.m_bHasCaption = false;
 			if (toolbar is NMenuBar)
-				toolbar.l11l11I1 = dock.Horizontal ? CommandLayout.HorizontalWrapping : CommandLayout.VerticalWrapping;
+				toolbar.m_CommandLayout = dock.Horizontal ? CommandLayout.HorizontalWrapping : CommandLayout.VerticalWrapping;
 			else
-				toolbar.l11l11I1 = dock.Horizontal ? CommandLayout.HorizontalSingleRow : CommandLayout.VerticalSingleColumn;
+				toolbar.m_CommandLayout = dock.Horizontal ? CommandLayout.HorizontalSingleRow : CommandLayout.VerticalSingleColumn;
 			row.AppendToolbar(toolbar);
 			dock.SuspendLevel++;
 			if (toolbar.Parent != dock)
@@ -218,8 +218,8 @@ namespace Nevron.UI.WinForm.Controls
 		}
 		private void Bind(NDockingToolbar toolbar)
 		{
-			if (toolbar.lI1l1IlII == null)
-				toolbar.lI1l1IlII = m_Bar;
+			if (toolbar.m_Manager == null)
+				toolbar.m_Manager = m_Bar;
 			if (m_Bar == null || m_Bar.m_ParentControl == null || toolbar.m_DockStyle == DockStyle.None)
 				return;
 			NToolbarDock dock = m_Bar.GetDock(toolbar.m_DockStyle);

@@ -54,7 +54,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			NMenuBar parent = m_Parent as NMenuBar;
 		
-			bool vertical = (parent.l11l11I1 == CommandLayout.VerticalWrapping);
+			bool vertical = (parent.m_CommandLayout == CommandLayout.VerticalWrapping);
 			Size double_height = parent.Size;
 			Rectangle rect = m_State.m_Bounds;
 

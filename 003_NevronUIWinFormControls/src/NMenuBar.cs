@@ -225,8 +225,8 @@ namespace Nevron.UI.WinForm.Controls
 			{
 				// When the nested member is present, the form is taken from it. Otherwise the
 				// owner chain is followed up to the top-level form that owns this bar's form.
-				if(this.lI1l1IlII != null && this.lI1l1IlII.m_ParentControl != null)
-					return this.lI1l1IlII.m_ParentControl.FindForm();
+				if(this.m_Manager != null && this.m_Manager.m_ParentControl != null)
+					return this.m_Manager.m_ParentControl.FindForm();
 				
 				Form frm = this.FindForm();
 				if(frm == null)
@@ -269,12 +269,12 @@ namespace Nevron.UI.WinForm.Controls
 
 			int mainLineHeight = 1;
 
-			if(this.l1II11)
+			if(this.m_bHasCaption)
 			{
 				mainLineHeight += this.m_CaptionMargin;
 			}
 
-			switch(this.l11l11I1)
+			switch(this.m_CommandLayout)
 			{
 				case CommandLayout.HorizontalWrapping:
 					if(this.m_DockStyle != DockStyle.None)
@@ -364,7 +364,7 @@ namespace Nevron.UI.WinForm.Controls
 			// If the row is empty just add the toolbar to it
 			if(row.m_Toolbars.Count == 0)
 			{
-				this.lI1l1IlII.m_Toolbars.DockToolbar(dock,this,row,false);
+				this.m_Manager.m_Toolbars.DockToolbar(dock,this,row,false);
 			}
 			else
 			{
@@ -376,7 +376,7 @@ namespace Nevron.UI.WinForm.Controls
 				row = new NToolbarRow(dock);
 				dock.AddRow(row,index);
 				
-				this.lI1l1IlII.m_Toolbars.DockToolbar(dock,this,row,false);
+				this.m_Manager.m_Toolbars.DockToolbar(dock,this,row,false);
 			}
 					
 			// resize to preffered size
@@ -440,13 +440,13 @@ namespace Nevron.UI.WinForm.Controls
 			base.MakeFloating (pt,undocking);
 			// A floating bar draws its own background, while a docked bar is transparent over the
 			// dock.
-			this.l1l1lIll1l = BackgroundType.ControlSpecific;
+			this.m_BackgroundType = BackgroundType.ControlSpecific;
 		}
 
 		protected internal override void MakeDocked(bool restoreRow)
 		{	
 			base.MakeDocked (restoreRow);
-			this.l1l1lIll1l = BackgroundType.Transparent;
+			this.m_BackgroundType = BackgroundType.Transparent;
 		}
 
 		/// <summary>
@@ -456,7 +456,7 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			// Dispose
 			base.PerformDispose ();
-			NUIManager.lI11Il.Remove(this);
+			NUIManager.s_MenuTargets.Remove(this);
 
 			// Reset variables
 			this.m_MdiForm = null;

@@ -411,12 +411,12 @@ namespace Nevron.UI.WinForm.Controls
 		/// </summary>
 		public void Restore(bool restoreRow)
 		{
-			NCommandBarsManager manager = m_Bar.lI1l1IlII;
+			NCommandBarsManager manager = m_Bar.m_Manager;
 			m_Bar.m_DockStyle = m_Dock;
-			m_Bar.lIllI1llI = m_Bar.HasGripper;
-			m_Bar.l11l11I1 = (m_Dock == DockStyle.Left || m_Dock == DockStyle.Right) ? CommandLayout.VerticalSingleColumn : CommandLayout.HorizontalSingleRow;
+			m_Bar.m_bShowGrip = m_Bar.HasGripper;
+			m_Bar.m_CommandLayout = (m_Dock == DockStyle.Left || m_Dock == DockStyle.Right) ? CommandLayout.VerticalSingleColumn : CommandLayout.HorizontalSingleRow;
 			if (m_Bar is NMenuBar)
-				m_Bar.l11l11I1 = (m_Dock == DockStyle.Left || m_Dock == DockStyle.Right) ? CommandLayout.VerticalWrapping : CommandLayout.HorizontalWrapping;
+				m_Bar.m_CommandLayout = (m_Dock == DockStyle.Left || m_Dock == DockStyle.Right) ? CommandLayout.VerticalWrapping : CommandLayout.HorizontalWrapping;
 			if (manager == null)
 				return;
 			NToolbarDock dock = manager.GetDock(m_Dock);

@@ -58,8 +58,8 @@ namespace Nevron.UI.WinForm.Controls
 			FillAddRemoveMenu();
 			FillHiddenMenu();
 
-			if(m_Parent.lI1l1IlII != null)
-				m_CustomizeCommand.m_bEnabled = m_Parent.lI1l1IlII.m_bAllowCustomize;
+			if(m_Parent.m_Manager != null)
+				m_CustomizeCommand.m_bEnabled = m_Parent.m_Manager.m_bAllowCustomize;
 
 			base.ShowMenu(animate);		
 		}
@@ -133,7 +133,7 @@ namespace Nevron.UI.WinForm.Controls
 			Rectangle rect;
 			int width = 1;
 
-			if(m_Parent.lIllI1llI)
+			if(m_Parent.m_bShowGrip)
 				width += m_Parent.m_GripperSize;
 
 			for(int i = 0; i < count; i++)
@@ -184,7 +184,7 @@ namespace Nevron.UI.WinForm.Controls
 			Rectangle rect;
 			int height = 1;
 
-			if(m_Parent.lIllI1llI)
+			if(m_Parent.m_bShowGrip)
 				height += m_Parent.m_GripperSize;
 
 			for(int i = 0; i < count; i++)
@@ -218,10 +218,10 @@ namespace Nevron.UI.WinForm.Controls
 		internal void Update()
 		{
 			// While the parent flag is set, the layout and the path are left untouched.
-			if(m_Parent.lI1II11I1)
+			if(m_Parent.m_bLayoutFrozen)
 				return;
 
-			switch(m_Parent.l11l11I1)
+			switch(m_Parent.m_CommandLayout)
 			{
 				case CommandLayout.HorizontalSingleRow:
 					ArrangeHorizontally();
@@ -294,7 +294,7 @@ namespace Nevron.UI.WinForm.Controls
 			}
 
 			// Reset Toolbar is appended only when the parent allows it.
-			if(!m_Parent.lI1I1ll)
+			if(!m_Parent.m_bAllowReset)
 				return;
 
 			command2 = new NCommand();
@@ -308,7 +308,7 @@ namespace Nevron.UI.WinForm.Controls
 			if(m_Parent == null)
 				return;
 
-			switch(m_Parent.l11l11I1)
+			switch(m_Parent.m_CommandLayout)
 			{
 				// Wrapping layouts never overflow, so the hidden flags are cleared and no list is
 				// built.
@@ -482,10 +482,10 @@ namespace Nevron.UI.WinForm.Controls
 
 		private void OnCustomize(object sender, CommandEventArgs e)
 		{
-			if(m_Parent.lI1l1IlII == null)
+			if(m_Parent.m_Manager == null)
 				return;
 		
-			m_Parent.lI1l1IlII.ShowEditor();
+			m_Parent.m_Manager.ShowEditor();
 		}
 		private void OnHiddenCommandClick(object sender, CommandEventArgs e)
 		{

@@ -74,12 +74,12 @@ namespace Nevron.UI.WinForm.Controls
 		/// When set, the command bars manager suspends the layout of its host while it sets up
 		/// its docks.
 		/// </summary>
-		internal static bool lI1I11lI1 = true;
+		internal static bool m_bSuspendHostLayout = true;
 		/// <summary>
 		/// When set, a disposed command bars manager neither unregisters itself nor disposes its
 		/// toolbars and docks.
 		/// </summary>
-		internal static bool lIIIl1I1l;
+		internal static bool m_bSkipDisposeCleanup;
 		#endregion
 	}
 }

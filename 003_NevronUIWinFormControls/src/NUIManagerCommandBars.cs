@@ -52,7 +52,7 @@ namespace Nevron.UI.WinForm.Controls
 			if (form == null)
 				return null;
 
-			foreach (INMdiMenuTarget target in lI11Il)
+			foreach (INMdiMenuTarget target in s_MenuTargets)
 			{
 				if (target.Form == form)
 					return target;
@@ -66,7 +66,7 @@ namespace Nevron.UI.WinForm.Controls
 				if (menu == null)
 					continue;
 
-				lI11Il.Add(menu);
+				s_MenuTargets.Add(menu);
 				return menu;
 			}
 			return null;
@@ -77,7 +77,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// The menu targets found for forms; a menu bar leaves it when disposed.
 		/// </summary>
-		internal static ArrayList lI11Il = new ArrayList();
+		internal static ArrayList s_MenuTargets = new ArrayList();
 		private static ArrayList s_Managers = new ArrayList();
 		private static NGlobalMenuOptions s_MenuOptions = new NGlobalMenuOptions();
 		#endregion

@@ -12,7 +12,7 @@ namespace Nevron.UI.WinForm.Controls
 	/// <summary>
 	/// This class defines a docking toolbar object.
 	/// </summary>
-	[DesignerAttribute(typeof(lIIl1I11))]
+	[DesignerAttribute(typeof(NDockingToolbarDesigner))]
 	[ToolboxItemAttribute(false)]
 	public class NDockingToolbar : NToolbar, INDockingControl, INShortcutProvider, INSerializable
 	{	
@@ -55,7 +55,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <param name="manager">Command bar manager to attach the current instance to.</param>
 		public NDockingToolbar(NCommandBarsManager manager)
 		{
-			lI1l1IlII = manager;						
+			m_Manager = manager;						
 		}
 		/// <summary>
 		/// Creates a new instance of the class.
@@ -74,9 +74,9 @@ namespace Nevron.UI.WinForm.Controls
 		{
 			base.PerformDispose();
 
-			if (lI1l1IlII != null)
+			if (m_Manager != null)
 			{
-				lI1l1IlII.RemoveDisposedToolbar(this);
+				m_Manager.RemoveDisposedToolbar(this);
 			}
 
 			// A floating toolbar owns its floating window. The toolbar is removed from the window
@@ -127,8 +127,8 @@ namespace Nevron.UI.WinForm.Controls
 			m_iPrefferedRowIndex						=	-1;
 			m_bGripperVisible						=	true;
 
-			l1l1lIll1l						= BackgroundType.ControlSpecific;
-			l1l1IlII1						= true;	
+			m_BackgroundType						= BackgroundType.ControlSpecific;
+			m_bHasBorder						= true;	
 
 			m_Shortcut						= new NShortcut(Keys.None, Keys.None);
 
@@ -146,7 +146,7 @@ namespace Nevron.UI.WinForm.Controls
 			m_bAllowHide						=	true;
 			m_bAllowDelete						=	true;
 			m_bAllowRename						=	true;
-			lI1I1ll							=	true;
+			m_bAllowReset							=	true;
 			m_DockedInfo						=	new NDockedState(this);
 			m_FloatingInfo						=	new NFloatingState(this);
 			#endregion
@@ -200,7 +200,7 @@ namespace Nevron.UI.WinForm.Controls
 			// The dock area behind the toolbar is repainted only when the background depends on
 			// it. It is also skipped while that dock is suspended.
 			bool paletteDependent = (int)m_Renderer.m_Palette.m_ColorScheme == 0 && m_Renderer.m_Palette.IsXPThemeEnabled;
-			bool update = paletteDependent || l1l1lIll1l == BackgroundType.Transparent;
+			bool update = paletteDependent || m_BackgroundType == BackgroundType.Transparent;
 			if (!update) return;
 
 			if (m_ToolbarRow == null || m_ToolbarRow.m_ToolbarDock.SuspendLevel > 0) return;
@@ -225,11 +225,11 @@ namespace Nevron.UI.WinForm.Controls
 			// The extra space depends on the layout: gripper and caption sizes are added, plus
 			// fixed margins of 2 or 3 pixels. The pendant command extends the length in the single
 			// row and single column layouts only.
-			switch (l11l11I1)
+			switch (m_CommandLayout)
 			{
 				case CommandLayout.HorizontalSingleRow:
-					if (lIllI1llI) x += m_GripperSize;
-					if (l1II11) y += m_CaptionMargin;
+					if (m_bShowGrip) x += m_GripperSize;
+					if (m_bHasCaption) y += m_CaptionMargin;
 					size.Width = Math.Max(m_MinSize.Width, size.Width + x + 2);
 					size.Height += y + 3;					
 					if (m_bHasPendantCommand)
@@ -238,14 +238,14 @@ namespace Nevron.UI.WinForm.Controls
 					}
 					break;					
 				case CommandLayout.HorizontalWrapping:			
-					if (lIllI1llI) x += m_GripperSize;
-					if (l1II11) y += m_CaptionMargin;
+					if (m_bShowGrip) x += m_GripperSize;
+					if (m_bHasCaption) y += m_CaptionMargin;
 					size.Width = Math.Max(m_MinSize.Width, size.Width + x + 1);
 					size.Height += y + 1;						
 					break;					
 				case CommandLayout.VerticalSingleColumn:
-					if (lIllI1llI) y += m_GripperSize;
-					if (l1II11) y += m_CaptionMargin;					
+					if (m_bShowGrip) y += m_GripperSize;
+					if (m_bHasCaption) y += m_CaptionMargin;					
 					size.Width += x + 3;					
 					size.Height = Math.Max(m_MinSize.Height, size.Height + y + 2);					
 					if (m_bHasPendantCommand)
@@ -304,7 +304,7 @@ namespace Nevron.UI.WinForm.Controls
 
 			// A wrapping layout decides its own size, so it is arranged before sizing. The other
 			// layouts are sized first and then arranged within that size.
-			switch (l11l11I1)
+			switch (m_CommandLayout)
 			{
 				case CommandLayout.HorizontalWrapping:
 					m_Layout.Arrange();
@@ -342,7 +342,7 @@ namespace Nevron.UI.WinForm.Controls
 			#region DroppedDown
 			// An open drop-down is closed and reopened so that it follows the command's new
 			// position. A dropped-down pendant command is left as it is.
-			if (lI1l1IlII == null || !NCommandBarsManager.m_bReopenDroppedDown) return;
+			if (m_Manager == null || !NCommandBarsManager.m_bReopenDroppedDown) return;
 			
 			
 			command = m_Commands[CommandState.DroppedDown] as NCommand;
@@ -403,7 +403,7 @@ namespace Nevron.UI.WinForm.Controls
 			base.OnDragEnter(e);
 			// Drop-downs open on other toolbars of the manager are closed when a drag enters this
 			// one.
-			foreach(NToolbar toolbar in lI1l1IlII.m_Toolbars)
+			foreach(NToolbar toolbar in m_Manager.m_Toolbars)
 			{
 				if (toolbar != this)
 				{
@@ -467,8 +467,8 @@ namespace Nevron.UI.WinForm.Controls
 
 					// The message is consumed here and never reaches the base handler, so the
 					// default right-click processing does not run.
-					if (lI1l1IlII != null && !m_DragDropTool.IsDragging())
-						lI1l1IlII.m_Toolbars.ShowContextMenu();				
+					if (m_Manager != null && !m_DragDropTool.IsDragging())
+						m_Manager.m_Toolbars.ShowContextMenu();				
 					return;
 				}
 			}			
@@ -529,7 +529,7 @@ namespace Nevron.UI.WinForm.Controls
 		[NObfuscatorVisibleAttribute(false)]     
 		protected override bool ShouldSerializeBackgroundType()
 		{
-			return (l1l1lIll1l == BackgroundType.ControlSpecific) ? false : true;
+			return (m_BackgroundType == BackgroundType.ControlSpecific) ? false : true;
 		}
 		/// <summary>
 		/// Does property HasBorder needs to be serialized.
@@ -539,7 +539,7 @@ namespace Nevron.UI.WinForm.Controls
 		protected override bool ShouldSerializeHasBorder()
 		{
 			bool defaultValue = true;
-			return (l1l1IlII1 == defaultValue) ? false : true;
+			return (m_bHasBorder == defaultValue) ? false : true;
 		}		
 		#endregion
 	
@@ -795,7 +795,7 @@ namespace Nevron.UI.WinForm.Controls
 				// added.
 				if (m_DockStyle == value) return;
 
-				if (lI1l1IlII == null || lI1l1IlII.m_Toolbars.IndexOf(this) == -1)
+				if (m_Manager == null || m_Manager.m_Toolbars.IndexOf(this) == -1)
 				{
 					m_DockStyle = value;
 					return;
@@ -804,7 +804,7 @@ namespace Nevron.UI.WinForm.Controls
 
 				// Floating is refused outright while the manager flag is off. All other styles
 				// pass through MoveToDock and its per-edge checks.
-				if (value == DockStyle.None && !lI1l1IlII.m_bAllowFloating) return;
+				if (value == DockStyle.None && !m_Manager.m_bAllowFloating) return;
 				MoveToDock(value);
 			}
 		}
@@ -889,7 +889,7 @@ namespace Nevron.UI.WinForm.Controls
 				m_iPrefferedRowIndex = value;				
 
 				if (value < 0) return;
-				if (lI1l1IlII == null || !lI1l1IlII.m_bAllowFloating) return;
+				if (m_Manager == null || !m_Manager.m_bAllowFloating) return;
 				// This compares the current actual row with the requested one, so there is no move
 				// when the toolbar is already there.
 				if (RowIndex == value)		return;
@@ -1140,7 +1140,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// allow hide is false.</param>
 		protected internal virtual void MakeFloating(Point pt , bool undocking)
 		{			
-			if (lI1l1IlII == null) return;
+			if (m_Manager == null) return;
 						
 			SizeF oldSize = Size;
 
@@ -1155,18 +1155,18 @@ namespace Nevron.UI.WinForm.Controls
 			// A floating toolbar always wraps its commands, has no gripper and gets a caption.
 			// This has to be set before the close command is created, because that command is only
 			// added when the caption flag is set.
-			l11l11I1				= CommandLayout.HorizontalWrapping;
-			lIllI1llI				= false;
-			l1II11					= true;
+			m_CommandLayout				= CommandLayout.HorizontalWrapping;
+			m_bShowGrip				= false;
+			m_bHasCaption					= true;
 
 			CreateCaptionCommands();
 			UpdateCommandVisibility(false);
 
 			// The manager is told about the change before the floating window exists. A value of
 			// false is passed while undocking.
-			lI1l1IlII.m_Toolbars.UndockToolbar(this,!undocking);
+			m_Manager.m_Toolbars.UndockToolbar(this,!undocking);
 
-			NFloatingWindow floatingWindow = new NFloatingWindow(lI1l1IlII.m_ParentControl.FindForm() , this);
+			NFloatingWindow floatingWindow = new NFloatingWindow(m_Manager.m_ParentControl.FindForm() , this);
 		
 			// A saved floating position wins over the requested point, except while undocking.
 			// After that comes the FloatingLocation property, and the point passed in is used only
@@ -1209,7 +1209,7 @@ namespace Nevron.UI.WinForm.Controls
 			floatingWindow.Controls.Remove(this);
 			floatingWindow.Dispose();
 
-			l1II11 = false;			
+			m_bHasCaption = false;			
 
 			// The docked state saved by MakeFloating is restored. With restoreRow set to true, the
 			// toolbar goes back to its original row or column.
@@ -1227,7 +1227,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <param name="dock">Dock to be dropped upon.</param>
 		protected internal virtual void DropOnDock(NToolbarDock dock)
 		{		
-			if (lI1l1IlII == null) return;
+			if (m_Manager == null) return;
             
             Point pt = dock.PointToClient( MousePosition );
 
@@ -1266,7 +1266,7 @@ namespace Nevron.UI.WinForm.Controls
 			int index = row.GetDropIndex();		
 			
             m_DockStyle = dock.Dock;
-			lI1l1IlII.m_Toolbars.DockToolbar(dock , this , row , false );
+			m_Manager.m_Toolbars.DockToolbar(dock , this , row , false );
 			m_ToolbarRow.MoveToolbar(this , index);	
 		}
 		#endregion
@@ -1380,7 +1380,7 @@ namespace Nevron.UI.WinForm.Controls
 			
 			// The close command is created only when there is a caption and hiding is allowed.
 			// With AllowHide set to false, a floating toolbar has no close button.
-			if (!l1II11 || !m_bAllowHide) return;
+			if (!m_bHasCaption || !m_bAllowHide) return;
 
 			NCaptionCloseCommand closeCommand = new NCaptionCloseCommand();
 			
@@ -1522,12 +1522,12 @@ namespace Nevron.UI.WinForm.Controls
 				MakeDocked(false); 							
 			}
 			m_DockStyle = style;
-			if (lI1l1IlII.m_Toolbars.IndexOf(this) == -1) return;
+			if (m_Manager.m_Toolbars.IndexOf(this) == -1) return;
 
 			// Removing and then re-adding the toolbar makes the manager place it on the dock that
 			// matches the new style.
-			lI1l1IlII.m_Toolbars.Remove(this);					
-			lI1l1IlII.m_Toolbars.Add(this);
+			m_Manager.m_Toolbars.Remove(this);					
+			m_Manager.m_Toolbars.Add(this);
 		}
 
 		#endregion

@@ -206,7 +206,7 @@ namespace Nevron.UI.WinForm.Controls.Tests
 				Assert.Equal(2, list.Items.Count);
 				Assert.Equal(4, ((ImageList)Get(page, "m_ImageList")).Images.Count);
 				Call(manager, "OnMouseDownOnCommand", save);
-				Assert.Same(save, ((PropertyGrid)Get(Get(editor, "lIll11Il1"), "m_Grid")).SelectedObject);
+				Assert.Same(save, ((PropertyGrid)Get(Get(editor, "m_PropertyPage"), "m_Grid")).SelectedObject);
 
 				NListBoxItem item = list.Items[0].Object == bar ? list.Items[0] : list.Items[1];
 				Call(list, "ToggleChecked", item);
