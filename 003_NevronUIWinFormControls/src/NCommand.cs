@@ -1511,16 +1511,6 @@ namespace Nevron.UI.WinForm.Controls
 		internal NCommandCollection m_arrCommands { get { return m_Commands; } }
 		internal CommandMeaning m_Meaning { get { return m_CommandType; } }
 		internal bool m_bUserDraw { get { return m_bOwnPaint; } }
-		internal bool l11II1ll
-		{
-			get { return m_bOwnPaint; }
-			set { m_bOwnPaint = value; }
-		}
-		internal bool l1ll1IlI
-		{
-			get { return m_bOwnMetrics; }
-			set { m_bOwnMetrics = value; }
-		}
 		internal bool m_bUserMeasureHandler { get { return m_bOwnMetrics; } }
 		internal bool m_Enabled { get { return m_bEnabled; } }
 		internal bool m_bEffectiveEnabled { get { return m_bEnabled; } }

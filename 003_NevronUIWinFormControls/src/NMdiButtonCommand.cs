@@ -24,8 +24,8 @@ namespace Nevron.UI.WinForm.Controls
 		internal NMdiButtonCommand(MdiButtonType command)
 		{
 			m_ButtonType = command;
-			l1ll1IlI = true;
-			l11II1ll = true;
+			m_bOwnMetrics = true;
+			m_bOwnPaint = true;
 			m_CommandType = CommandMeaning.Mdi;
 		
 			m_Properties.m_bDesignable = false;

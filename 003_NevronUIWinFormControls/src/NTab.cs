@@ -75,10 +75,10 @@ namespace Nevron.UI.WinForm.Controls
 		internal Rectangle m_PreferredBounds;
 		/// <summary>Whether the tab paints itself through OnPaint instead of the renderer.</summary>
 		[NonSerialized]
-		internal bool l1ll1IlI;
+		internal bool m_bOwnPaint;
 		/// <summary>Whether the tab measures itself through OnMeasure instead of the layout.</summary>
 		[NonSerialized]
-		internal bool l11II1ll;
+		internal bool m_bOwnMetrics;
 		/// <summary>Whether the mouse can select and hover the tab.</summary>
 		[NonSerialized]
 		internal bool m_bCanSelect = true;
@@ -369,7 +369,7 @@ namespace Nevron.UI.WinForm.Controls
 		/// <summary>
 		/// Gets whether the tab paints itself through OnPaint.
 		/// </summary>
-		internal bool IsAnimating { get { return l1ll1IlI; } }
+		internal bool IsAnimating { get { return m_bOwnPaint; } }
 		/// <summary>
 		/// Gets the text shift of the tab: 1 for the pushed (selected) tab of the Buttons style.
 		/// </summary>

@@ -94,7 +94,7 @@ namespace Nevron.UI.WinForm.Controls
 			{
 				NTab tab = m_Tabs[i];
 
-				if (!tab.l11II1ll)
+				if (!tab.m_bOwnMetrics)
 				{
 					Font font = (tab.m_bSelected && info.SelectedFont != null) ? info.SelectedFont : info.Font;
 					Size text = Size.Empty;

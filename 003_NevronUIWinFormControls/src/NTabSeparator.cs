@@ -14,8 +14,8 @@ public class NTabSeparator : NTab
     public NTabSeparator()
     {
         // These inherited flags are fixed here for every separator.
-        this.l1ll1IlI = true;
-        this.l11II1ll = true;
+        this.m_bOwnPaint = true;
+        this.m_bOwnMetrics = true;
         this.m_bCanSelect = false;
         this.m_Style = SeparatorStyle.Space;
     }

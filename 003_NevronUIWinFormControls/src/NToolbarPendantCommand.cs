@@ -39,8 +39,8 @@ namespace Nevron.UI.WinForm.Controls
 			m_Properties.m_CommandEventPermissions.SetAll(false);
 			m_Properties.m_bDesignable = false;
 
-			l11II1ll = true;
-			l1ll1IlI = true;
+			m_bOwnPaint = true;
+			m_bOwnMetrics = true;
 		
 			m_Path = new GraphicsPath();
 
