@@ -78,7 +78,7 @@ namespace Nevron.Dom.Tests
 		#region Jobs
 
 		[Fact]
-		public void Job1_NodeTreeContracts()
+		public void NodeTreeContracts()
 		{
 			Assert.Same(m_G, m_A.ParentNode);
 			Assert.Same(m_Doc, m_A.RootNode);
@@ -89,7 +89,7 @@ namespace Nevron.Dom.Tests
 		}
 
 		[Fact]
-		public void Job2_ChildListRegistersFiresAndRecords()
+		public void ChildListRegistersFiresAndRecords()
 		{
 			ArrayList inserted = new ArrayList();
 			m_Doc.EventSinkService.NodeInserted += delegate(NChildNodeEventArgs e) { inserted.Add(e); };
@@ -105,7 +105,7 @@ namespace Nevron.Dom.Tests
 		}
 
 		[Fact]
-		public void Job3_TraversalOrders()
+		public void TraversalOrders()
 		{
 			Assert.Equal("DocumentGCAB", Names(new NNodeTreeEnumerator(m_Doc, TreeTraversalOrder.BreadthFirst)));
 			Assert.Equal("DocumentGABC", Names(new NNodeTreeEnumerator(m_Doc, TreeTraversalOrder.DepthFirstPreOrder)));
@@ -114,7 +114,7 @@ namespace Nevron.Dom.Tests
 		}
 
 		[Fact]
-		public void Job4_TypedLists()
+		public void TypedLists()
 		{
 			NNodeList list = m_Doc.Descendants(null, -1);
 			Assert.Equal(4, list.Count);
@@ -135,7 +135,7 @@ namespace Nevron.Dom.Tests
 		}
 
 		[Fact]
-		public void Job5_AttributeChangeIsNamedObservedAndUndone()
+		public void AttributeChangeIsNamedObservedAndUndone()
 		{
 			ArrayList seen = new ArrayList();
 			m_Doc.EventSinkService.NodeAttributePropertyChanged += delegate(NNodeAttributePropertyEventArgs e) { seen.Add(e.AttributeName + "." + e.PropertyName); };
@@ -155,7 +155,7 @@ namespace Nevron.Dom.Tests
 		}
 
 		[Fact]
-		public void Job6_ValueFormatting()
+		public void ValueFormatting()
 		{
 			NNumericValueFormatter numeric = new NNumericValueFormatter(NumericValueFormat.Currency);
 			numeric.CultureInfo = new CultureInfo("en-US");
@@ -170,7 +170,7 @@ namespace Nevron.Dom.Tests
 		}
 
 		[Fact]
-		public void Job7_ServicesFindEachOtherAndPause()
+		public void ServicesFindEachOtherAndPause()
 		{
 			NServiceManager manager = new NServiceManager();
 			NNodeEventSinkService sink = new NNodeEventSinkService();
@@ -189,7 +189,7 @@ namespace Nevron.Dom.Tests
 		}
 
 		[Fact]
-		public void Job8_TransactionUndoRedo()
+		public void TransactionUndoRedo()
 		{
 			History.StartTransaction("edit");
 			m_A.Name = "A2";
@@ -204,7 +204,7 @@ namespace Nevron.Dom.Tests
 		}
 
 		[Fact]
-		public void Job9_NodeEventsPerNodeAndBroadcast()
+		public void NodeEventsPerNodeAndBroadcast()
 		{
 			ArrayList log = new ArrayList();
 			NNodeEventSinkService sink = m_Doc.EventSinkService;
@@ -216,7 +216,7 @@ namespace Nevron.Dom.Tests
 		}
 
 		[Fact]
-		public void Job10_IdentifiersAndNames()
+		public void IdentifiersAndNames()
 		{
 			NIdentifier id = NIdentifier.FromString(new NElementIdentifier(m_B.Id).ToString());
 			Assert.Same(m_B, id.FindInDocument(m_Doc));

@@ -11,7 +11,7 @@ using Xunit;
 namespace Nevron.UI.WinForm.Controls.Tests
 {
 	/// <summary>
-	/// Parts 2 to 4 of the controls: the command model, the command bars with their docks, and
+	/// The command model, the command bars with their docks, and
 	/// the menus and popups.
 	/// </summary>
 	public class CommandBarTests

@@ -11,7 +11,7 @@ using Xunit;
 namespace Nevron.UI.WinForm.Controls.Tests
 {
 	/// <summary>
-	/// Parts 7 and 8 of the controls: the MDI host, the customize editor, the property pages and
+	/// The MDI host, the customize editor, the property pages and
 	/// the type editors.
 	/// </summary>
 	public class EditorMdiTests

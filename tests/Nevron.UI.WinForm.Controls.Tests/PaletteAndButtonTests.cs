@@ -7,7 +7,7 @@ using Xunit;
 namespace Nevron.UI.WinForm.Controls.Tests
 {
 	/// <summary>
-	/// Part 1 of the controls: the palette, NUIManager.ApplyPalette and NButton.
+	/// The palette, NUIManager.ApplyPalette and NButton.
 	/// </summary>
 	public class PaletteAndButtonTests
 	{

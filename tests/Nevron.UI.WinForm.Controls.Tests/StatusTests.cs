@@ -8,7 +8,7 @@ using Xunit;
 namespace Nevron.UI.WinForm.Controls.Tests
 {
 	/// <summary>
-	/// Part 6 of the controls: status bar, progress bar, scroll bars and panel bar.
+	/// Status bar, progress bar, scroll bars and panel bar.
 	/// </summary>
 	public class StatusTests
 	{

@@ -9,7 +9,7 @@ using Xunit;
 namespace Nevron.UI.WinForm.Controls.Tests
 {
 	/// <summary>
-	/// Part 5 of the controls: the tab strip (layout, selection, scrolling, closing, reordering,
+	/// The tab strip (layout, selection, scrolling, closing, reordering,
 	/// the tab list) and the tab control with its pages.
 	/// </summary>
 	public class TabTests : IDisposable
