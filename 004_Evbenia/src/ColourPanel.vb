@@ -20,6 +20,7 @@ Public Class ColourPanel
         End Get
         Set(ByVal Value As Color)
             btnFill.BackColor = Value
+            If SelectedClr IsNot btnFill Then Exit Property
 
             ' Suppresses the spinner handler, so setting a colour from code neither recolours the
             ' selected swatch nor raises ColourChanged.
@@ -41,6 +42,7 @@ Public Class ColourPanel
         End Get
         Set(ByVal Value As Color)
             btnBorder.BackColor = Value
+            If SelectedClr IsNot btnBorder Then Exit Property
 
             AllowSpinEvents = False
             selectedColor = Value
@@ -126,7 +128,9 @@ Public Class ColourPanel
     End Sub
 
     Private Sub ColourPanel_Load(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles Me.Load
+        AllowSpinEvents = False
         SelectedClr = btnFill
+        selectedColor = SelectedClr.BackColor
 
         nmrRed.Value = CDec(((selectedColor.R / 255) * 100))
         nmrGreen.Value = CDec(((selectedColor.G / 255) * 100))
@@ -145,15 +149,18 @@ Public Class ColourPanel
             Exit Sub
         End If
 
-        ' AllowSpinEvents is True here, so each assignment runs nmrAlpha_ValueChanged on partly
-        ' updated spinners, recolouring the swatch and raising ColourChanged.
+        ' AllowSpinEvents is cleared here, so the assignments do not run nmrAlpha_ValueChanged on
+        ' partly updated spinners.
+        AllowSpinEvents = False
         nmrRed.Value = CDec(((aColorDlg.Color.R / 255) * 100))
         nmrGreen.Value = CDec(((aColorDlg.Color.G / 255) * 100))
         nmrBlue.Value = CDec(((aColorDlg.Color.B / 255) * 100))
         nmrAlpha.Value = CDec(((aColorDlg.Color.A / 255) * 100))
+        AllowSpinEvents = True
 
         SelectedClr.BackColor = aColorDlg.Color
         selectedColor = aColorDlg.Color
+        RaiseEvent ColourChanged(Me, FillColour, BorderColour, (SelectedClr.Name = "btnFill"))
         aColorDlg.Dispose()
     End Sub
 
