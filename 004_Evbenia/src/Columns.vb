@@ -57,7 +57,7 @@ Friend Class Columns
 
         For t As Integer = 0 To Me.InnerList.Count - 1
             myTBELE = getColumn(t).TE
-            myTBELE.Bounds = New RectangleF(CType(sx, Integer), CType(sy, Integer), Me.getColumn(t).Width, Me.getColumn(t).Height)
+            myTBELE.Bounds = New RectangleF(CType(sx + Me.ColLeft(t), Integer), CType(sy, Integer), Me.getColumn(t).Width, Me.getColumn(t).Height)
         Next
 
         tb.Document.RefreshAllViews()
