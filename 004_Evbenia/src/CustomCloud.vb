@@ -80,9 +80,10 @@ Class SegCloudGeometry
     Public Sub New(ByVal Points As Queue)
         t = New NovoIrregularPolygon
         _isValidCloud = False
+        Dim CloudPath As GraphicsPath = Nothing
         Try
             shape = New NCustomFilledPath
-            Dim CloudPath As New GraphicsPath(FillMode.Alternate)
+            CloudPath = New GraphicsPath(FillMode.Alternate)
             SegCloud = New NGeometryComposite
             Dim pts() As PointF
             ReDim pts(0 To Points.Count - 1)
@@ -99,6 +100,7 @@ Class SegCloudGeometry
             ' check if point inside
             If PointInside(cp) = False Then
                 _isValidCloud = False
+                CloudPath.Dispose()
                 Exit Sub
             End If
             ' Open polyline length of the points in drawn order, without the closing edge back
@@ -146,6 +148,7 @@ Class SegCloudGeometry
                 arcs.Add(seg)
             Next
             If arcs.Count = 0 Then
+                CloudPath.Dispose()
                 Exit Sub
             End If
             CloudPath.Reset()
@@ -195,6 +198,7 @@ Class SegCloudGeometry
             _isValidCloud = True
         Catch ex As Exception
             _isValidCloud = False
+            If CloudPath IsNot Nothing Then CloudPath.Dispose()
             Console.WriteLine(ex.Message)
         End Try
     End Sub
@@ -331,7 +335,7 @@ Class SegCloudGeometry
         Dim segmentWidth As Single
         Dim noOfSegments As Integer
         If LineLength > 0 Then
-            noOfSegments = (Fluffyness * (LineLength / totalLength))
+            noOfSegments = Math.Max(1, CInt(Fluffyness * (LineLength / totalLength)))
         End If
         Dim SegmentAngle As Single
         Dim angle As Single
@@ -517,7 +521,7 @@ Class SegCloudGeometry
         End If
         ' Edges ending at or above their start turn their half circle by 180° so it bulges to
         ' the other side.
-        If getQuadOfLine(sPoint, ePoint) = quadant.q1 Or getQuadOfLine(sPoint, ePoint) = quadant.q2 Then
+        If getQuadOfLine(sPoint, ePoint) IsNot Nothing AndAlso (getQuadOfLine(sPoint, ePoint) = quadant.q1 Or getQuadOfLine(sPoint, ePoint) = quadant.q2) Then
             sweepAngle = sweepAngle + 180
         End If
         If sPoint.X = ePoint.X And GetArcOrinetation(sPoint, ePoint) = arc_orient.RIGHT Then
