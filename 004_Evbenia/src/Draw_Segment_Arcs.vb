@@ -86,7 +86,7 @@ Imports System.ComponentModel
     End Property
     Public Property FillColour() As Color
         Get
-            If Style.StrokeStyle Is Nothing Then
+            If Style.FillStyle Is Nothing Then
                 Style.FillStyle = New NColorFillStyle(Color.Black)
             End If
             Return Style.FillStyle.GetPrimaryColor
@@ -147,7 +147,7 @@ Imports System.ComponentModel
             Dim CurCenter As PointF = Me.Center
 
             ' Strips trailing characters until the rest parses, so "12.5cm" becomes "12.5". If no
-            ' numeric prefix remains, vValue ends up empty and CDbl throws.
+            ' numeric prefix remains, vValue ends up empty and the value is ignored.
             If Not (IsNumeric(Value)) Then
                 While vLength > 0
                     vValue = vValue.Remove(vValue.Length - 1, 1)
@@ -157,6 +157,7 @@ Imports System.ComponentModel
                     vLength -= 1
                 End While
             End If
+            If Not IsNumeric(vValue) Then Exit Property
             ' The shape is turned back to zero rotation around the saved centre, resized there,
             ' and turned again, so the new height lies along the shape's own axis. The same centre
             ' must be used both ways or the shape drifts.
@@ -190,6 +191,7 @@ Imports System.ComponentModel
                     vLength -= 1
                 End While
             End If
+            If Not IsNumeric(vValue) Then Exit Property
             ' Same unrotate, resize, rotate sequence as myHeight, around the centre saved before
             ' any change.
             Transform.Rotate(-dAngle, CurCenter)
@@ -223,11 +225,11 @@ Imports System.ComponentModel
             If _textLabel.TextStyle Is Nothing Then
                 _textLabel.TextStyle = New NTextStyle(New Font("Verdana", 12, FontStyle.Regular, GraphicsUnit.Point))
             End If
-            ' Reading the font replaces the label's text style with a new one built from the font
-            ' alone, in points.
+            ' Reading the font replaces the label's font with one built from the font alone, in
+            ' points, and keeps the rest of the text style.
             Dim NewFont As New Font(_textLabel.TextStyle.FontStyle.Name, Convert.ToSingle(_textLabel.TextStyle.FontStyle.EmSize.Value), _
                _textLabel.TextStyle.FontStyle.Style, GraphicsUnit.Point)
-            _textLabel.TextStyle = New NTextStyle(NewFont)
+            _textLabel.TextStyle.FontStyle = New NFontStyle(NewFont.Name, NewFont.SizeInPoints, NewFont.Style)
             Return NewFont
         End Get
         Set(ByVal Value As Font)
@@ -244,7 +246,7 @@ Imports System.ComponentModel
                 docObj = docObj.rootnode
                 j = j + 1
             Loop
-            Return docObj
+            Return TryCast(docObj, NDrawingDocument)
         End Get
     End Property
     Public ReadOnly Property SupportsTransparency() As Boolean Implements IEvbeniaObj.SupportsTransparency
@@ -259,7 +261,7 @@ Imports System.ComponentModel
             Return _AddedToDoc
         End Get
         Set(ByVal Value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = Value
         End Set
     End Property
 
@@ -267,6 +269,7 @@ Imports System.ComponentModel
         If _isValidCloud Then
             _AddedToDoc = True
             aDoc.AddChild(Me)
+            Return True
         End If
     End Function
     Function setports()
@@ -320,6 +323,8 @@ Imports System.ComponentModel
 
         End If
 
+        RemoveHandler _textLabel.DoneEditing, New NovoLabel.DoneEditingEventHandler(AddressOf DoneEditing)
+        Labels.RemoveChildAt(Labels.ChildrenCount(Nothing) - 1)
         _textLabel = New NovoLabel
         _textLabel.Rect = Bounds
         _textLabel.TextStyle = Style.TextStyle
@@ -374,10 +379,10 @@ Imports System.ComponentModel
             StartPoint = CheckPoint(PointsQueue.Peek, ClickPoint)
             AboutPoint = PointsQueue.Peek
             If shiftKey Then
-                ' With shift held, both sides take the same length, chosen by comparing the signed
-                ' X and Y offsets: an offset of (40,25) gives 40 by 40.
-                shapeSize = New SizeF(IIf(ClickPoint.X - AboutPoint.X > ClickPoint.Y - AboutPoint.Y, Math.Abs(ClickPoint.X - AboutPoint.X), _
-                               Math.Abs(ClickPoint.Y - AboutPoint.Y)), IIf(ClickPoint.X - AboutPoint.X > ClickPoint.Y - AboutPoint.Y, _
+                ' With shift held, both sides take the same length, chosen by comparing the sizes of
+                ' the X and Y offsets: an offset of (40,25) gives 40 by 40.
+                shapeSize = New SizeF(IIf(Math.Abs(ClickPoint.X - AboutPoint.X) > Math.Abs(ClickPoint.Y - AboutPoint.Y), Math.Abs(ClickPoint.X - AboutPoint.X), _
+                               Math.Abs(ClickPoint.Y - AboutPoint.Y)), IIf(Math.Abs(ClickPoint.X - AboutPoint.X) > Math.Abs(ClickPoint.Y - AboutPoint.Y), _
                                Math.Abs(ClickPoint.X - AboutPoint.X), Math.Abs(ClickPoint.Y - AboutPoint.Y)))
             Else
                 shapeSize = New SizeF(Math.Abs(ClickPoint.X - AboutPoint.X), _
