@@ -110,9 +110,9 @@ Public Class NDrawingScaleSystemPreset
         New NDrawingScalePreset("1/2 in = 1 ft", NEnglishUnit.Inch, NEnglishUnit.Foot, 1.0F / 2.0F, True), _
         New NDrawingScalePreset("3/4 in = 1 ft", NEnglishUnit.Inch, NEnglishUnit.Foot, 3.0F / 4.0F), _
         New NDrawingScalePreset("1 in = 1 ft", NEnglishUnit.Inch, NEnglishUnit.Foot, 1.0F), _
-        New NDrawingScalePreset("1 ft 1/2 in = 1 ft", NEnglishUnit.Inch, NEnglishUnit.Foot, 1.5F), _
+        New NDrawingScalePreset("1 1/2 in = 1 ft", NEnglishUnit.Inch, NEnglishUnit.Foot, 1.5F), _
         New NDrawingScalePreset("3 in = 1 ft", NEnglishUnit.Inch, NEnglishUnit.Foot, 3.0F), _
-        New NDrawingScalePreset("1 in = 1 ft", NEnglishUnit.Foot, NEnglishUnit.Foot, 1.0F)}
+        New NDrawingScalePreset("1 ft = 1 ft", NEnglishUnit.Foot, NEnglishUnit.Foot, 1.0F)}
         Return presets
     End Function
 
@@ -127,7 +127,7 @@ Public Class NDrawingScaleSystemPreset
         New NDrawingScalePreset("1 in = 30 ft", NEnglishUnit.Inch, NEnglishUnit.Foot, 1.0F / 30.0F, True), _
         New NDrawingScalePreset("1 in = 20 ft", NEnglishUnit.Inch, NEnglishUnit.Foot, 1.0F / 20.0F), _
         New NDrawingScalePreset("1 in = 10 ft", NEnglishUnit.Inch, NEnglishUnit.Foot, 1.0F / 10.0F), _
-        New NDrawingScalePreset("1 in = 1 ft", NEnglishUnit.Inch, NEnglishUnit.Foot, 12.0F)}
+        New NDrawingScalePreset("1 in = 1 ft", NEnglishUnit.Inch, NEnglishUnit.Foot, 1.0F)}
 
         Return presets
     End Function
