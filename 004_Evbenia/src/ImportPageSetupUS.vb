@@ -42,6 +42,7 @@ Partial Class ImportPageSetupUS
                 Return _selectedResolution
             Else
                 _selectedResolution = 300
+                Return _selectedResolution
             End If
         End Get
         Set(ByVal Value As Integer)
@@ -56,6 +57,7 @@ Partial Class ImportPageSetupUS
                 Return _selectedUnits
             Else
                 _selectedUnits = NMetricUnit.Millimeter
+                Return _selectedUnits
             End If
         End Get
         Set(ByVal Value As NMeasurementUnit)
