@@ -65,8 +65,8 @@ Public Class NewPageSetup
 
     Public Property PageRatio() As Single
         Get
-            ' _selectedRatio is only assigned here and in btnOk_Click, so until OK is pressed this
-            ' reads 1 whatever the combo shows.
+            ' _selectedRatio is only assigned here, in the setter and in btnOk_Click, so until one
+            ' of those runs this reads 1 whatever the combo shows.
             If _selectedRatio Is Nothing Then
                 _selectedRatio = New NovoDrawingRatio("1:1", 1)
                 Return _selectedRatio.Ratio
@@ -84,6 +84,7 @@ Public Class NewPageSetup
                     ' such as 0.04 for "25:1".
                     If tempRatio.Equals(Value) Then
                         cmboRatio.SelectedIndex = i
+                        _selectedRatio = CType(cmboRatio.Items.Item(i), NovoDrawingRatio)
                         found = True
                     End If
                 Next
@@ -117,9 +118,11 @@ Public Class NewPageSetup
                     End If
                 Next
                 If Not found Then
-                    ' Calls this setter again; that ends only while some item measures exactly 210
-                    ' by 297 in its current orientation.
-                    PageSize = New NovoPaperSize("A4", 210, 297).Size
+                    ' Calls this setter again once with A4 in the current orientation; it does not
+                    ' call again when that size is not listed either.
+                    Dim a4 As SizeF = New NovoPaperSize("A4", 210, 297).Size
+                    If chkLandscapeMode.Checked Then a4 = New SizeF(a4.Height, a4.Width)
+                    If Not a4.Equals(Value) Then PageSize = a4
                 End If
             End If
         End Set
@@ -159,8 +162,8 @@ Public Class NewPageSetup
         'ANSI
         retval(9) = New NovoPaperSize("ANSI A", 279.4, 215.9)
         retval(10) = New NovoPaperSize("ANSI B", 431.8, 279.4)
-        retval(11) = New NovoPaperSize("ANSI C", 538.8, 431.8)
-        retval(12) = New NovoPaperSize("ANSI D", 863.6, 538.8)
+        retval(11) = New NovoPaperSize("ANSI C", 558.8, 431.8)
+        retval(12) = New NovoPaperSize("ANSI D", 863.6, 558.8)
         retval(13) = New NovoPaperSize("ANSI E", 1117.6, 863.6)
 
         'ARCH
@@ -213,7 +216,7 @@ Public Class NewPageSetup
     End Sub
 
     Public Sub loadUnits(ByVal metric As Boolean)
-        ' The list is rebuilt, so any earlier unit selection is dropped.
+        ' The list is rebuilt, so any earlier unit selection is replaced by the first unit.
         Me.cmboUnits.Items.Clear()
         If metric Then
             Dim myUnit As NMeasurementUnit
@@ -226,6 +229,7 @@ Public Class NewPageSetup
                 Me.cmboUnits.Items.Add(New NovoMeasurementUnit(myUnit))
             Next
         End If
+        If Me.cmboUnits.Items.Count > 0 Then Me.cmboUnits.SelectedIndex = 0
     End Sub
 
 #Region "Form Actions"
@@ -270,7 +274,9 @@ Public Class NewPageSetup
     End Sub
 
     Private Sub cmboUnits_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmboUnits.SelectedIndexChanged
-        Me.PageUnits = CType(Me.cmboUnits.SelectedItem, NovoMeasurementUnit).Unit
+        If Not Me.cmboUnits.SelectedItem Is Nothing Then
+            Me.PageUnits = CType(Me.cmboUnits.SelectedItem, NovoMeasurementUnit).Unit
+        End If
     End Sub
 
 
@@ -297,8 +303,10 @@ Public Class NewPageSetup
         If Not Me.cmboPaper.SelectedItem Is Nothing Then
             Me._selectedPaper = CType(Me.cmboPaper.SelectedItem, NovoPaperSize)
         End If
-        Me.tboxHeight.Text = CStr(Me._selectedPaper.Height)
-        Me.tboxWidth.Text = CStr(Me._selectedPaper.Width)
+        If Not Me._selectedPaper Is Nothing Then
+            Me.tboxHeight.Text = CStr(Me._selectedPaper.Height)
+            Me.tboxWidth.Text = CStr(Me._selectedPaper.Width)
+        End If
     End Sub
 
 #End Region
