@@ -147,7 +147,7 @@ Imports Nevron.Dom
     <[Property]("Angle Acute", "")> _
     ReadOnly Property aAngle() As Double
         Get
-            Dim acuteAngle As Double = IIf(Me.Points.Length = 3, System.Math.Round(Me.CalcAngle(Me.Points(0), Me.Points(1), Me.Points(2)), 0), "")
+            Dim acuteAngle As Double = If(Me.Points.Length = 3, System.Math.Round(Me.CalcAngle(Me.Points(0), Me.Points(1), Me.Points(2)), 0), 0)
             Me._lineLabel.Text = acuteAngle
             Return acuteAngle
         End Get
@@ -157,8 +157,8 @@ Imports Nevron.Dom
     > _
 Public ReadOnly Property oAngle() As Double
         Get
-            Dim acuteAngle As Double = IIf(Me.Points.Length = 3, System.Math.Round(Me.CalcAngle(Me.Points(0), Me.Points(1), Me.Points(2)), 0), "")
-            Return 360 - acuteAngle
+            Dim acuteAngle As Double = If(Me.Points.Length = 3, System.Math.Round(Me.CalcAngle(Me.Points(0), Me.Points(1), Me.Points(2)), 0), 0)
+            Return 180 - acuteAngle
         End Get
     End Property
 
@@ -173,7 +173,7 @@ Public ReadOnly Property oAngle() As Double
 
     Public Function NovoClone() As Object Implements IEvbeniaObj.NovoClone
         Dim newAngle As New NovoAngle(Me.AnglePoints)
-        mainFrm.pnlView.drawDocument.ActiveLayer.AddChild(CType(newAngle, Nevron.Dom.INNode))
+        Return newAngle
     End Function
 
     Friend Property angleLable() As NLogicalLineLabel
@@ -192,13 +192,14 @@ Public ReadOnly Property oAngle() As Double
             Return _AddedToDoc
         End Get
         Set(ByVal value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = value
         End Set
     End Property
 
     Public Function AddToDocument(ByRef aDoc As Nevron.Diagram.NLayer) As Boolean Implements IEvbeniaObj.AddToDocument
         _AddedToDoc = True
         aDoc.AddChild(CType(Me, Nevron.Dom.INNode))
+        Return True
     End Function
 
     Public Sub New(ByVal pts() As System.Drawing.PointF)
