@@ -169,13 +169,14 @@ Imports System.Runtime.Serialization.Formatters.Binary
             Return _AddedToDoc
         End Get
         Set(ByVal value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = value
         End Set
     End Property
 
     Public Function AddToDocument(ByRef aDoc As Nevron.Diagram.NLayer) As Boolean Implements IEvbeniaObj.AddToDocument
         _AddedToDoc = True
         aDoc.AddChild(Me)
+        Return True
     End Function
 
     Sub New()
