@@ -185,7 +185,7 @@ Imports Nevron.Diagram
             Return _AddedToDoc
         End Get
         Set(ByVal Value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = Value
         End Set
     End Property
     Public Function AddToDocument(ByRef aDoc As Nevron.Diagram.NLayer) As Boolean Implements Evbenia.IEvbeniaObj.AddToDocument
