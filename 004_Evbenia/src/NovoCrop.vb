@@ -10,6 +10,7 @@
         _AddedToDoc = True
 
         aDoc.AddChild(Me)
+        Return True
     End Function
 
     Public Property IsInDocument() As Boolean Implements IEvbeniaObj.IsInDocument
@@ -17,7 +18,7 @@
             Return _AddedToDoc
         End Get
         Set(ByVal Value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = Value
         End Set
     End Property
     ''' <summary>
@@ -30,7 +31,7 @@
     End Property
     ''' <summary>
     ''' Sizes one rectangle from the drag origin to the current click. With Shift held, the side is
-    ''' the larger of the two signed deltas: start (10,10) and click (50,30) give side 40, so bounds
+    ''' the delta larger in size, with its sign: start (10,10) and click (50,30) give side 40, so bounds
     ''' are 10,10,40,40.
     ''' </summary>
     Public Function DrawObject(ByVal ClickPoint As System.Drawing.PointF, ByVal PointsQueue As System.Collections.Queue, Optional ByVal shiftKey As Boolean = False, Optional ByVal FinalDraw As Boolean = True) As Object Implements IEvbeniaObj.DrawObject
@@ -47,7 +48,7 @@
         If CanDrawObject(ClickPoint, PointsQueue, shiftKey) Then
             If shiftKey = True Then
                 Dim size As Integer
-                If ClickPoint.X - startPoint.X > ClickPoint.Y - startPoint.Y Then
+                If Math.Abs(ClickPoint.X - startPoint.X) > Math.Abs(ClickPoint.Y - startPoint.Y) Then
                     ' size is an Integer, so the delta is rounded to a whole unit.
                     size = ClickPoint.X - startPoint.X
                 Else
