@@ -37,10 +37,10 @@
     Public Function NovoClone() As Object Implements IEvbeniaObj.NovoClone
         Dim newObj As NovoDistance
         newObj = New NovoDistance()
-        ' Points come from the last LLength read on this line. Assigning the array shares the same
-        ' two-element array with the clone.
-        newObj.Points = Me.DistancePoints
-        newObj.DistancePoints = Me.DistancePoints
+        ' Points come from the last LLength read on this line. The clone gets its own copy of the
+        ' two-element array.
+        newObj.Points = CType(Me.DistancePoints.Clone(), System.Drawing.PointF())
+        newObj.DistancePoints = CType(Me.DistancePoints.Clone(), System.Drawing.PointF())
         newObj.Style.StrokeStyle = Me.Style.StrokeStyle
         ' Read only for its side effects: it records the clone's end points and rewrites its
         ' label.
@@ -50,8 +50,7 @@
         ' border colour.
         newObj.Style.StartArrowheadStyle = New Nevron.Diagram.NArrowheadStyle(Nevron.Diagram.ArrowheadShape.Triangle, "Distance", New Nevron.GraphicsCore.NSize(Me._LineEndSize, Me._LineEndSize), New Nevron.GraphicsCore.NColorFillStyle(mainFrm.pnlColour.BorderColour), MyBase.Style.StrokeStyle)
         newObj.Style.EndArrowheadStyle = New Nevron.Diagram.NArrowheadStyle(Nevron.Diagram.ArrowheadShape.Triangle, "Distance", New Nevron.GraphicsCore.NSize(Me._LineEndSize, Me._LineEndSize), New Nevron.GraphicsCore.NColorFillStyle(mainFrm.pnlColour.BorderColour), MyBase.Style.StrokeStyle)
-        mainFrm.pnlView.drawDocument.ActiveLayer.AddChild(newObj)
-
+        Return newObj
     End Function
 
     Private _AddedToDoc As Boolean = False
@@ -60,7 +59,7 @@
             Return _AddedToDoc
         End Get
         Set(ByVal Value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = Value
         End Set
     End Property
     Private _Round As Integer = 0
@@ -253,6 +252,7 @@
     Public Function AddToDocument(ByRef aDoc As Nevron.Diagram.NLayer) As Boolean Implements IEvbeniaObj.AddToDocument
         aDoc.AddChild(Me)
         _AddedToDoc = True
+        Return True
     End Function
 
     Public Function AddMe(ByVal aDoc As Nevron.Diagram.NLayer, ByVal ChangeHandler As EventHandler) As Boolean
@@ -349,7 +349,7 @@
     End Sub
 
     Protected Overrides Function OnPinAlignmentChanging(ByVal newAlign As Nevron.Diagram.NContentAlignment) As Boolean
-        MyBase.OnPinAlignmentChanging(newAlign)
+        Return MyBase.OnPinAlignmentChanging(newAlign)
     End Function
 
     Protected Overrides Function OnTransformInContainerChanging(ByVal newTransformInContainer As Nevron.Diagram.TransformInContainer) As Boolean
