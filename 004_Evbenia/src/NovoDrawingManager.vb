@@ -125,7 +125,13 @@ Public Class NovoDrawingManager
          _NextShape = Nothing
       Else
          SetNextShape(_NextShapeType)
-         _CurrentActiveObj = Activator.CreateInstance(_NextShape)
+         If _NextShape.Equals(GetType(NovoTable)) Then
+            _CurrentActiveObj = Activator.CreateInstance(_NextShape, New Object() {4, 3})
+            _currentTable = CType(_CurrentActiveObj, NovoTable)
+            NovoTable._ctxtMenu = cntxtTable
+         Else
+            _CurrentActiveObj = Activator.CreateInstance(_NextShape)
+         End If
 
       End If
 
@@ -292,7 +298,7 @@ Public Class NovoDrawingManager
    End Property
    Friend ReadOnly Property CurrentShapeObject() As IEvbeniaObj
       Get
-         Return CType(_NextShape, IEvbeniaObj)
+         Return _CurrentActiveObj
       End Get
    End Property
    Friend Property StatusEventHandler() As mdGlobals.ChangedObject
@@ -457,7 +463,8 @@ Public Class NovoDrawingManager
                ptAr(0) = qPoints.Dequeue
                ptAr(1) = qPoints.Dequeue
                ptAr(2) = qPoints.Dequeue
-               docView.Document.ActiveLayer.AddChild(New NovoAngle(ptAr))
+               _CurrentActiveObj = New NovoAngle(ptAr)
+               _CurrentActiveObj.AddToDocument(docView.Document.ActiveLayer)
                If _CurrentActiveObj.IsInDocument AndAlso Not _CurrentActiveObj Is Nothing Then
                   Me.ActiveShapeObject = _CurrentActiveObj
                End If
@@ -496,6 +503,7 @@ Public Class NovoDrawingManager
                   frmDistance.SetScale()
                   RaiseEvent ScaleChanged(Me)
                End If
+               frmDistance.Dispose()
 
 
                If docView.Document.ActiveLayer.GetChildFromUniqueId(CType(_CurrentActiveObj, Nevron.Diagram.NModel).UniqueId) IsNot Nothing Then docView.Document.ActiveLayer.RemoveChild(CType(_CurrentActiveObj, Nevron.Dom.INNode))
