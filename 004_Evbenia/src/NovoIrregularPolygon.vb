@@ -83,14 +83,14 @@ Imports Nevron.Dom
             Return _AddedToDoc
         End Get
         Set(ByVal value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = value
         End Set
     End Property
 
     Function AddToDocument(ByRef aDoc As NLayer) As Boolean Implements IEvbeniaObj.AddToDocument
         _AddedToDoc = True
         aDoc.AddChild(Me)
-
+        Return True
     End Function
 
     Public Sub New(ByVal Points() As PointF)
@@ -140,9 +140,11 @@ Imports Nevron.Dom
        Category("Style")> _
     Public Property LType() As LinePattern
         Get
+            If Style.StrokeStyle Is Nothing Then Style.StrokeStyle = New Nevron.GraphicsCore.NStrokeStyle(2, mainFrm.pnlColour.BorderColour)
             Return Style.StrokeStyle.Pattern
         End Get
         Set(ByVal Value As LinePattern)
+            If Style.StrokeStyle Is Nothing Then Style.StrokeStyle = New Nevron.GraphicsCore.NStrokeStyle(2, mainFrm.pnlColour.BorderColour)
             Style.StrokeStyle.Pattern = Value
         End Set
     End Property
