@@ -55,14 +55,14 @@ Public Class NovoExpandingLabel
         Dim myRec As Win32.RECT
         Me._handle = IntPtr.Zero
 
-        ' The foreground window can be any window, and its rectangle is in screen coordinates.
-        _handle = Win32.GetForegroundWindow
+        ' The edit box is found among the direct children of the drawing view; its rectangle is in screen coordinates.
+        _handle = Win32.FindWindowEx(mdGlobals.mainFrm.pnlView.DrawingView.Handle, IntPtr.Zero, "WindowsForms10.EDIT.app3", Nothing)
 
 
         If Not _handle.Equals(IntPtr.Zero) Then
             Dim windowRect As New Win32.RECT
             Win32.GetWindowRect(_handle, myRec)
-            Rec = New RectangleF(myRec.Location.X, myRec.Location.Y, myRec.Width, myRec.Height)
+            Rec = New RectangleF(0, 0, myRec.Width, myRec.Height)
             ' The Rect setter also invalidates the label.
             Me.Rect = Rec
         End If
@@ -294,13 +294,14 @@ Class NovoEraser
             IsInDocument = _AddedToDoc
         End Get
         Set(ByVal Value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = Value
         End Set
     End Property
 
     Public Function AddToDocument(ByRef aDoc As NLayer) As Boolean Implements IEvbeniaObj.AddToDocument
         _AddedToDoc = True
         aDoc.AddChild(Me)
+        AddToDocument = True
 
     End Function
     Public Sub New()
