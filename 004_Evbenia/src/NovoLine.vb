@@ -178,7 +178,7 @@ Imports Nevron.Dom
             Return _AddedToDoc
         End Get
         Set(ByVal value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = value
         End Set
     End Property
 
@@ -188,6 +188,7 @@ Imports Nevron.Dom
     Function AddToDocument(ByRef aDoc As NLayer) As Boolean Implements IEvbeniaObj.AddToDocument
         _AddedToDoc = True
         aDoc.AddChild(Me)
+        Return True
 
     End Function
 
