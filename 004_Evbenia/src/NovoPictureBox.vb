@@ -221,6 +221,7 @@ Class NovoPictureBox
                 Loop
             End If
 
+            If Not IsNumeric(Temp) Then Exit Property
             ' The frame is turned back to zero before the height is set, so the size applies along
             ' the unrotated axis. The same angle is then restored about the centre captured above.
             Transform.Rotate(-TempRotation, TempCenter)
@@ -259,6 +260,7 @@ Class NovoPictureBox
                 Loop
             End If
 
+            If Not IsNumeric(Temp) Then Exit Property
             ' The width is applied unrotated for the same reason as in myHeight, then the saved
             ' angle is restored.
             Transform.Rotate(-TempRotation, TempCenter)
@@ -273,7 +275,7 @@ Class NovoPictureBox
 
     Public ReadOnly Property Area() As Double
         Get
-            Area = CDbl(Math.Round(Me.Width * Me.Height * _CurrentScaleFactor, 2).ToString & CStr(mainFrm.pnlView.NDrawingDocument1.CustomWorldMeasurementUnit.Abbreviation))
+            Area = Math.Round(Me.Width * Me.Height * _CurrentScaleFactor, 2)
         End Get
     End Property
 
@@ -382,7 +384,7 @@ Class NovoPictureBox
             Return _AddedToDoc
         End Get
         Set(ByVal Value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = Value
         End Set
     End Property
 
@@ -390,7 +392,7 @@ Class NovoPictureBox
 
         _AddedToDoc = True
         aDoc.AddChild(Me)
-        Return Nothing
+        Return True
 
     End Function
 
@@ -452,9 +454,9 @@ Class NovoPictureBox
                 LastPoint = PointsQueue.Peek
 
                 If shiftKey Then
-                    ' Shift forces a square whose side comes from the larger signed difference.
+                    ' Shift forces a square whose side comes from the larger absolute difference.
                     ' Dragging from (10,10) to (40,25) gives a side of 30.
-                    SizeOfObj = New SizeF(IIf(ClickPoint.X - LastPoint.X > ClickPoint.Y - LastPoint.Y, Math.Abs(ClickPoint.X - LastPoint.X), Math.Abs(ClickPoint.Y - LastPoint.Y)), IIf(ClickPoint.X - LastPoint.X > ClickPoint.Y - LastPoint.Y, Math.Abs(ClickPoint.X - LastPoint.X), Math.Abs(ClickPoint.Y - LastPoint.Y)))
+                    SizeOfObj = New SizeF(IIf(Math.Abs(ClickPoint.X - LastPoint.X) > Math.Abs(ClickPoint.Y - LastPoint.Y), Math.Abs(ClickPoint.X - LastPoint.X), Math.Abs(ClickPoint.Y - LastPoint.Y)), IIf(Math.Abs(ClickPoint.X - LastPoint.X) > Math.Abs(ClickPoint.Y - LastPoint.Y), Math.Abs(ClickPoint.X - LastPoint.X), Math.Abs(ClickPoint.Y - LastPoint.Y)))
                     ' CheckPoint moves the origin back by the size when the start lies right of or
                     ' below the pointer.
                     StatPoint = CheckPoint(PointsQueue.Peek, SizeOfObj, ClickPoint)
@@ -470,6 +472,7 @@ Class NovoPictureBox
                 Return Me
             Else
                 LastPoint = PointsQueue.Peek
+                StatPoint = LastPoint
                 ' A rejected point still leaves a 1 by 1 frame.
                 SizeOfObj = New SizeF(1, 1)
                 objRectangle = New RectangleF(StatPoint, SizeOfObj)
