@@ -118,8 +118,7 @@ Imports Nevron.Diagram.Layout
             Dim sz As Integer = Value.Length
             Dim newValue As String = Value
             ' Drops trailing characters until the rest is numeric, so a unit suffix is ignored:
-            ' "12.5mm" becomes "12.5". Input with no numeric leading part cannot be converted, and
-            ' CDbl then throws.
+            ' "12.5mm" becomes "12.5". Input with no numeric leading part is ignored.
             If Not IsNumeric(Value) Then
                 While sz > 0
                     newValue = newValue.Remove(newValue.Length - 1, 1)
@@ -129,6 +128,7 @@ Imports Nevron.Diagram.Layout
                     sz -= 1
                 End While
             End If
+            If Not IsNumeric(newValue) Then Exit Property
             ' The entered value is in display units, so dividing by the scale factor gives model
             ' units.
             Me.Height = Math.Round(CDbl(newValue), 2) / _CurrentScaleFactor
@@ -143,8 +143,13 @@ Imports Nevron.Diagram.Layout
             Return Math.Round(_width * _CurrentScaleFactor, 2).ToString & mainFrm.pnlView.NDrawingDocument1.CustomWorldMeasurementUnit.Abbreviation.ToString
         End Get
         Set(ByVal Value As String)
+            Dim newValue As String = Value
+            While Not IsNumeric(newValue) AndAlso newValue.Length > 0
+                newValue = newValue.Remove(newValue.Length - 1, 1)
+            End While
+            If Not IsNumeric(newValue) Then Exit Property
             ' CInt rounds to a whole model width: 10 at scale 2 gives 5.
-            _width = CInt(CDbl(Value) / _CurrentScaleFactor)
+            _width = CInt(CDbl(newValue) / _CurrentScaleFactor)
             ' _PipePoints is set only by DrawObject, so this needs a pipe that has already been
             ' drawn. The queue is cloned so the new geometry does not share it.
             ReplaceGeometry(New myPipe(New PipeGeometry(_PipePoints.Clone, _width)))
@@ -209,13 +214,14 @@ Imports Nevron.Diagram.Layout
             Return _AddedToDoc
         End Get
         Set(ByVal Value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = Value
         End Set
     End Property
 
     Public Function AddToDocument(ByRef aDoc As Nevron.Diagram.NLayer) As Boolean Implements IEvbeniaObj.AddToDocument
         _AddedToDoc = True
         aDoc.AddChild(Me)
+        Return True
     End Function
 
     Public Function setports()
@@ -282,6 +288,7 @@ Imports Nevron.Diagram.Layout
             ' Kept so a later width change can rebuild the same path.
             _PipePoints = newqueue.Clone
             ReplaceGeometry(New myPipe(New PipeGeometry(newqueue, _width)))
+            Return Me
         Else
             Return Me
         End If
