@@ -177,7 +177,7 @@ Friend Class NovoPolyLine : Inherits NPolyline : Implements IEvbeniaObj
             Return _AddedToDoc
         End Get
         Set(ByVal Value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = Value
         End Set
     End Property
 
@@ -185,6 +185,7 @@ Friend Class NovoPolyLine : Inherits NPolyline : Implements IEvbeniaObj
         _AddedToDoc = True
 
         aDoc.AddChild(Me)
+        Return True
     End Function
     Private _LineEndSize As Int32
     Public Sub New()
