@@ -194,8 +194,8 @@ Friend Class NovoRectangle
             Dim rot As Single = Me.Rotation
             Dim _center As PointF = Me.Center
             ' Trailing characters are cut one at a time until the rest is numeric, so "120mm"
-            ' becomes "120". If no leading number exists, the text ends empty and CDbl raises an
-            ' exception.
+            ' becomes "120". If no leading number exists, the text ends empty and the value is
+            ' ignored.
             If Not IsNumeric(Value) Then
                 While len > 0
                     text = text.Remove(text.Length() - 1, 1)
@@ -204,6 +204,9 @@ Friend Class NovoRectangle
                     End If
                     len -= 1
                 End While
+            End If
+            If Not IsNumeric(text) Then
+                Exit Property
             End If
             ' Setting Height on a rotated shape would resize its rotated bounds, so the shape is
             ' first turned back to zero rotation about its saved centre, resized, then turned back
@@ -244,6 +247,7 @@ Friend Class NovoRectangle
                     len -= 1
                 End While
             End If
+            If Not IsNumeric(text) Then Exit Property
             ' Width is set the same way as myHeight: un-rotate about the saved centre, resize in
             ' world units divided by the scale factor, then rotate back.
             Transform.Rotate(-rot, _center)
@@ -292,10 +296,10 @@ Friend Class NovoRectangle
             If _textLabel.TextStyle Is Nothing Then
                 _textLabel.TextStyle = New NTextStyle(New Font("Verdana", 12, FontStyle.Regular, GraphicsUnit.Point))
             End If
-            ' Reading the font replaces the label's text style with a new one built from the font
-            ' alone, so this getter changes state.
+            ' Reading the font replaces the label's font with one built from it in points, and keeps
+            ' the rest of the text style.
             Dim retFont As Font = New Font(_textLabel.TextStyle.FontStyle.Name, Convert.ToSingle(_textLabel.TextStyle.FontStyle.EmSize.Value), _textLabel.TextStyle.FontStyle.Style, GraphicsUnit.Point)
-            _textLabel.TextStyle = New NTextStyle(retFont)
+            _textLabel.TextStyle.FontStyle = New NFontStyle(retFont.Name, retFont.SizeInPoints, retFont.Style)
             Return retFont
         End Get
         Set(ByVal Value As Font)
@@ -347,12 +351,13 @@ Friend Class NovoRectangle
             Return _AddedToDoc
         End Get
         Set(ByVal value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = value
         End Set
     End Property
     Public Overridable Function AddToDocument(ByRef aDoc As NLayer) As Boolean Implements IEvbeniaObj.AddToDocument
         _AddedToDoc = True
         aDoc.AddChild(Me)
+        Return True
     End Function
 
     Sub New()
@@ -370,7 +375,7 @@ Friend Class NovoRectangle
         Labels.DefaultLabelUniqueId = _textLabel.UniqueId
         ' The shape style and the label share one TextStyle object.
         Style.TextStyle = _textLabel.TextStyle
-        Style.StrokeStyle = New NStrokeStyle(2, mainFrm.pnlColour.FillColour)
+        Style.StrokeStyle = New NStrokeStyle(2, mainFrm.pnlColour.BorderColour)
         ' The stroke is created with width 2, then set to 1 pixel.
         Style.StrokeStyle.Width = New NLength(1.0F, NGraphicsUnit.Pixel)
         _textLabel.AnchorUniqueId = Me.UniqueId
@@ -408,7 +413,7 @@ Friend Class NovoRectangle
             If shiftKey Then
                 ' Shift makes a square whose side comes from one drag axis. A drag from (0,0) to
                 ' (30,10) gives 30 × 30.
-                Dim templateSize As New SizeF(IIf(ClickPoint.X - StartPoint.X > ClickPoint.Y - StartPoint.Y, Math.Abs(ClickPoint.X - StartPoint.X), Math.Abs(ClickPoint.Y - StartPoint.Y)), IIf(ClickPoint.X - StartPoint.X > ClickPoint.Y - StartPoint.Y, Math.Abs(ClickPoint.X - StartPoint.X), Math.Abs(ClickPoint.Y - StartPoint.Y)))
+                Dim templateSize As New SizeF(IIf(Math.Abs(ClickPoint.X - StartPoint.X) > Math.Abs(ClickPoint.Y - StartPoint.Y), Math.Abs(ClickPoint.X - StartPoint.X), Math.Abs(ClickPoint.Y - StartPoint.Y)), IIf(Math.Abs(ClickPoint.X - StartPoint.X) > Math.Abs(ClickPoint.Y - StartPoint.Y), Math.Abs(ClickPoint.X - StartPoint.X), Math.Abs(ClickPoint.Y - StartPoint.Y)))
                 objSize = templateSize
                 objPoint = CheckPoint(PointsQueue.Peek(), objSize, ClickPoint)
             Else
@@ -426,8 +431,8 @@ Friend Class NovoRectangle
         Else
             Dim EndPoint As PointF
             EndPoint = PointsQueue.Peek()
-            ' A drag too thin to draw gives a 1 × 1 rectangle at objPoint. That point was never
-            ' assigned on this path, so it is (0,0).
+            objPoint = EndPoint
+            ' A drag too thin to draw gives a 1 × 1 rectangle at the start point.
             Dim templateSize As SizeF = New SizeF(1, 1)
             objSize = templateSize
             bounds = New RectangleF(objPoint, objSize)
