@@ -111,6 +111,7 @@ Imports Nevron.Utility
         Set(ByVal Value As Integer)
             Dim aBounds As RectangleF = Bounds
             RemoveAllChildren()
+            Marray.Clear()
             ' Rebuilds the grid from scratch, so existing merges, text and sizes are lost. Config
             ' takes height before width and resets Bounds, hence the saved rectangle.
             Config(TRows.Count, Value, 0, 0, CInt(aBounds.Height), CInt(aBounds.Width))
@@ -131,6 +132,7 @@ Imports Nevron.Utility
         Set(ByVal Value As Integer)
             Dim aBounds As RectangleF = Bounds
             RemoveAllChildren()
+            Marray.Clear()
             ' Rebuilds the grid from scratch, so existing merges, text and sizes are lost. Config
             ' takes height before width and resets Bounds, hence the saved rectangle.
             Config(Value, TCols.Count, 0, 0, CInt(aBounds.Height), CInt(aBounds.Width))
@@ -245,8 +247,8 @@ Imports Nevron.Utility
         Me.Width = created
     End Sub
     ''' <summary>
-    ''' Each column width comes from its bottom-row cell and each row height from its right-most
-    ''' cell, since later loop passes overwrite earlier ones.
+    ''' Each column width comes from its lowest live single-column cell and each row height from
+    ''' its right-most live single-row cell, since later loop passes overwrite earlier ones.
     ''' </summary>
     Sub setCellsToMatchObjects()
         Dim ic As Integer
@@ -256,8 +258,13 @@ Imports Nevron.Utility
             Dim tmpCell As TableElement
             For ir = 0 To TRows.Count - 1
                 tmpCell = TCells.getCell(ic, ir)
-                TCols.getColumn(ic).Width = CInt(tmpCell.Bounds.Width)
-                TRows.getRow(ir).Height = CInt(tmpCell.Bounds.Height)
+                Dim aCell As Cell = TCells.getCell(ic, ir)
+                If aCell.Alive And aCell.EndX = aCell.StartX + 1 Then
+                    TCols.getColumn(ic).Width = CInt(tmpCell.Bounds.Width)
+                End If
+                If aCell.Alive And aCell.EndY = aCell.StartY + 1 Then
+                    TRows.getRow(ir).Height = CInt(tmpCell.Bounds.Height)
+                End If
             Next ir
         Next ic
     End Sub
@@ -306,14 +313,15 @@ Imports Nevron.Utility
             If aTmp.StartY >= i Then
                 aTmp.StartY = aTmp.StartY + 1
             End If
-            If aTmp.EndY >= i Then
-                aTmp.EndY = aTmp.StartY + 1
+            If aTmp.EndY >= i + 1 Then
+                aTmp.EndY = aTmp.EndY + 1
             End If
         End While
         printAllCells()
         TRows.Insert(i, aa.Width, aa.Height)
         For j = 0 To TCols.Count - 1
             TCells.Add(j, i)
+            TCells.getCell(j, i).Alive = TCells.getCell(j, i + 1).Alive
         Next
         printAllCells()
         ' ReDrawTable adds every live, visible cell as a child again, so the old children are
@@ -346,6 +354,14 @@ Imports Nevron.Utility
             TCells.Delete(j, i)
         Next
         Dim aTmp As Cell
+        For j = 0 To TCols.Count - 1
+            For k As Integer = 0 To i - 1
+                aTmp = TCells.getCell(j, k)
+                If Not aTmp Is Nothing AndAlso aTmp.EndY > i Then
+                    aTmp.EndY = aTmp.EndY - 1
+                End If
+            Next k
+        Next
         For j = 0 To TCols.Count - 1
             For k As Integer = i + 1 To TRows.Count - 1
                 aTmp = TCells.getCell(j, k)
@@ -413,6 +429,14 @@ Imports Nevron.Utility
             TCells.Delete(i, j)
         Next
         Dim aTmp As Cell
+        For j = 0 To i - 1
+            For k As Integer = 0 To TRows.Count - 1
+                aTmp = TCells.getCell(j, k)
+                If Not aTmp Is Nothing AndAlso aTmp.EndX > i Then
+                    aTmp.EndX = aTmp.EndX - 1
+                End If
+            Next k
+        Next
         For j = i + 1 To TCols.Count - 1
             For k As Integer = 0 To TRows.Count - 1
                 aTmp = TCells.getCell(j, k)
@@ -632,9 +656,9 @@ Imports Nevron.Utility
         Dim w As Integer = TCols.ColLeft(aCell.EndX) - TCols.ColLeft(x)
         Dim h As Integer = TRows.RowTop(aCell.EndY) - TRows.RowTop(y)
 
-        aCell.FillColour = Color.White
-        aCell.StrokeColour = Color.Black
         If aCell.Bounds.IsEmpty Then
+            aCell.FillColour = Color.White
+            aCell.StrokeColour = Color.Black
             aCell.Bounds = New RectangleF(TCols.ColLeft(x) + _Location.X, TRows.RowTop(y) + _Location.Y, w, h)
             aCell.TextLabel.Rect = aCell.Bounds
         End If
@@ -761,7 +785,7 @@ Imports Nevron.Utility
         DoneSetup = False
         aDoc.AddChild(Me)
         DoneSetup = True
-
+        Return True
     End Function
     Public Sub New()
         ' Builds no grid, unlike New(rows, columns).
