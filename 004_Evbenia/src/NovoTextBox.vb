@@ -23,8 +23,8 @@ Imports System.Drawing
 
     Public Function NovoClone() As Object Implements IEvbeniaObj.NovoClone
 
-        ' Diagram services stay off while the clone is built and added, and come back on
-        ' below. An exception in between leaves them off.
+        ' Diagram services stay off while the clone is built, and come back on below. An
+        ' exception in between leaves them off.
         mainFrm.pnlView.drawDocument.EnableServices = False
 
         Dim ReturnBox As New NovoTextBox()
@@ -38,9 +38,9 @@ Imports System.Drawing
         ReturnBox._textLabel.Rect = Me._textLabel.Rect()
         ReturnBox.Bounds = Me.Bounds()
 
-        mainFrm.pnlView.drawDocument.ActiveLayer.AddChild(ReturnBox)
-
         mainFrm.pnlView.drawDocument.EnableServices = True
+
+        Return ReturnBox
 
     End Function
 
@@ -315,7 +315,7 @@ Imports System.Drawing
             Return _AddedToDoc
         End Get
         Set(ByVal Value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = Value
         End Set
     End Property
 
@@ -325,6 +325,8 @@ Imports System.Drawing
         _AddedToDoc = True
 
         aDoc.AddChild(Me)
+
+        Return True
 
     End Function
 
@@ -418,11 +420,11 @@ Imports System.Drawing
 
         If shiftKey Then
             ' With Shift held, a square is drawn. Its side comes from the X delta when the
-            ' signed X delta is larger than the signed Y delta, and from the Y delta
-            ' otherwise. For example, a drag from (0,0) to (30,-50) gives a side of 30.
-            Dim NewSize As New SizeF(IIf(ClickPoint.X - StartPoint2.X > ClickPoint.Y - StartPoint2.Y, _
+            ' absolute X delta is larger than the absolute Y delta, and from the Y delta
+            ' otherwise. For example, a drag from (0,0) to (30,-50) gives a side of 50.
+            Dim NewSize As New SizeF(IIf(Math.Abs(ClickPoint.X - StartPoint2.X) > Math.Abs(ClickPoint.Y - StartPoint2.Y), _
                            Math.Abs(ClickPoint.X - StartPoint2.X), Math.Abs(ClickPoint.Y - StartPoint2.Y)), _
-                           IIf(ClickPoint.X - StartPoint2.X > ClickPoint.Y - StartPoint2.Y, _
+                           IIf(Math.Abs(ClickPoint.X - StartPoint2.X) > Math.Abs(ClickPoint.Y - StartPoint2.Y), _
                            Math.Abs(ClickPoint.X - StartPoint2.X), Math.Abs(ClickPoint.Y - StartPoint2.Y)))
             SizeToDraw = NewSize
 
@@ -515,14 +517,11 @@ Imports System.Drawing
 
         ' The label's resolution is copied from the document before the edit font is set.
         ' Without a document, nothing changes.
-        Document.HistoryService.Pause()
-
-        If Not GetDocument Is Nothing Then
+        If Not Document Is Nothing AndAlso Not GetDocument Is Nothing Then
+            Document.HistoryService.Pause()
             _textLabel.Resolution = GetDocument.Resolution
         Else
-            ' History is resumed on this early exit as well, because otherwise it would stay
-            ' paused.
-            Document.HistoryService.Resume()
+            ' History is not paused yet on this early exit, so there is nothing to resume.
             Exit Sub
         End If
 
