@@ -56,6 +56,10 @@ Public Class PropertyTextBox
         End If
     End Sub
     Private Sub ForceTextChanged(ByVal s As Object)
+        If Me.InvokeRequired Then
+            Me.BeginInvoke(New System.Threading.TimerCallback(AddressOf ForceTextChanged), s)
+            Return
+        End If
         MyBase.OnTextChanged(s)
     End Sub
 
