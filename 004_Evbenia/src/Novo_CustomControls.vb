@@ -120,9 +120,10 @@ Public Class PumpPanel
         e.Graphics.FillPath(back, _Path)
         e.Graphics.DrawPath(br, _Path)
 
-        ' The pen and brush are created on every paint, so they are released here.
+        ' The pen, brush and path are created on every paint, so they are released here.
         br.Dispose()
         back.Dispose()
+        _Path.Dispose()
     End Sub
 
     Protected Overrides Sub OnPaintBackground(ByVal e As System.Windows.Forms.PaintEventArgs)
