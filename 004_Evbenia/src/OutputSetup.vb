@@ -27,6 +27,7 @@ Public Class OutputSetup
         Get
             If _selectedResolution = 0 Then
                 _selectedResolution = 300
+                Return _selectedResolution
             Else
                 Return _selectedResolution
             End If
@@ -85,9 +86,11 @@ Public Class OutputSetup
                     End If
                 Next
 
-                ' Re-enters this setter with the A4 size so that the dropdown ends on an A4 entry.
+                ' Selects the entry named A4 so that the dropdown ends on an A4 entry.
                 If matchFound = False Then
-                    PageSize = New NovoPaperSize("A4", 210, 297).Size
+                    For i As Integer = 0 To cmboPaper.Items.Count - 1
+                        If CType(cmboPaper.Items.Item(i), NovoPaperSize).Name = "A4" Then cmboPaper.SelectedIndex = i
+                    Next
                 End If
             End If
         End Set
@@ -119,8 +122,8 @@ Public Class OutputSetup
 
         papers(9) = New NovoPaperSize("ANSI A", 279.4, 215.9)
         papers(10) = New NovoPaperSize("ANSI B", 431.8, 279.4)
-        papers(11) = New NovoPaperSize("ANSI C", 538.8, 431.8)
-        papers(12) = New NovoPaperSize("ANSI D", 863.6, 538.8)
+        papers(11) = New NovoPaperSize("ANSI C", 558.8, 431.8)
+        papers(12) = New NovoPaperSize("ANSI D", 863.6, 558.8)
         papers(13) = New NovoPaperSize("ANSI E", 1117.6, 863.6)
 
         papers(14) = New NovoPaperSize("Arch A", 304.8, 228.6)
@@ -230,6 +233,7 @@ Public Class OutputSetup
         ' height and width boxes.
         _selectedPaper = CType(Me.cmboPaper.Items(4), NovoPaperSize)
         Me.cmboPaper.SelectedIndex = 4
+        MyBase.OnLoad(e)
     End Sub
 
 End Class
