@@ -96,6 +96,7 @@ Public Class PageSetup
                     ' so a later duplicate would win.
                     If f.Equals(Value) = True Then
                         cmboRatio.SelectedIndex = item
+                        _selectedRatio = CType(cmboRatio.Items(item), NovoDrawingRatio)
                         found = True
 
                     End If
@@ -145,8 +146,8 @@ Public Class PageSetup
         ' 11 in × 25.4, while the ISO and JIS pairs give the short side first.
         sizes(9) = New NovoPaperSize("ANSI A", 279.4, 215.9)
         sizes(10) = New NovoPaperSize("ANSI B", 431.8, 279.4)
-        sizes(11) = New NovoPaperSize("ANSI C", 538.8, 431.8)
-        sizes(12) = New NovoPaperSize("ANSI D", 863.6, 538.8)
+        sizes(11) = New NovoPaperSize("ANSI C", 558.8, 431.8)
+        sizes(12) = New NovoPaperSize("ANSI D", 863.6, 558.8)
         sizes(13) = New NovoPaperSize("ANSI E", 1117.6, 863.6)
         sizes(14) = New NovoPaperSize("Arch A", 304.8, 228.6)
         sizes(15) = New NovoPaperSize("Arch B", 457.2, 304.8)
@@ -221,8 +222,8 @@ Public Class PageSetup
 
     Private Sub btnOk_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles btnOk.Click
         DialogResult = DialogResult.OK
-        ' The ratio is stored only here, on OK. Until then PageRatio falls back to 1:1 instead of
-        ' reading the combo box.
+        ' The ratio is stored here, on OK, and when PageRatio is set. Otherwise PageRatio falls
+        ' back to 1:1 instead of reading the combo box.
         _selectedRatio = CType(cmboRatio.SelectedItem, NovoDrawingRatio)
         Close()
     End Sub
