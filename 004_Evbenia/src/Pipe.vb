@@ -196,7 +196,7 @@ Imports System.Drawing.Drawing2D
             Return _AddedToDoc
         End Get
         Set(ByVal value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = value
         End Set
     End Property
 
@@ -206,6 +206,7 @@ Imports System.Drawing.Drawing2D
     Public Function AddToDocument(ByRef aDoc As Nevron.Diagram.NLayer) As Boolean Implements IEvbeniaObj.AddToDocument
         _AddedToDoc = True
         aDoc.AddChild(Me)
+        Return True
     End Function
 
     Public Function setports() As Object
@@ -339,7 +340,7 @@ Public Class PipeGeometry
             ' third are ignored. With a single point the path stays empty.
             If PointsQ.Count = 2 Then
                 TmPointsQ = PointsQ.Clone
-                path.AddPath(AddLine(PointsQ), True)
+                path.AddPath(AddLine(TmPointsQ), True)
             ElseIf PointsQ.Count >= 3 Then
                 path.AddPath(AddLine(TmPointsQ), True)
                 TmPointsQ = PointsQ.Clone
