@@ -69,9 +69,11 @@ Public Class PropManager
     End Function
 
     Public Function GetDefaultProperty() As System.ComponentModel.PropertyDescriptor Implements System.ComponentModel.ICustomTypeDescriptor.GetDefaultProperty
-        ' The default property is the first marked one. With no marked properties, index 0 does
-        ' not exist and the call throws.
-        Return CType(Me, System.ComponentModel.ICustomTypeDescriptor).GetProperties(Nothing)(0)
+        ' The default property is the first marked one. With no marked properties there is no
+        ' default and Nothing is returned.
+        Dim props As PropertyDescriptorCollection = CType(Me, System.ComponentModel.ICustomTypeDescriptor).GetProperties(Nothing)
+        If props.Count = 0 Then Return Nothing
+        Return props(0)
     End Function
 
     Public Function GetEditor(ByVal editorBaseType As System.Type) As Object Implements System.ComponentModel.ICustomTypeDescriptor.GetEditor
