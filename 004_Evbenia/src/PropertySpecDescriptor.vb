@@ -65,7 +65,7 @@ Public Class PropertySpecDescriptor
     End Sub
 
     Public Overrides Function CanResetValue(ByVal component As Object) As Boolean
-        _PD.CanResetValue(_ParentObject)
+        Return _PD.CanResetValue(_ParentObject)
     End Function
 
     Public Overrides ReadOnly Property ComponentType() As System.Type
