@@ -12,7 +12,7 @@ Public Class ZoomPanel
     Public Sub ZoomFTW()
         mainFrm.pnlView.DrawingView.StretchToWidth()
         ' Syncs the slider with the fitted scale: 0.5 becomes 8.
-        Me.tbarZoom.Value = CInt(mainFrm.pnlView.DrawingView.ScaleX * 16)
+        Me.tbarZoom.Value = Math.Min(Me.tbarZoom.Maximum, Math.Max(Me.tbarZoom.Minimum, CInt(mainFrm.pnlView.DrawingView.ScaleX * 16)))
         mainFrm.pnlView.DrawingView.Refresh()
         Me.Refresh()
         mainFrm.StartZoomPanelThumbnail()
@@ -21,7 +21,7 @@ Public Class ZoomPanel
 
     Private Sub btnFitHeight_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles btnFitHeight.Click
         mainFrm.pnlView.DrawingView.StretchToHeight()
-        Me.tbarZoom.Value = CInt(mainFrm.pnlView.DrawingView.ScaleY * 16)
+        Me.tbarZoom.Value = Math.Min(Me.tbarZoom.Maximum, Math.Max(Me.tbarZoom.Minimum, CInt(mainFrm.pnlView.DrawingView.ScaleY * 16)))
         mainFrm.pnlView.DrawingView.Refresh()
         Application.DoEvents()
     End Sub
