@@ -57,6 +57,7 @@ Partial Public Class frmMain
             'first clear the drawing document so that we can use it again
 
             Dim keepResolution As Integer = pnlView.drawDocument.Resolution
+            Dim keepSize As New SizeF(Me.pnlView.drawDocument.Width, Me.pnlView.drawDocument.Height)
 
             ' Resolution and size take the dialog values first; keepResolution holds the old
             ' resolution so a No reply can restore it.
@@ -67,8 +68,8 @@ Partial Public Class frmMain
 
             If showWarnings Then
                 'not forcing user to change the size so ask if we need to
-                If Me.pnlView.drawDocument.Width <> aNewPageSetup.PageSize.Width Or _
-                 Me.pnlView.drawDocument.Height <> aNewPageSetup.PageSize.Height Then
+                If keepSize.Width <> aNewPageSetup.PageSize.Width Or _
+                 keepSize.Height <> aNewPageSetup.PageSize.Height Then
                     'there's been a change so lets ask the question
                     Dim reply As Integer = MsgBox("Cannot Change Page Size Do you wish to Scale and Page Resolution?", MsgBoxStyle.YesNo)
                     Select Case reply
@@ -190,10 +191,10 @@ Partial Public Class frmMain
             ' file is complete and not held by it.
             TIF_FILE = New Atalasoft.Imaging.AtalaImage(TEMPFILENAME)
 
-
             'Create a ne PDF object and maintain the resolution of the original
             'ensures that editing new stuff will have the same scale factor
             Dim pdf_file As Atalasoft.Imaging.Codec.Pdf.PdfEncoder
+            Try
 
             ' Without an output setup the page takes the document bounds; otherwise it takes the
             ' paper size in pixels from the output setup.
@@ -210,6 +211,7 @@ Partial Public Class frmMain
 
             '6. Write the file to disk with the codec
             TIF_FILE.Save(sAve.FileName.ToString, pdf_file, Nothing)
+            Finally
 
 
             ' _bmp is cleared before the export and set again to the background bitmap afterwards.
@@ -223,6 +225,7 @@ Partial Public Class frmMain
             If System.IO.File.Exists(TEMPFILENAME) Then
                 System.IO.File.Delete(TEMPFILENAME)
             End If
+            End Try
             GC.Collect()
             Windows.Forms.Application.DoEvents()
 
@@ -352,9 +355,8 @@ Partial Public Class frmMain
         For i As Integer = 0 To myPaperSizes.Length - 1
             ' Only papers at least as wide and as tall as the capture qualify.
             If myPaperSizes(i).Width >= myWidth And myPaperSizes(i).Height >= myHeight Then
-                ' A fitting paper replaces the pick when it is no wider or no taller, so with
-                ' mixed orientations a later entry can win.
-                If myPaperSizes(i).Width <= myPageSize.Width Or myPaperSizes(i).Height <= myPageSize.Height Then
+                ' A fitting paper replaces the pick when its area is no larger.
+                If myPaperSizes(i).Width * myPaperSizes(i).Height <= myPageSize.Width * myPageSize.Height Then
                     myPageSize = myPaperSizes(i)
                 End If
             End If
