@@ -9,12 +9,12 @@ Public Class mMemoryBlock
 Public Structure MEMORYSTATUS
         Public dwLength As Integer
         Public dwMemoryLoad As Integer
-        Public dwTotalPhys As Integer
-        Public dwAvailPhys As Integer
-        Public dwTotalPageFile As Integer
-        Public dwAvailPageFile As Integer
-        Public dwTotalVirtual As Integer
-        Public dwAvailVirtual As Integer
+        Public dwTotalPhys As UIntPtr
+        Public dwAvailPhys As UIntPtr
+        Public dwTotalPageFile As UIntPtr
+        Public dwAvailPageFile As UIntPtr
+        Public dwTotalVirtual As UIntPtr
+        Public dwAvailVirtual As UIntPtr
     End Structure
 
 Public Declare Unicode Sub GlobalMemoryStatus Lib "Kernel32" (ByRef theMemoryStatus As MEMORYSTATUS)
@@ -23,8 +23,8 @@ Public Declare Unicode Sub GlobalMemoryStatus Lib "Kernel32" (ByRef theMemorySta
         Dim TempMemoryStatus As New MEMORYSTATUS
 
         GlobalMemoryStatus(TempMemoryStatus)
-        ' The Integer field is widened to Long on return.
-        Return TempMemoryStatus.dwAvailPhys
+        ' The unsigned pointer-sized field is converted to Long on return.
+        Return CLng(TempMemoryStatus.dwAvailPhys.ToUInt64())
 
     End Function
 #End Region
