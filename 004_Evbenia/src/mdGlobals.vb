@@ -52,6 +52,7 @@ Module mdGlobals
 
         If t.GetCustomAttributes(False).Length > 0 Then
             Dim s As String = CType(t.GetCustomAttributes(False)(0), EvbeniaObjectAttribute).Name
+            Return s
         End If
 
     End Function
