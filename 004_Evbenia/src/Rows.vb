@@ -77,7 +77,7 @@ Friend Class Rows
         For t As Integer = 0 To Me.InnerList.Count - 1
             Dim myTBELE As TableElement
             myTBELE = getRow(t).TE
-            myTBELE.Bounds = New RectangleF(CType(sx, Integer), CType(sy, Integer), Me.getRow(t).Width - 1, Me.getRow(t).Height)
+            myTBELE.Bounds = New RectangleF(CType(sx, Integer), CType(sy + Me.RowTop(t), Integer), Me.getRow(t).Width - 1, Me.getRow(t).Height)
         Next
 
     End Sub
