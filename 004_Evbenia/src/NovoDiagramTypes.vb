@@ -232,6 +232,7 @@ End Class
                     vLen -= 1
                 End While
             End If
+            If Not IsNumeric(vVal) Then Exit Property
 
             Transform.Rotate(-vRot, vCenter)
             Me.StencilTransform(Me.Transform)
@@ -277,6 +278,7 @@ End Class
                     vLen -= 1
                 End While
             End If
+            If Not IsNumeric(vVal) Then Exit Property
 
             Transform.Rotate(-vRot, vCenter)
             Me.StencilTransform(Me.Transform)
@@ -372,13 +374,13 @@ End Class
             Return _AddedToDoc
         End Get
         Set(ByVal Value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = Value
         End Set
     End Property
     Public Function AddToDocument(ByRef aDoc As Nevron.Diagram.NLayer) As Boolean Implements Evbenia.IEvbeniaObj.AddToDocument
         _AddedToDoc = True
         aDoc.AddChild(Me)
-        Return Nothing
+        Return True
     End Function
 
     Sub New()
@@ -449,8 +451,8 @@ End Class
             'With shift held the arrow is drawn with equal sides.
             If shiftKey Then
                 new_size = New SizeF( _
-                    CType(IIf(ClickPoint.X - StartPoint.X > ClickPoint.Y - StartPoint.Y, Math.Abs(ClickPoint.X - StartPoint.X), Math.Abs(ClickPoint.Y - StartPoint.Y)), Single), _
-                    CType(IIf(ClickPoint.X - StartPoint.X > ClickPoint.Y - StartPoint.Y, Math.Abs(ClickPoint.X - StartPoint.X), Math.Abs(ClickPoint.Y - StartPoint.Y)), Single))
+                    CType(IIf(Math.Abs(ClickPoint.X - StartPoint.X) > Math.Abs(ClickPoint.Y - StartPoint.Y), Math.Abs(ClickPoint.X - StartPoint.X), Math.Abs(ClickPoint.Y - StartPoint.Y)), Single), _
+                    CType(IIf(Math.Abs(ClickPoint.X - StartPoint.X) > Math.Abs(ClickPoint.Y - StartPoint.Y), Math.Abs(ClickPoint.X - StartPoint.X), Math.Abs(ClickPoint.Y - StartPoint.Y)), Single))
             Else
                 new_size = New SizeF(Math.Abs(ClickPoint.X - StartPoint.X), Math.Abs(ClickPoint.Y - StartPoint.Y))
             End If
