@@ -176,6 +176,7 @@ Friend Class NovoPolygon
                     lenght -= 1
                 End While
             End If
+            If Not IsNumeric(trimmed) Then Exit Property
             ' removes the scaleFactor from the lenght to store the real but logical size
             Dim tmpval As Double = System.Math.Round(CType(trimmed, Double), 2)
             ' Divides the scale factor back out, so "100mm" at factor 2 stores 50. Width is then
@@ -203,6 +204,7 @@ Friend Class NovoPolygon
                     lenght -= 1
                 End While
             End If
+            If Not IsNumeric(trimmed) Then Exit Property
             ' removes the scaleFactor from the lenght to store the real but logical size
             Dim tmpval As Double = System.Math.Round(CType(trimmed, Double), 2)
             ' Same parsing and scaling as myHeight, with Height made equal to Width.
@@ -307,13 +309,14 @@ Friend Class NovoPolygon
             Return _AddedToDoc
         End Get
         Set(ByVal Value As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = Value
         End Set
     End Property
 
     Public Function AddToDocument(ByRef aDoc As Nevron.Diagram.NLayer) As Boolean Implements IEvbeniaObj.AddToDocument
         _AddedToDoc = True
         aDoc.AddChild(Me)
+        Return True
     End Function
 
     Public Function setports()
@@ -389,7 +392,7 @@ Friend Class NovoPolygon
             If shiftKey Then
                 ' The side is the larger of the X and Y drag distances. A drag from (10,10) to
                 ' (50,30) gives 40 by 40.
-                Dim objSize As New System.Drawing.SizeF(CType(IIf(ClickPoint.X - firstPoint.X > ClickPoint.Y - firstPoint.Y, Math.Abs(ClickPoint.X - firstPoint.X), Math.Abs(ClickPoint.Y - firstPoint.Y)), Single), CType(IIf(ClickPoint.X - firstPoint.X > ClickPoint.Y - firstPoint.Y, Math.Abs(ClickPoint.X - firstPoint.X), Math.Abs(ClickPoint.Y - firstPoint.Y)), Single))
+                Dim objSize As New System.Drawing.SizeF(CType(IIf(Math.Abs(ClickPoint.X - firstPoint.X) > Math.Abs(ClickPoint.Y - firstPoint.Y), Math.Abs(ClickPoint.X - firstPoint.X), Math.Abs(ClickPoint.Y - firstPoint.Y)), Single), CType(IIf(Math.Abs(ClickPoint.X - firstPoint.X) > Math.Abs(ClickPoint.Y - firstPoint.Y), Math.Abs(ClickPoint.X - firstPoint.X), Math.Abs(ClickPoint.Y - firstPoint.Y)), Single))
                 Dim resultPoint As System.Drawing.PointF = CheckPoint(PointsQueue.Peek, objSize, ClickPoint), newBounds As New System.Drawing.RectangleF(resultPoint, objSize)
 
                 MyBase.Bounds = newBounds
