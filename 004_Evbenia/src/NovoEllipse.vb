@@ -161,7 +161,7 @@ Imports Evbenia.mdGlobals
             Dim dummy1 As Single = Rotation
             Dim dummy2 As PointF = Center
             ' Strips trailing characters one at a time until the rest parses, so "12.5cm" becomes
-            ' "12.5". An empty or wholly non-numeric value ends as "", which CDbl cannot convert.
+            ' "12.5". An empty or wholly non-numeric value ends as "" and is ignored.
             If Not IsNumeric(Value) Then
                 While (l > 0)
                     dummy = dummy.Remove(dummy.Length - 1, 1)
@@ -171,6 +171,7 @@ Imports Evbenia.mdGlobals
                     l = l - 1
                 End While
             End If
+            If Not IsNumeric(dummy) Then Exit Property
             ' The shape is turned back to zero rotation first so Height applies along its own
             ' axis, then turned back to its angle around the same centre.
             Transform.Rotate(-dummy1, dummy2)
@@ -211,6 +212,7 @@ Imports Evbenia.mdGlobals
                     l = l - 1
                 End While
             End If
+            If Not IsNumeric(dummy) Then Exit Property
             ' Size is applied with the rotation temporarily removed, as in myHeight.
             Transform.Rotate(-dummy1, dummy2)
             StencilTransform(Transform)
@@ -273,11 +275,11 @@ Imports Evbenia.mdGlobals
             If _textLabel.TextStyle Is Nothing Then
                 _textLabel.TextStyle = New NTextStyle(New Font("Verdana", 12, FontStyle.Regular, GraphicsUnit.Point))
             End If
-            ' Every read rebuilds the font in points and replaces the label's TextStyle with one
-            ' built from it.
+            ' Every read rebuilds the font in points and replaces the label's font with it, keeping
+            ' the rest of the text style.
             Dim mFont As New Font(_textLabel.TextStyle.FontStyle.Name, _textLabel.TextStyle.FontStyle.EmSize.Value, _
                                   _textLabel.TextStyle.FontStyle.Style, GraphicsUnit.Point)
-            _textLabel.TextStyle = New NTextStyle(mFont)
+            _textLabel.TextStyle.FontStyle = New NFontStyle(mFont.Name, mFont.SizeInPoints, mFont.Style)
             Return mFont
         End Get
         Set(ByVal Value As Font)
@@ -338,7 +340,7 @@ Imports Evbenia.mdGlobals
             Return _AddedToDoc
         End Get
         Set(ByVal newval As Boolean)
-            _AddedToDoc = True
+            _AddedToDoc = newval
         End Set
     End Property
 
@@ -349,6 +351,7 @@ Imports Evbenia.mdGlobals
     Public Function AddToDocument(ByRef aDoc As NLayer) As Boolean Implements IEvbeniaObj.AddToDocument
         _AddedToDoc = True
         aDoc.AddChild(Me)
+        Return True
 
     End Function
     ''' <summary>
@@ -435,9 +438,9 @@ Imports Evbenia.mdGlobals
             Dim ChangedStartPoint As PointF
             If shiftKey = True Then
                 ' With Shift held the ellipse is a circle: the side is the absolute value of
-                ' whichever signed delta is larger. Dragging dx 30, dy -50 gives a side of 30.
-                SizeObj = New SizeF(IIf((ClickPoint.X - StartPoint.X) > (ClickPoint.Y - StartPoint.Y), Math.Abs(ClickPoint.X - StartPoint.X), Math.Abs(ClickPoint.Y - StartPoint.Y)), _
-                    IIf((ClickPoint.X - StartPoint.X) > (ClickPoint.Y - StartPoint.Y), Math.Abs(ClickPoint.X - StartPoint.X), Math.Abs(ClickPoint.Y - StartPoint.Y)))
+                ' whichever delta is larger in size. Dragging dx 30, dy -50 gives a side of 50.
+                SizeObj = New SizeF(IIf(Math.Abs(ClickPoint.X - StartPoint.X) > Math.Abs(ClickPoint.Y - StartPoint.Y), Math.Abs(ClickPoint.X - StartPoint.X), Math.Abs(ClickPoint.Y - StartPoint.Y)), _
+                    IIf(Math.Abs(ClickPoint.X - StartPoint.X) > Math.Abs(ClickPoint.Y - StartPoint.Y), Math.Abs(ClickPoint.X - StartPoint.X), Math.Abs(ClickPoint.Y - StartPoint.Y)))
                 newSize = SizeObj
                 ' Moves the origin so the circle grows toward the cursor whichever way the drag
                 ' goes.
