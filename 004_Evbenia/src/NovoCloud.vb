@@ -216,7 +216,7 @@ Friend Class NovoCloud
    If shiftKey = True Then
     ' With shift held both sides get the same length, e.g. a drag of 30 across and 10 down gives a
     ' 30 by 30 square.
-    newSize = New SizeF(CSng(IIf(ClickPoint.X - firstPoint.X > ClickPoint.Y - firstPoint.Y, Math.Abs(ClickPoint.X - firstPoint.X), Math.Abs(ClickPoint.Y - firstPoint.Y))), CSng(IIf(ClickPoint.X - firstPoint.X > ClickPoint.Y - firstPoint.Y, Math.Abs(ClickPoint.X - firstPoint.X), Math.Abs(ClickPoint.Y - firstPoint.Y))))
+    newSize = New SizeF(CSng(IIf(Math.Abs(ClickPoint.X - firstPoint.X) > Math.Abs(ClickPoint.Y - firstPoint.Y), Math.Abs(ClickPoint.X - firstPoint.X), Math.Abs(ClickPoint.Y - firstPoint.Y))), CSng(IIf(Math.Abs(ClickPoint.X - firstPoint.X) > Math.Abs(ClickPoint.Y - firstPoint.Y), Math.Abs(ClickPoint.X - firstPoint.X), Math.Abs(ClickPoint.Y - firstPoint.Y))))
    Else
     newSize = New SizeF(Math.Abs(ClickPoint.X - firstPoint.X), Math.Abs(ClickPoint.Y - firstPoint.Y))
    End If
@@ -409,6 +409,7 @@ Friend Class NovoCloud
      tmpcount -= 1
     Loop
    End If
+   If Not IsNumeric(tmpValue) Then Exit Property
 
    ' The shape is turned back to zero about the saved centre, resized, then turned back again, so
    ' the new height applies along the shape's own axis.
@@ -452,6 +453,7 @@ Friend Class NovoCloud
      tmpcount -= 1
     Loop
    End If
+   If Not IsNumeric(tmpValue) Then Exit Property
 
    MyBase.Transform.Rotate(-tmpRot, tmpCenter)
    MyBase.StencilTransform(MyBase.Transform)
@@ -495,10 +497,10 @@ Friend Class NovoCloud
     _textLabel.TextStyle = New NTextStyle(New Font("Verdana", 12, FontStyle.Regular, GraphicsUnit.Point))
    End If
 
-   ' Every read rebuilds the font in points and replaces the label's text style with one made from
-   ' it.
+   ' Every read rebuilds the font in points and replaces the label's font with it, keeping the
+   ' rest of the text style.
    Dim fnt As New Font(_textLabel.TextStyle.FontStyle.Name, CType(_textLabel.TextStyle.FontStyle.EmSize.Value, Single), _textLabel.TextStyle.FontStyle.Style, GraphicsUnit.Point)
-   _textLabel.TextStyle = New NTextStyle(fnt)
+   _textLabel.TextStyle.FontStyle = New NFontStyle(fnt.Name, fnt.SizeInPoints, fnt.Style)
    Return fnt
   End Get
   Set(ByVal Value As Font)
@@ -545,12 +547,13 @@ Friend Class NovoCloud
    Return _AddedToDoc
   End Get
   Set(ByVal value As Boolean)
-   _AddedToDoc = True
+   _AddedToDoc = value
   End Set
  End Property
  Public Function AddToDocument(ByRef aDoc As NLayer) As Boolean Implements IEvbeniaObj.AddToDocument
   _AddedToDoc = True
   aDoc.AddChild(Me)
+   Return True
  End Function
  Private _Units As String
  Public Property Units() As String
