@@ -53,6 +53,9 @@ Public Class FileEditTests
         AddRectangle(10, 10, 20, 20)
         WithDialogs(Sub() Choose(f.mnNew), Press("Cancel"))
         Assert.Equal(1, Shapes)
+        ' Imperial units give the first imperial unit.
+        WithDialogs(Sub() Choose(f.mnNew), Fill(Of NewPageSetup)(Sub(d) d.radImperial.Checked = True))
+        Assert.Equal(NDrawingScaleSystemPreset.ImperialUnits()(0).Abbreviation, f.statUnits.Text)
     End Sub
 
     <Fact>
@@ -427,6 +430,15 @@ Public Class FileEditTests
         Dim copy As NovoRectangle = CType(Doc.ActiveLayer.GetChildAt(1), NovoRectangle)
         Assert.NotSame(r, copy)
         Assert.Equal(r.Bounds, copy.Bounds)
+        ' A text box's copy is added once too.
+        Dim box As New NovoTextBox()
+        box.Bounds = New RectangleF(60, 70, 30, 20)
+        Doc.ActiveLayer.AddChild(box)
+        f.pnlView.DrawingView.Selection.SingleSelect(box)
+        Choose(f.mnCopy)
+        Choose(f.mnPaste)
+        Assert.Equal(4, Shapes)
+        Assert.Equal(box.Bounds, CType(Doc.ActiveLayer.GetChildAt(3), NovoTextBox).Bounds)
     End Sub
 
     <Fact>

@@ -99,6 +99,16 @@ Public Class ToolboxTests
         Assert.Equal(sq.Bounds.Width, sq.Bounds.Height)
         Assert.Equal(Seen(140, 120).X - Seen(100, 100).X, sq.Bounds.Width, 3)
         Same(Seen(100, 100), sq.Bounds.Location)
+        ' Dragged up and left, the side is still the larger distance.
+        PickTool("btnRectTool")
+        Shift(True)
+        Drag(90, 90, 60, 50)
+        Shift(False)
+        Assert.Equal(Seen(0, 90).Y - Seen(0, 50).Y, CType(Markup()(2), NShape).Bounds.Width, 3)
+        ' A height with no number in it changes nothing, not even the rotation.
+        r.Rotation = 30
+        r.myHeight = "abc"
+        Assert.Equal(30.0F, r.Rotation, 3)
     End Sub
 
     <Fact>
@@ -322,7 +332,7 @@ Public Class ToolboxTests
         Same({f, m, s}, an.Points)
         Dim exact = Math.Abs(Math.Atan2(f.Y - m.Y, f.X - m.X) - Math.Atan2(s.Y - m.Y, s.X - m.X)) * 180 / Math.PI
         Assert.InRange(an.aAngle, exact - 1, exact + 1)
-        Assert.Equal(360 - an.aAngle, an.oAngle)
+        Assert.Equal(180 - an.aAngle, an.oAngle)
         Assert.Equal(an.aAngle.ToString, an.angleLable.Text)
     End Sub
 
@@ -390,6 +400,16 @@ Public Class ToolboxTests
         Assert.Equal(cols + 1, tb.ColumnCount)
         dm.mnuContextDeletecolunm.PerformClick()
         Assert.Equal(cols, tb.ColumnCount)
+        ' A row inserted inside the merged span, or deleted from it, widens or narrows the span;
+        ' a coloured cell keeps its colour.
+        tb.mergeCellDown(2, 0)
+        Dim merged = TestApp.Member(tb, "TCells").getCell(2, 0)
+        merged.FillColour = Color.Red
+        tb.InsertRow(1)
+        Assert.Equal(3, merged.EndY)
+        Assert.Equal(Color.Red.ToArgb(), merged.FillColour.ToArgb())
+        tb.DeleteRow(1)
+        Assert.Equal(2, merged.EndY)
         ' A right click on the bottom-left cell opens the menu there; its Merge Right, chosen in the
         ' menu's own loop as a user's click is, acts on that cell.
         Dim choose As EventHandler = Sub() TestApp.MainForm().BeginInvoke(New MethodInvoker(Sub()

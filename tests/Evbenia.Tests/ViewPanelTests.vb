@@ -269,6 +269,10 @@ Partial Public Class ViewPanelTests
         Assert.Equal(Color.DimGray.ToArgb(), a.FillColour.ToArgb())
         Assert.Equal(Color.DimGray.ToArgb(), p.FillColour.ToArgb())
         Assert.NotEqual(Color.DimGray.ToArgb(), b.FillColour.ToArgb())
+        ' A border colour set from code leaves the spinners on the chosen fill swatch.
+        p.BorderColour = Color.Red
+        p.nmrAlpha.Value = 50
+        Assert.Equal(Color.DimGray.R, a.FillColour.R)
 
         ' Border swatch, then the red spinner at 100 %.
         Press(p.btnBorder)
@@ -330,6 +334,11 @@ Partial Public Class ViewPanelTests
         Press(z.btnFitWidth)
         Assert.NotEqual(h, v.ScaleX)
         Assert.Equal(CInt(v.ScaleX * 16), z.tbarZoom.Value)
+        ' A page far taller than the view leaves the slider at its lowest step.
+        f.pnlView.drawDocument.Height *= 1000
+        Press(z.btnFitHeight)
+        Assert.Equal(z.tbarZoom.Minimum, z.tbarZoom.Value)
+        f.pnlView.drawDocument.Height /= 1000
 
         ' The thumbnail and the pan-and-zoom control show the page with its shapes.
         Dim r As NovoRectangle = AddRectangle(f, 0, 0)
