@@ -262,12 +262,12 @@ Public ReadOnly Property oAngle() As Double
     End Sub
 
     Public Overloads Function CanDrawObject(ByVal ClickPoint As System.Drawing.PointF, ByVal PointsQueue As System.Collections.Queue, ByVal shiftKey As Boolean) As Boolean Implements IEvbeniaObj.CanDrawObject
-        Dim LastPoint = PointsQueue.Peek
+        Dim FirstPoint = PointsQueue.Peek
         If ClickPoint.X <= 0 Then Return False
         If ClickPoint.Y <= 0 Then Return False
         If ClickPoint.X >= mainFrm.pnlView.drawDocument.Width Then Return False
         If ClickPoint.Y >= mainFrm.pnlView.drawDocument.Height Then Return False
-        Return Not (ClickPoint.X - LastPoint.X = 0 Or ClickPoint.Y - LastPoint.Y = 0)
+        Return Not (ClickPoint.X - FirstPoint.X = 0 Or ClickPoint.Y - FirstPoint.Y = 0)
     End Function
 
     Public Function DrawObject(ByVal ClickPoint As System.Drawing.PointF, _

@@ -416,7 +416,7 @@ Class NovoPictureBox
 
     Public Function CanDrawObject(ByVal ClickPoint As PointF, ByVal PointsQueue As Queue, ByVal shiftKey As Boolean) As Boolean Implements IEvbeniaObj.CanDrawObject
 
-        Dim LastPoint As Object = PointsQueue.Peek()
+        Dim FirstPoint As Object = PointsQueue.Peek()
 
         ' Clicks on or beyond the document edges are rejected.
         If ClickPoint.X <= 0 Then Return False
@@ -425,7 +425,7 @@ Class NovoPictureBox
         If mainFrm.pnlView.drawDocument.Height <= ClickPoint.Y Then Return False
 
         ' A drag with zero width or zero height cannot be drawn.
-        Return Not (ClickPoint.X - LastPoint.X = 0 Or ClickPoint.Y - LastPoint.Y = 0)
+        Return Not (ClickPoint.X - FirstPoint.X = 0 Or ClickPoint.Y - FirstPoint.Y = 0)
 
     End Function
 
@@ -448,31 +448,31 @@ Class NovoPictureBox
         If _AddedToDoc Then
             FillColour = mainFrm.pnlColour.FillColour
             StrokeColour = mainFrm.pnlColour.BorderColour
-            Dim LastPoint As PointF
+            Dim FirstPoint As PointF
             Dim objRectangle As RectangleF
             If CanDrawObject(ClickPoint, PointsQueue, shiftKey) Then
-                LastPoint = PointsQueue.Peek
+                FirstPoint = PointsQueue.Peek
 
                 If shiftKey Then
                     ' Shift forces a square whose side comes from the larger absolute difference.
                     ' Dragging from (10,10) to (40,25) gives a side of 30.
-                    SizeOfObj = New SizeF(IIf(Math.Abs(ClickPoint.X - LastPoint.X) > Math.Abs(ClickPoint.Y - LastPoint.Y), Math.Abs(ClickPoint.X - LastPoint.X), Math.Abs(ClickPoint.Y - LastPoint.Y)), IIf(Math.Abs(ClickPoint.X - LastPoint.X) > Math.Abs(ClickPoint.Y - LastPoint.Y), Math.Abs(ClickPoint.X - LastPoint.X), Math.Abs(ClickPoint.Y - LastPoint.Y)))
+                    SizeOfObj = New SizeF(IIf(Math.Abs(ClickPoint.X - FirstPoint.X) > Math.Abs(ClickPoint.Y - FirstPoint.Y), Math.Abs(ClickPoint.X - FirstPoint.X), Math.Abs(ClickPoint.Y - FirstPoint.Y)), IIf(Math.Abs(ClickPoint.X - FirstPoint.X) > Math.Abs(ClickPoint.Y - FirstPoint.Y), Math.Abs(ClickPoint.X - FirstPoint.X), Math.Abs(ClickPoint.Y - FirstPoint.Y)))
                     ' CheckPoint moves the origin back by the size when the start lies right of or
                     ' below the pointer.
                     StatPoint = CheckPoint(PointsQueue.Peek, SizeOfObj, ClickPoint)
                 Else
                     ' Dragging up or left gives a negative size, and the origin stays at the first
                     ' point.
-                    SizeOfObj = New SizeF(ClickPoint.X - LastPoint.X, ClickPoint.Y - LastPoint.Y)
-                    StatPoint = LastPoint
+                    SizeOfObj = New SizeF(ClickPoint.X - FirstPoint.X, ClickPoint.Y - FirstPoint.Y)
+                    StatPoint = FirstPoint
                 End If
                 objRectangle = New RectangleF(StatPoint, SizeOfObj)
                 Me.Bounds = objRectangle
 
                 Return Me
             Else
-                LastPoint = PointsQueue.Peek
-                StatPoint = LastPoint
+                FirstPoint = PointsQueue.Peek
+                StatPoint = FirstPoint
                 ' A rejected point still leaves a 1 by 1 frame.
                 SizeOfObj = New SizeF(1, 1)
                 objRectangle = New RectangleF(StatPoint, SizeOfObj)

@@ -225,9 +225,9 @@ Friend Class NovoPolyLine : Inherits NPolyline : Implements IEvbeniaObj
 
         ' Peek returns the oldest queued point and throws InvalidOperationException on an empty
         ' queue.
-        Dim LastPoint As Object = PointsQueue.Peek
+        Dim FirstPoint As Object = PointsQueue.Peek
         ' A click with the same X or the same Y as that point is rejected.
-        Return Not ((ClickPoint.X - LastPoint.X = 0) Or (ClickPoint.Y - LastPoint.Y = 0))
+        Return Not ((ClickPoint.X - FirstPoint.X = 0) Or (ClickPoint.Y - FirstPoint.Y = 0))
     End Function
 
     Public Function DrawObject(ByVal ClickPoint As System.Drawing.PointF, ByVal PointsQueue As System.Collections.Queue, Optional ByVal shiftKey As Boolean = False, Optional ByVal FinalDraw As Boolean = True) As Object Implements IEvbeniaObj.DrawObject
