@@ -337,7 +337,7 @@ Class SegCloudGeometry
         If LineLength > 0 Then
             noOfSegments = Math.Max(1, CInt(Fluffyness * (LineLength / totalLength)))
         End If
-        Dim SegmentAngle As Single
+        Dim SegmentRadius As Single
         Dim angle As Single
         Dim segNoRelative As Integer
         Dim LnQuad As SegCloudGeometry.quadant
@@ -379,15 +379,15 @@ Class SegCloudGeometry
         End If
         ' This is the arc radius. n arcs of diameter LineLength/n span the edge. For example,
         ' a 100-long edge with n = 4 gives radius 12.5 and diameter 25.
-        SegmentAngle = LineLength / (noOfSegments * 2.0)
-        segmentHeight = SegmentAngle
+        SegmentRadius = LineLength / (noOfSegments * 2.0)
+        segmentHeight = SegmentRadius
         ' Inclination of the edge from horizontal, 0 to π/2. Cloudseg takes the signs from the
         ' quadrant.
         angle = Math.Atan2(segmentLen, segmentWidth)
         Dim sAngle As Single
         ' Offsets the rect's top-left by one radius so that arc 0's circle is centred exactly
         ' on sPoint.
-        Dim tmpLoc As New PointF((sPoint.X - SegmentAngle), (sPoint.Y - SegmentAngle))
+        Dim tmpLoc As New PointF((sPoint.X - SegmentRadius), (sPoint.Y - SegmentRadius))
         Dim locPoint As PointF = tmpLoc
         Dim tmp As Single = 0
         ' Produces n + 1 arcs whose centres sit 0, 1, …, n diameters along the edge. With
