@@ -128,8 +128,8 @@ Imports Evbenia.mdGlobals
         Get
             ' Transform.Rotation is in radians and 57.2957795 is 180/π, so 0.5 rad reads back as
             ' 28.65 degrees.
-            Dim dummy As Single = System.Math.Round(Transform.Rotation * 57.2957795, 2)
-            Return dummy
+            Dim degrees As Single = System.Math.Round(Transform.Rotation * 57.2957795, 2)
+            Return degrees
         End Get
         Set(ByVal Value As Single)
             If (IsNumeric(Value) = True) Then
@@ -157,29 +157,29 @@ Imports Evbenia.mdGlobals
         End Get
         Set(ByVal Value As String)
             Dim l As Integer = Value.Length
-            Dim dummy As String = Value
-            Dim dummy1 As Single = Rotation
-            Dim dummy2 As PointF = Center
+            Dim trimmed As String = Value
+            Dim rot As Single = Rotation
+            Dim centre As PointF = Center
             ' Strips trailing characters one at a time until the rest parses, so "12.5cm" becomes
             ' "12.5". An empty or wholly non-numeric value ends as "" and is ignored.
             If Not IsNumeric(Value) Then
                 While (l > 0)
-                    dummy = dummy.Remove(dummy.Length - 1, 1)
-                    If IsNumeric(dummy) Then
+                    trimmed = trimmed.Remove(trimmed.Length - 1, 1)
+                    If IsNumeric(trimmed) Then
                         Exit While
                     End If
                     l = l - 1
                 End While
             End If
-            If Not IsNumeric(dummy) Then Exit Property
+            If Not IsNumeric(trimmed) Then Exit Property
             ' The shape is turned back to zero rotation first so Height applies along its own
             ' axis, then turned back to its angle around the same centre.
-            Transform.Rotate(-dummy1, dummy2)
+            Transform.Rotate(-rot, centre)
             StencilTransform(Transform)
             ' Converts document units back to page units: 12.5 at scale factor 0.5 sets a height
             ' of 25.
-            Me.Height = (Math.Round(CDbl(dummy), 2) / _CurrentScaleFactor)
-            Transform.Rotate(dummy1, dummy2)
+            Me.Height = (Math.Round(CDbl(trimmed), 2) / _CurrentScaleFactor)
+            Transform.Rotate(rot, centre)
             StencilTransform(Transform)
             ' Reading the getter refreshes the cached _Height.
             Dim x As Object = myHeight
@@ -199,25 +199,25 @@ Imports Evbenia.mdGlobals
         End Get
         Set(ByVal Value As String)
             Dim l As Integer = Value.Length
-            Dim dummy As String = Value
-            Dim dummy1 As Single = Rotation
-            Dim dummy2 As PointF = Center
+            Dim trimmed As String = Value
+            Dim rot As Single = Rotation
+            Dim centre As PointF = Center
             ' Same trailing-character stripping as myHeight, so "40mm" becomes "40".
             If Not IsNumeric(Value) Then
                 While (l > 0)
-                    dummy = dummy.Remove(dummy.Length - 1, 1)
-                    If IsNumeric(dummy) Then
+                    trimmed = trimmed.Remove(trimmed.Length - 1, 1)
+                    If IsNumeric(trimmed) Then
                         Exit While
                     End If
                     l = l - 1
                 End While
             End If
-            If Not IsNumeric(dummy) Then Exit Property
+            If Not IsNumeric(trimmed) Then Exit Property
             ' Size is applied with the rotation temporarily removed, as in myHeight.
-            Transform.Rotate(-dummy1, dummy2)
+            Transform.Rotate(-rot, centre)
             StencilTransform(Transform)
-            Me.Width = (Math.Round(CDbl(dummy), 2) / _CurrentScaleFactor)
-            Transform.Rotate(dummy1, dummy2)
+            Me.Width = (Math.Round(CDbl(trimmed), 2) / _CurrentScaleFactor)
+            Transform.Rotate(rot, centre)
             StencilTransform(Transform)
             Dim x As Object = myWidth
         End Set
