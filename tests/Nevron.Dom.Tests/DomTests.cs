@@ -222,7 +222,7 @@ namespace Nevron.Dom.Tests
 			Assert.Same(m_B, id.FindInDocument(m_Doc));
 			NIdentifier attr = NIdentifier.FromString(new NElementAttributeIdentifier(m_C.Id, "Fill").ToString());
 			Assert.Same(m_C.Fill, attr.FindInDocument(m_Doc));
-			Assert.Equal(NNameRegistry.RegisterName("Job10"), NNameRegistry.GetNameKey("Job10"));
+			Assert.Equal(NNameRegistry.RegisterName("Registered"), NNameRegistry.GetNameKey("Registered"));
 			Assert.Equal("A", NDomHelpers.GetNodeText(m_A));
 		}
 
