@@ -184,9 +184,9 @@ public class NBand : UserControl, INImageListProvider
 		expandedBand.ContainerPanel.AutoScroll = false;
 		int num = Parent.Controls.IndexOf(expandedBand);
 		int num2 = Parent.Controls.IndexOf(this);
-		// The step grows with the distance between the two bands. Example: expanded at index 0 and
-		// this at index 2 gives 5*|0-2-1| = 15 px per pass.
-		int num3 = 5 * Math.Abs(num - num2 - 1);
+		// The step grows with the distance between the two bands, and is at least 5 px. Example:
+		// expanded at index 0 and this at index 2 gives 5*|0-2-1| = 15 px per pass.
+		int num3 = Math.Max(5, 5 * Math.Abs(num - num2 - 1));
 		while (expandedBand.Height > expandedBand.captionHeight + 1)
 		{
 			// The last step is clamped, so the shrinking band ends at exactly captionHeight + 1.
