@@ -462,6 +462,7 @@ Partial Public Class frmMain
                     tu = imgInfo.Size.Height * imgInfo.Size.Width * (imgInfo.ColorDepth / 8) / 1024 / 1024
                     If x < tu Then
                         MsgBox("Cannot open PDF." & vbCrLf & " Not enough memory to open a PDF")
+                        Return Nothing
                     Else
                         Dim m As MsgBoxResult = MsgBox("Cannot open PDF." & vbCrLf & " There is not enough free memory to open the selected PDF at the requested resolution." & vbCrLf & "would you like to try opening the selected PDF at 72 DPI?", vbYesNo)
                         If m = vbYes Then
@@ -561,7 +562,11 @@ Partial Public Class frmMain
         End Try
         ms.Seek(0, IO.SeekOrigin.Begin)
 
-        Dim iBMP As New Bitmap(ms)
+        ' The bitmap is copied so it does not rest on the stream closed below.
+        Dim iBMP As Bitmap
+        Using streamBmp As New Bitmap(ms)
+            iBMP = New Bitmap(streamBmp)
+        End Using
         ' For Mono: libgdiplus reads the BMP back with no resolution, so the bitmap gets the one it
         ' was rendered at.
         iBMP.SetResolution(newRest, newRest)
