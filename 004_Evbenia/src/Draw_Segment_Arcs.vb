@@ -135,9 +135,9 @@ Imports System.ComponentModel
     End Property
     Property myHeight() As String
         Get
-            ' The height is the distance between the centres of ports 3 and 1, with the document's
-            ' unit abbreviation appended. Port indexes come from the order in setports.
-            Dim VertexLine As New NLine(CType(Ports.Nodes(3), NRotatedBoundsPort).Center, CType(Ports.Nodes(1), NRotatedBoundsPort).Center)
+            ' The height is the distance between the centres of ports 0 and 1 (north and south), with
+            ' the document's unit abbreviation appended. Port indexes come from the order in setports.
+            Dim VertexLine As New NLine(CType(Ports.Nodes(0), NPort).Center, CType(Ports.Nodes(1), NPort).Center)
             Return Math.Round(VertexLine.Length, 2).ToString + mainFrm.pnlView.drawDocument.CustomWorldMeasurementUnit.Abbreviation
         End Get
         Set(ByVal Value As String)
@@ -172,8 +172,8 @@ Imports System.ComponentModel
     End Property
     Property myWidth() As String
         Get
-            ' Width is measured the same way, between ports 4 and 2.
-            Dim VertexLine As New NLine(CType(Ports.Nodes(4), NRotatedBoundsPort).Center, CType(Ports.Nodes(2), NRotatedBoundsPort).Center)
+            ' Width is measured the same way, between ports 2 and 3 (west and east).
+            Dim VertexLine As New NLine(CType(Ports.Nodes(2), NPort).Center, CType(Ports.Nodes(3), NPort).Center)
             Return Math.Round(VertexLine.Length, 2).ToString + mainFrm.pnlView.drawDocument.CustomWorldMeasurementUnit.Abbreviation
         End Get
         Set(ByVal Value As String)

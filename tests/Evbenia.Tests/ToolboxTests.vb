@@ -309,6 +309,8 @@ Public Class ToolboxTests
         For Each p In {Seen(20, 20), Seen(100, 25), Seen(90, 90)}
             Assert.True(b.Contains(p))
         Next
+        Assert.Equal(Math.Round(sc.Bounds.Height, 2).ToString & U(), sc.myHeight)
+        Assert.Equal(Math.Round(sc.Bounds.Width, 2).ToString & U(), sc.myWidth)
     End Sub
 
     <Fact>
