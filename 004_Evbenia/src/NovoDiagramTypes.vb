@@ -135,11 +135,11 @@ End Class
     Public Overloads Property FillColour() As Color
 
         Get
-            If Style.StrokeStyle Is Nothing Then
+            If Style.FillStyle Is Nothing Then
                 Style.FillStyle = _
                        New NColorFillStyle(Color.Black)
             End If
-            Return Style.StrokeStyle.Color
+            Return Style.FillStyle.GetPrimaryColor()
         End Get
 
         Set(ByVal Value As Color)

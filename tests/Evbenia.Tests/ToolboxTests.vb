@@ -171,6 +171,8 @@ Public Class ToolboxTests
         Next
         Assert.Equal(Math.Round(r.Width, 2).ToString & U(), GetProp(ar, "Width"))
         Assert.Equal(Math.Round(r.Height, 2).ToString & U(), GetProp(ar, "Height"))
+        ar.FillColour = Color.Lime
+        Assert.Equal(Color.Lime.ToArgb, ar.FillColour.ToArgb)
     End Sub
 
 
