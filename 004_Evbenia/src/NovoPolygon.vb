@@ -256,10 +256,10 @@ Friend Class NovoPolygon
             If _textLabel.TextStyle Is Nothing Then
                 _textLabel.TextStyle = New NTextStyle(New System.Drawing.Font("Verdana", 12, FontStyle.Regular, GraphicsUnit.Point))
             End If
-            ' Reading the font rebuilds it in points and replaces the label's text style with a
-            ' new one built from only that font.
+            ' Reading the font rebuilds it in points and replaces the label's font with it, keeping
+            ' the rest of the text style.
             Dim tmpFont As New System.Drawing.Font(_textLabel.TextStyle.FontStyle.Name, CSng(_textLabel.TextStyle.FontStyle.EmSize.Value), _textLabel.TextStyle.FontStyle.Style, GraphicsUnit.Point)
-            _textLabel.TextStyle = New NTextStyle(tmpFont)
+            _textLabel.TextStyle.FontStyle = New NFontStyle(tmpFont.Name, tmpFont.SizeInPoints, tmpFont.Style)
             Return tmpFont
 
         End Get

@@ -152,6 +152,10 @@ Public Class ToolboxTests
         Drag(100, 100, 60, 80)
         Dim q As NovoPolygon = Markup()(1)
         Same(Seen(100, 100), New PointF(q.Bounds.Right, q.Bounds.Bottom))
+        ' Reading the font keeps the text's colour.
+        CType(q.Labels.DefaultLabel, NovoLabel).TextStyle.FillStyle = New Nevron.GraphicsCore.NColorFillStyle(Color.Red)
+        Dim fnt As Font = q.myFont
+        Assert.Equal(Color.Red.ToArgb, CType(q.Labels.DefaultLabel, NovoLabel).TextStyle.FillStyle.GetPrimaryColor.ToArgb)
     End Sub
 
     <Fact>
