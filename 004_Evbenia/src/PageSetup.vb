@@ -210,6 +210,7 @@ Public Class PageSetup
                 cmboUnits.Items.Add(New NovoMeasurementUnit(measurementUnit))
             Next
         End If
+        If cmboUnits.Items.Count > 0 Then cmboUnits.SelectedIndex = 0
     End Sub
 
     Private Sub radImperial_CheckedChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles radImperial.CheckedChanged
@@ -234,7 +235,9 @@ Public Class PageSetup
     End Sub
 
     Private Sub cmboUnits_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmboUnits.SelectedIndexChanged
-        PageUnits = CType(cmboUnits.SelectedItem, NovoMeasurementUnit).Unit
+        If Not cmboUnits.SelectedItem Is Nothing Then
+            PageUnits = CType(cmboUnits.SelectedItem, NovoMeasurementUnit).Unit
+        End If
     End Sub
 
     Private Sub cmboResolution_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmboResolution.SelectedIndexChanged

@@ -270,6 +270,9 @@ Public Class FileEditTests
         Assert.Equal(100.0, mdGlobals._CurrentScaleFactor)
         WithDialogs(Sub() Choose(f.mnPageSetup), Press("Cancel"))
         Assert.Equal("1:100", f.statScale.Text)
+        ' Imperial units give the first imperial unit.
+        WithDialogs(Sub() Choose(f.mnPageSetup), Fill(Of PageSetup)(Sub(d) d.radImperial.Checked = True))
+        Assert.Equal(NDrawingScaleSystemPreset.ImperialUnits()(0).Abbreviation, f.statUnits.Text)
     End Sub
 
     <Fact>
