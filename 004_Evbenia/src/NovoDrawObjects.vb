@@ -8,9 +8,11 @@ Public Class RotateBmp
             myBmp = New Bitmap(loadedBmp)
         End Using
         Dim newBmp As Bitmap = RotateBitmap(myBmp, _rot)
-        ' Save is skipped when rotation failed and returned Nothing, so the file stays unchanged.
+        ' Save is skipped when rotation failed and returned Nothing, so the file stays unchanged
+        ' and the unrotated copy is returned.
         If newBmp Is Nothing = False Then
             newBmp.Save(file)
+            myBmp = newBmp
         End If
         Return myBmp
     End Function
