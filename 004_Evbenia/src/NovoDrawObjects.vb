@@ -213,12 +213,12 @@ Public Class MemoryBlock
     Public Structure MEMORYSTATUS
         Public dwLength As Integer
         Public dwMemoryLoad As Integer
-        Public dwTotalPhys As Integer
-        Public dwAvailPhys As Integer
-        Public dwTotalPageFile As Integer
-        Public dwAvailPageFile As Integer
-        Public dwTotalVirtual As Integer
-        Public dwAvailVirtual As Integer
+        Public dwTotalPhys As UIntPtr
+        Public dwAvailPhys As UIntPtr
+        Public dwTotalPageFile As UIntPtr
+        Public dwAvailPageFile As UIntPtr
+        Public dwTotalVirtual As UIntPtr
+        Public dwAvailVirtual As UIntPtr
     End Structure
 
     Public Declare Unicode Sub GlobalMemoryStatus Lib "Kernel32" (ByRef theMemoryStatus As MEMORYSTATUS)
@@ -233,7 +233,7 @@ Public Class MemoryBlock
         Dim Memory As MEMORYSTATUS
 
         GlobalMemoryStatus(Memory)
-        ' The 32-bit dwAvailPhys value is widened to Long.
-        GetFreePhysical = Memory.dwAvailPhys
+        ' The unsigned pointer-sized dwAvailPhys value is converted to Long.
+        GetFreePhysical = CLng(Memory.dwAvailPhys.ToUInt64())
     End Function
 End Class
