@@ -54,9 +54,9 @@
                 Else
                     size = ClickPoint.Y - startPoint.Y
                 End If
-                drawn.Bounds = New System.Drawing.RectangleF(startPoint.X, startPoint.Y, size, size)
+                drawn.Bounds = New System.Drawing.RectangleF(Math.Min(startPoint.X, startPoint.X + size), Math.Min(startPoint.Y, startPoint.Y + size), Math.Abs(size), Math.Abs(size))
             Else
-                drawn.Bounds = New System.Drawing.RectangleF(startPoint.X, startPoint.Y, ClickPoint.X - startPoint.X, ClickPoint.Y - startPoint.Y)
+                drawn.Bounds = New System.Drawing.RectangleF(Math.Min(startPoint.X, ClickPoint.X), Math.Min(startPoint.Y, ClickPoint.Y), Math.Abs(ClickPoint.X - startPoint.X), Math.Abs(ClickPoint.Y - startPoint.Y))
             End If
             Me.LastDrawn = drawn
             Return drawn
