@@ -85,6 +85,10 @@ Friend Module FileEditHelpers
     ''' <summary>Types a path in a file dialog's "File name" box and clicks Open or Save.</summary>
     Public Function PickFile(ByVal path As String) As Action(Of Form)
         Return Sub(f As Form)
+                   ' Mono's dialog opens in the last folder it used (kept in ~/.mono/mwf_config) and refuses
+                   ' every file while that folder no longer exists, so the file's folder is opened first.
+                   Dim view As Object = GetType(FileDialog).GetField("mwfFileView", BindingFlags.Instance Or BindingFlags.NonPublic).GetValue(TestApp.Member(f, "owner"))
+                   view.ChangeDirectory(Nothing, IO.Path.GetDirectoryName(path))
                    Dim lbl As Label = FindControl(Of Label)(f, Function(l) l.Text.Replace("&", "") = "File name:")
                    FindControl(Of ComboBox)(f, Function(c) Math.Abs(c.Top - lbl.Top) < 12).Text = path
                    FindControl(Of Button)(f, Function(b) b.Text.Replace("&", "") = "Open" OrElse b.Text.Replace("&", "") = "Save").PerformClick()

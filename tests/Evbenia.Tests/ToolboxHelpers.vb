@@ -54,9 +54,7 @@ Public MustInherit Class ToolboxSteps
                                     If f.Modal AndAlso f.GetType().GetField("owner", Flags) IsNot Nothing Then
                                         tm.Stop()
                                         tm.Dispose()
-                                        Dim dlg As Object = TestApp.Member(f, "owner")
-                                        CType(GetType(FileDialog).GetField("fileNameComboBox", Flags).GetValue(dlg), Control).Text = path
-                                        CType(GetType(FileDialog).GetField("openSaveButton", Flags).GetValue(dlg), Button).PerformClick()
+                                        PickFile(path)(f)
                                         Return
                                     End If
                                 Next
